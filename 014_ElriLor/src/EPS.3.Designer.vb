@@ -1,0 +1,55 @@
+Partial Class EPS
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents GroupBox1 As GroupBox
+    Public WithEvents ceasedDate As TextBox
+    Public WithEvents Label1 As Label
+    Public WithEvents cbServComp As ComboBox
+    Public WithEvents Label20 As Label
+    Public WithEvents Label3 As Label
+    Public WithEvents cbP11DFD As ComboBox
+    Public WithEvents Label7 As Label
+    Public WithEvents cbPTSE As ComboBox
+    Public WithEvents Label6 As Label
+    Public WithEvents cbPEOOUKWF30DOM As ComboBox
+    Public WithEvents Label4 As Label
+    Public WithEvents cbEVOBFO As ComboBox
+    Public WithEvents Label18 As Label
+    Public WithEvents cbFOTPMTE As ComboBox
+    Public WithEvents chkFFY As CheckBox
+    Public WithEvents chkSC As CheckBox
+    Public WithEvents gbPOI As GroupBox
+    Public WithEvents Prog As ProgressBar
+    Public WithEvents Button1 As Button
+    Public WithEvents CDGOpen As OpenFileDialog
+    Public WithEvents GroupBox3 As GroupBox
+    Public WithEvents Label32 As Label
+    Public WithEvents rdYear As TextBox
+    Public WithEvents rdMonth As TextBox
+    Public WithEvents rdDay As TextBox
+    Public WithEvents gbCeased As GroupBox
+    Public WithEvents chkNPFP As CheckBox
+    Public WithEvents Label24 As Label
+    Public WithEvents Label23 As Label
+    Public WithEvents NPFPTDYear As TextBox
+    Public WithEvents NPFPTDMonth As TextBox
+    Public WithEvents NPFPTDDay As TextBox
+    Public WithEvents Label22 As Label
+    Public WithEvents NPFPFDYear As TextBox
+    Public WithEvents NPFPFDMonth As TextBox
+    Public WithEvents NPFPFDDay As TextBox
+    Public WithEvents Label21 As Label
+    Public WithEvents Label25 As Label
+    Public WithEvents Label26 As Label
+    Public WithEvents PIATDYear As TextBox
+    Public WithEvents PIATDMonth As TextBox
+    Public WithEvents PIATDDay As TextBox
+    Public WithEvents Label27 As Label
+    Public WithEvents PIAFDYear As TextBox
+    Public WithEvents PIAFDMonth As TextBox
+    Public WithEvents PIAFDDay As TextBox
+    Public WithEvents Label28 As Label
+    Public WithEvents chkPIA As CheckBox
+    Public WithEvents gbBAD As GroupBox
+    Public WithEvents gbEAI As GroupBox
+End Class

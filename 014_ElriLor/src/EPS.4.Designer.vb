@@ -1,0 +1,54 @@
+Partial Class EPS
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents optEAINS As System.Windows.Forms.RadioButton
+    Public WithEvents optEAIN As System.Windows.Forms.RadioButton
+    Public WithEvents optEAIY As System.Windows.Forms.RadioButton
+    Public WithEvents lblEA3 As System.Windows.Forms.Label
+    Public WithEvents lblEA1 As System.Windows.Forms.Label
+    Public WithEvents Label14 As System.Windows.Forms.Label
+    Public WithEvents Label13 As System.Windows.Forms.Label
+    Public WithEvents AccNo As System.Windows.Forms.TextBox
+    Public WithEvents Label12 As System.Windows.Forms.Label
+    Public WithEvents BSocRef As System.Windows.Forms.TextBox
+    Public WithEvents Label11 As System.Windows.Forms.Label
+    Public WithEvents SortCode As System.Windows.Forms.TextBox
+    Public WithEvents Label10 As System.Windows.Forms.Label
+    Public WithEvents AccHolder As System.Windows.Forms.TextBox
+    Public WithEvents SubFileBtn As System.Windows.Forms.Button
+    Public WithEvents ViewFileBtn As System.Windows.Forms.Button
+    Public WithEvents GFileBtn As System.Windows.Forms.Button
+    Public WithEvents MonthNo As System.Windows.Forms.TextBox
+    Public WithEvents lblMonthNo As System.Windows.Forms.Label
+    Public WithEvents ImpExcCSVBtn As System.Windows.Forms.Button
+    Public WithEvents AnnALAmt As System.Windows.Forms.TextBox
+    Public WithEvents ApprLevy As System.Windows.Forms.TextBox
+    Public WithEvents TaxMnthForLevy As System.Windows.Forms.TextBox
+    Public WithEvents lblAnnALAmt As System.Windows.Forms.Label
+    Public WithEvents lblApprLevy As System.Windows.Forms.Label
+    Public WithEvents lblTaxMnthForLevy As System.Windows.Forms.Label
+    Public WithEvents chkIncCeased As System.Windows.Forms.CheckBox
+    Public WithEvents FindBtn As System.Windows.Forms.Button
+    Public WithEvents lblEA4 As System.Windows.Forms.Label
+    Public WithEvents lblEA2 As System.Windows.Forms.Label
+    Friend WithEvents gbDeMinimisStateAid As System.Windows.Forms.GroupBox
+    Public WithEvents NICCompSPBP As System.Windows.Forms.TextBox
+    Public WithEvents RecSPBP As System.Windows.Forms.TextBox
+    Public WithEvents lblSNCP As System.Windows.Forms.Label
+    Public WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents chkDMSANonApp As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDMSAInd As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDMSARoadT As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDMSAFish As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDMSAAgri As System.Windows.Forms.CheckBox
+    Friend WithEvents TabControl2 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage8 As System.Windows.Forms.TabPage
+    Public WithEvents lblEAP2 As System.Windows.Forms.Label
+    Public WithEvents lblEAP1 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Public WithEvents opt2526 As System.Windows.Forms.RadioButton
+    Public WithEvents opt2425 As System.Windows.Forms.RadioButton
+End Class
