@@ -17,7 +17,7 @@ Module EPSValidation
     ''' <summary>
     ''' The 6th strictly after today. On 5 Mar this is 6 Mar; on 6 Mar or 20 Mar it is 6 Apr.
     ''' </summary>
-    Private ReadOnly Property NextTaxMonth2 As Date '0:00 6th
+    Public ReadOnly Property NextTaxMonth2 As Date '0:00 6th
         Get
             Dim TMSD As Date = Now.Date
             Dim S As Date = New Date(TMSD.Year, TMSD.Month, 6)

@@ -211,7 +211,7 @@ Public Class EXB
         Dim ty As String
         xmlPerEnd = t
         ' The label shows the year before and the given year. "N" shows "(N-1)-N".
-        yr = AlveNia.GlobalProcs.CIntS(t)
+        yr = VELROLIXDataClasses.GlobalProcs.CIntS(t)
         yr2 = yr - 1
         ty = CStr(yr2) & "-" & CStr(yr)
         txtTY.Text = ty

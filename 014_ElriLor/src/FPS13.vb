@@ -299,7 +299,7 @@ L0:
             Else
                 ' For imported data, viewing is offered only below the FPS_COMPRESS record count
                 ' and only when the output was not split.
-                Return CInt(RC) < Constants.FPS_COMPRESS And Not ExtImporter.SplitFile
+                Return CInt(RC) < Constants.FPS_COMPRESS And Not ExtImporter.HasSplitFile(False)
             End If
         End Get
     End Property
@@ -424,7 +424,7 @@ L0:
                     GenOffNo = ExtImporter.GenOffNo
                     Stats = ExtImporter.Stats
                     RecCount = ExtImporter.RecCount
-                    HasSplitFile = ExtImporter.SplitFile
+                    HasSplitFile = ExtImporter.HasSplitFile(False)
                     SenderID = GetItemData(lstPayroll, lstPayroll.SelectedIndex)
                     XMLFile = ExImFN
                     ViewFileBtn.Enabled = ViewBtnEnabled
@@ -452,7 +452,7 @@ L0:
                 ' records, and only when CompressFiles reports success. Regeneration changes the
                 ' files, so GenIRMark is re-read from the importer before any IRmark check. If
                 ' regeneration throws, proceed stays False and nothing is submitted.
-                If (ExtImporter.SplitFile Or RC < 5000) AndAlso CompressFiles(FPSFolder, XMLFile) Then
+                If (ExtImporter.HasSplitFile(False) Or RC < 5000) AndAlso CompressFiles(FPSFolder, XMLFile) Then
                     lblGenPB.Text = "Compressing File"
                     Me.Height = GenPB.Top + GenPB.Height + 48
                     GenPB.Value = 0

@@ -14,19 +14,19 @@ Partial Public Class MPFPS13
     Public DataCon As AlveNia.DataConnection
     Public ValidSenderDetails As ValidSenderDetails
     Public MoveFPS As MoveFPS
-    Public SubmitStatistics As HSDSubmitter.Misc.SubmitStatistics
-    Public MoveReceipt As HSDSubmitter.Misc.MoveReceipt
-    Public NextFileName As HSDSubmitter.NextFileName
+    Public SubmitStatistics As VELROLIXSubmitter.Misc.SubmitStatistics
+    Public MoveReceipt As VELROLIXSubmitter.Misc.MoveReceipt
+    Public NextFileName As VELROLIXSubmitter.NextFileName
     Public LoadPRData As LoadPRData
     Public AutosetPR As Integer = -1
     Public SetSub As Boolean
     Private ShowSelected As Boolean
     Public ReqPwd As Boolean, ReqSndrID As Boolean
     Public ValidateIRMark As Boolean = False
-    Public MoveReceipt2 As HSDSubmitter.MoveReceipt
-    Public UpdStats As HSDSubmitter.Misc.UpdateSubmitStatistics
+    Public MoveReceipt2 As VELROLIXSubmitter.MoveReceipt
+    Public UpdStats As VELROLIXSubmitter.Misc.UpdateSubmitStatistics
     Public ClearSubOnError, SetMissingLateReason As Boolean
-    Public ClearSub As HSDSubmitter.ClearSubmitted
+    Public ClearSub As VELROLIXSubmitter.ClearSubmitted
     Public SubServer, SERVSTAT, AppRef As String
 
     ''' <summary>
@@ -283,7 +283,7 @@ L0:
         Exit Sub
 L1:
         ShowHideProgress(False)
-        If Not CancelProcess.IsCancelled Then HSDBase.Errhandling.DispErr()
+        If Not CancelProcess.IsCancelled Then VELROLIXBase.Errhandling.DispErr()
     End Sub
     Private Sub EnabOpts()
         ' The date box is enabled only while the ceased box is both ticked and enabled, so it
@@ -300,7 +300,7 @@ L1:
             If CancelProcess.IsCancelled Then Exit Sub
             Dim SubRV() As Misc.lvSubRVTyp = Nothing
             Dim P(), X(), F(), RFile(), GenIRMark(), GenClass(), GenMinDt(), GenMaxDt(), GenOffRef(), GenOffNo() As String, NoOfRecosToSub As Integer = 0
-            Dim prids() As Long = Nothing, Stats() As HSDSubmitter.SubmitterStats = Nothing, RecCount() As Long = Nothing
+            Dim prids() As Long = Nothing, Stats() As VELROLIXSubmitter.SubmitterStats = Nothing, RecCount() As Long = Nothing
 
             ' Steps run in this order: compress the generated files, check earlier submissions,
             ' validate IRMarks, then gather data and submit.
@@ -362,7 +362,7 @@ L1:
         Me.Visible = True
         SetRFilesToPayroll(P, RF)
     End Sub
-    Private Function GetSelectedPayrollsData(ByRef P() As String, ByRef X() As String, ByRef F() As String, ByRef GenIRMark() As String, ByRef GenClass() As String, ByRef GenMinDt() As String, ByRef GenMaxDt() As String, ByRef GenOffRef() As String, ByRef GenOffNo() As String, ByRef RC As Long, ByRef PRIDS() As Long, ByRef Stats() As HSDSubmitter.SubmitterStats, ByRef RecCount() As Long) As Long
+    Private Function GetSelectedPayrollsData(ByRef P() As String, ByRef X() As String, ByRef F() As String, ByRef GenIRMark() As String, ByRef GenClass() As String, ByRef GenMinDt() As String, ByRef GenMaxDt() As String, ByRef GenOffRef() As String, ByRef GenOffNo() As String, ByRef RC As Long, ByRef PRIDS() As Long, ByRef Stats() As VELROLIXSubmitter.SubmitterStats, ByRef RecCount() As Long) As Long
         ' The output arrays are index-aligned with CheckedItems, and RC becomes the sum of their
         ' record counts.
         Dim NoOfPRs As Integer = Me.lvFiltered.CheckedItems.Count
@@ -402,7 +402,7 @@ L1:
 
                 ' Column 11's Tag holds the submitter stats and column 10's Tag the record count,
                 ' both stored by SetFilesToPayroll.
-                Stats(i) = CType(Me.lvFiltered.CheckedItems(i).SubItems(11).Tag, HSDSubmitter.SubmitterStats)
+                Stats(i) = CType(Me.lvFiltered.CheckedItems(i).SubItems(11).Tag, VELROLIXSubmitter.SubmitterStats)
                 RecCount(i) = CLng(Me.lvFiltered.CheckedItems(i).SubItems(10).Tag)
                 Pump(i)
             Next
@@ -410,7 +410,7 @@ L1:
         GetSelectedPayrollsData = NoOfPRs
 
     End Function
-    Private Function GetPRDataFromlvSubRVTypArray(ByVal SubRV() As Misc.lvSubRVTyp, ByRef P() As String, ByRef X() As String, ByRef F() As String, ByRef GenIRMark() As String, ByRef GenClass() As String, ByRef GenMinDt() As String, ByRef GenMaxDt() As String, ByRef GenOffRef() As String, ByRef GenOffNo() As String, ByRef RC As Long, ByVal NoOfRecosToSub As Long, ByRef PRIDS() As Long, ByRef Stats() As HSDSubmitter.SubmitterStats, ByRef RecCount() As Long) As Long
+    Private Function GetPRDataFromlvSubRVTypArray(ByVal SubRV() As Misc.lvSubRVTyp, ByRef P() As String, ByRef X() As String, ByRef F() As String, ByRef GenIRMark() As String, ByRef GenClass() As String, ByRef GenMinDt() As String, ByRef GenMaxDt() As String, ByRef GenOffRef() As String, ByRef GenOffNo() As String, ByRef RC As Long, ByVal NoOfRecosToSub As Long, ByRef PRIDS() As Long, ByRef Stats() As VELROLIXSubmitter.SubmitterStats, ByRef RecCount() As Long) As Long
         Dim NoOfPRs As Integer = 0
         RC = 0
         If Not SubRV Is Nothing Then
@@ -434,7 +434,7 @@ L1:
                     PRIDS(NoOfPRs) = Val(SubRV(i).itm.Tag)
                     RC += Val(SubRV(i).itm.SubItems(2).Text)
 
-                    Stats(NoOfPRs) = CType(SubRV(i).itm.SubItems(11).Tag, HSDSubmitter.SubmitterStats)
+                    Stats(NoOfPRs) = CType(SubRV(i).itm.SubItems(11).Tag, VELROLIXSubmitter.SubmitterStats)
                     RecCount(NoOfPRs) = CLng(SubRV(i).itm.SubItems(10).Tag)
 
                     NoOfPRs += 1
@@ -449,9 +449,9 @@ L1:
         GetPRDataFromlvSubRVTypArray = NoOfPRs
 
     End Function
-    Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer, ByRef RF() As String, ByVal S() As String, ByVal GenIRMark() As String, ByVal GenClass() As String, ByVal GenMinDt() As String, ByVal GenMaxDt() As String, ByVal GenOffRef() As String, ByVal GenOffNo() As String, ByVal prids() As Long, ByVal Stats() As HSDSubmitter.SubmitterStats)
+    Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer, ByRef RF() As String, ByVal S() As String, ByVal GenIRMark() As String, ByVal GenClass() As String, ByVal GenMinDt() As String, ByVal GenMaxDt() As String, ByVal GenOffRef() As String, ByVal GenOffNo() As String, ByVal prids() As Long, ByVal Stats() As VELROLIXSubmitter.SubmitterStats)
         Dim St() As Boolean
-        Dim Subm As New HSDSubmitter.cSubmit
+        Dim Subm As New VELROLIXSubmitter.cSubmit
         RF = Nothing
 
         Dim DocSum As String = "Report Type: Full Payment Submission" & vbCrLf & "No Records: " & RC
@@ -515,7 +515,7 @@ L1:
         Next
         If Not Ok Then MsgBox(Msg.ToString, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "   View FPS")
 
-        If Ok And XCnt > 0 Then HSDXmlViewer.HSDXMLViewer.ShowXML(X, Hdr, False)
+        If Ok And XCnt > 0 Then VELROLIXXmlViewer.HSDXMLViewer.ShowXML(X, Hdr, False)
     End Sub
     Private Sub ceasedDate_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ceasedDate.KeyPress
         Dim KeyAscii As Short = CShort(Asc(e.KeyChar))
@@ -695,7 +695,7 @@ L1:
     ''' P holds the payroll IDs used as item keys. Both lists are updated so lvFiltered and lvAll
     ''' agree, and cancellation is checked after each payroll.
     ''' </summary>
-    Private Sub SetFilesToPayroll(ByVal P() As String, ByVal F() As String, ByVal X() As String, ByVal GenIRMark() As String, ByVal GenClass() As String, ByVal GenMinDt() As String, ByVal GenMaxDt() As String, ByVal GenOffRef() As String, ByVal GenOffNo() As String, ByVal fStats() As HSDSubmitter.SubmitterStats, ByVal RecCount() As Long)
+    Private Sub SetFilesToPayroll(ByVal P() As String, ByVal F() As String, ByVal X() As String, ByVal GenIRMark() As String, ByVal GenClass() As String, ByVal GenMinDt() As String, ByVal GenMaxDt() As String, ByVal GenOffRef() As String, ByVal GenOffNo() As String, ByVal fStats() As VELROLIXSubmitter.SubmitterStats, ByVal RecCount() As Long)
         For i As Integer = 0 To UBound(P)
             Dim itmA As ListViewItem = Me.lvAll.Items(P(i))
             Dim itmF As ListViewItem = Me.lvFiltered.Items(P(i))

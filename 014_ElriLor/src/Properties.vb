@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports System.Xml
 Imports VELROLIXDataClasses
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports DorveTor
 
 

@@ -7,12 +7,12 @@ Public Class WizLeave
   Public SaveData As EYUWizard.SaveWizLeaveDets
   Public ValidateData As EYUWizard.ValidateWizLeaveDets
   Public LoadData As EYUWizard.LoadWizLeaveDets
-  Private _TCPTyp1 As New AlveNia.Lists.TCPTypeList
-  Private _TCPTyp2 As New AlveNia.Lists.TCPTypeList
-  Private _TCPTyp3 As New AlveNia.Lists.TCPTypeList
+  Private _TCPTyp1 As New Lists.TCPTypeList
+  Private _TCPTyp2 As New Lists.TCPTypeList
+  Private _TCPTyp3 As New Lists.TCPTypeList
   Public Property TCPTyp1() As String
     Get
-      Dim li As AlveNia.Lists.ListFld = cboTyp1.SelectedItem
+      Dim li As Lists.ListFld = cboTyp1.SelectedItem
       If li Is Nothing Then Return ""
       Return li.Ref
     End Get
@@ -21,7 +21,7 @@ Public Class WizLeave
       ' the getter then returns "". The match ignores case and the first match wins.
       cboTyp1.SelectedIndex = -1
       For idx As Integer = 0 To (cboTyp1.Items.Count - 1)
-        If StrComp(CType(cboTyp1.Items.Item(idx), AlveNia.Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
+        If StrComp(CType(cboTyp1.Items.Item(idx), Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
           cboTyp1.SelectedIndex = idx
           Exit For
         End If
@@ -30,14 +30,14 @@ Public Class WizLeave
   End Property
   Public Property TCPTyp2() As String
     Get
-      Dim li As AlveNia.Lists.ListFld = cboTyp2.SelectedItem
+      Dim li As Lists.ListFld = cboTyp2.SelectedItem
       If li Is Nothing Then Return ""
       Return li.Ref
     End Get
     Set(ByVal Value As String)
       cboTyp2.SelectedIndex = -1
       For idx As Integer = 0 To (cboTyp2.Items.Count - 1)
-        If StrComp(CType(cboTyp2.Items.Item(idx), AlveNia.Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
+        If StrComp(CType(cboTyp2.Items.Item(idx), Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
           cboTyp2.SelectedIndex = idx
           Exit For
         End If
@@ -46,14 +46,14 @@ Public Class WizLeave
   End Property
   Public Property TCPTyp3() As String
     Get
-      Dim li As AlveNia.Lists.ListFld = cboTyp3.SelectedItem
+      Dim li As Lists.ListFld = cboTyp3.SelectedItem
       If li Is Nothing Then Return ""
       Return li.Ref
     End Get
     Set(ByVal Value As String)
       cboTyp3.SelectedIndex = -1
       For idx As Integer = 0 To (cboTyp3.Items.Count - 1)
-        If StrComp(CType(cboTyp3.Items.Item(idx), AlveNia.Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
+        If StrComp(CType(cboTyp3.Items.Item(idx), Lists.ListFld).Ref, Value, CompareMethod.Text) = 0 Then
           cboTyp3.SelectedIndex = idx
           Exit For
         End If
@@ -73,9 +73,9 @@ Public Class WizLeave
     fgLoading = True
     ' The lists must be filled before LoadData runs, or the TCPTyp setters it may call find no
     ' items to select.
-    AlveNia.Lists.InitList(cboTyp1, _TCPTyp1)
-    AlveNia.Lists.InitList(cboTyp2, _TCPTyp2)
-    AlveNia.Lists.InitList(cboTyp3, _TCPTyp3)
+    Lists.InitList(cboTyp1, _TCPTyp1)
+    Lists.InitList(cboTyp2, _TCPTyp2)
+    Lists.InitList(cboTyp3, _TCPTyp3)
     ' LoadData is invoked without a Nothing check, so it must be assigned before the form is
     ' shown.
     Me.LoadData(Me)

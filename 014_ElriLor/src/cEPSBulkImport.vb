@@ -1,6 +1,6 @@
-Imports HSDBase
-Imports HSDBase.ColMatching
-Imports HSDRTIXML
+Imports VELROLIXBase
+Imports VELROLIXBase.ColMatching
+Imports HmrcRtiXml
 Imports Microsoft.Office.Interop
 Imports Microsoft.VisualBasic.Compatibility
 
@@ -71,8 +71,8 @@ Public Class cEPSBulkImport
     End Property
 
     Public MoveEPS As MoveEPS
-    Public SubmitStatistics As HSDSubmitter.Misc.SubmitStatistics
-    Public MoveReceipt As HSDSubmitter.Misc.MoveReceipt
+    Public SubmitStatistics As VELROLIXSubmitter.Misc.SubmitStatistics
+    Public MoveReceipt As VELROLIXSubmitter.Misc.MoveReceipt
 
     Public Property EPSFolder As String
         Get
@@ -162,7 +162,7 @@ Public Class cEPSBulkImport
     Public GenMaxDt() As String
     Public GenOffRef() As String
     Public GenOffNo() As String
-    Public Stats() As HSDSubmitter.SubmitterStats
+    Public Stats() As VELROLIXSubmitter.SubmitterStats
     Public RecFile() As String
     Private SkipVal As Boolean = False
 
@@ -171,7 +171,7 @@ Public Class cEPSBulkImport
     Public BHCol As Integer = -1
 
     Private DC As Integer
-    Private SCols() As HSDBase.SpreadsheetCols
+    Private SCols() As VELROLIXBase.SpreadsheetCols
     Private SC As Integer
     Private Keys As Collection
     Public BypassCheck As Boolean = False
@@ -456,7 +456,7 @@ Public Class cEPSBulkImport
     Private Function AddSSCol(ByRef N As String, ByRef Col As Integer)
 
         ReDim Preserve SCols(SC)
-        SCols(SC) = New HSDBase.SpreadsheetCols
+        SCols(SC) = New VELROLIXBase.SpreadsheetCols
         SCols(SC).Nm = N
         SCols(SC).ColId = Col
         SCols(SC).FID = ColMatching.GetColID(DCols, N)
@@ -1110,7 +1110,7 @@ ErrHandler:
         Dim Rst() As String = Nothing
 
         Dim EN As Long
-        Dim xDoc As cEPS
+        Dim xDoc As EmployerPaymentSummary
         Dim i As Long
 
         EN = UBound(PI) + 1
@@ -1137,7 +1137,7 @@ ErrHandler:
 
     ' Write out EPS summary header data
 
-    Private Sub GenBody2013(ByRef obj As cEPS, ByVal R As EPSRow)
+    Private Sub GenBody2013(ByRef obj As EmployerPaymentSummary, ByVal R As EPSRow)
         Dim PRMB As String = ""
         Dim OrgSndrPwd As String = ""
         Dim orgSndrName As String = ""
@@ -1241,9 +1241,9 @@ ErrHandler:
     End Sub
 
     ' Open EPS XML file
-    Private Function OpenObj(ByVal R As EPSRow) As cEPS
+    Private Function OpenObj(ByVal R As EPSRow) As EmployerPaymentSummary
 
-        OpenObj = New cEPS
+        OpenObj = New EmployerPaymentSummary
         OpenObj.Init()
 
         GenBody2013(OpenObj, R)
@@ -1252,7 +1252,7 @@ ErrHandler:
 
 
     ' close current xml file
-    Private Sub CloseFile(ByVal xmlObj As cEPS, ByRef FN() As String, ByRef AddPI As Boolean, ByRef Ret() As String, ByVal UseTaxYearEnd As Integer)
+    Private Sub CloseFile(ByVal xmlObj As EmployerPaymentSummary, ByRef FN() As String, ByRef AddPI As Boolean, ByRef Ret() As String, ByVal UseTaxYearEnd As Integer)
         ' Every output file adds one slot at the same index in Ret, FN, the Gen* arrays and Stats.
         ' SubmitXML passes these arrays together, so they must stay the same length and order.
         Dim retI As Integer = 0
@@ -1325,7 +1325,7 @@ ErrHandler:
         GenOffRef(retI) = xmlObj.GenHMRCOffRef
 
         ReDim Preserve Stats(retI)
-        Stats(retI) = New HSDSubmitter.SubmitterStats(xmlObj.GenHMRCOffRef, xmlObj.GenHMRCOffNo)
+        Stats(retI) = New VELROLIXSubmitter.SubmitterStats(xmlObj.GenHMRCOffRef, xmlObj.GenHMRCOffNo)
 
     End Sub
 
@@ -1547,7 +1547,7 @@ ErrHandler:
 
     Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByVal S() As String, ByVal fRC As Long, ByVal CloseScreen As Boolean)
         ' instantiate  new of the submitter class
-        Dim frm As New HSDSubmitter.cSubmit
+        Dim frm As New VELROLIXSubmitter.cSubmit
         Dim r() As Boolean
         Dim RecFiles() As String = Nothing
         Dim ST As String
@@ -1622,7 +1622,7 @@ ErrHandler:
                 Else
                     SkipVal = True
                 End If
-            Catch ex As HSDBase.MaxExcMessage
+            Catch ex As VELROLIXBase.MaxExcMessage
 
             End Try
         End If
@@ -1657,7 +1657,7 @@ ErrHandler:
                 MakePRCol(Rows, RC, Es, EC, True, 0)
             End If
 
-        Catch ex As HSDBase.MaxExcMessage
+        Catch ex As VELROLIXBase.MaxExcMessage
             ' Do Nothing
         End Try
 
@@ -1702,7 +1702,7 @@ ErrHandler:
                 .PRName = Con.GetPayrollName(prnum, Nothing)
             End If
 
-            .TaxYearEndDate = HSDDataClasses.GlobalProcs.FormatXD(GetTaxYearEndDate(rt))
+            .TaxYearEndDate = VELROLIXDataClasses.GlobalProcs.FormatXD(GetTaxYearEndDate(rt))
             .TaxMonth = GetNode(Doc, PreNod & "EmployerPaymentSummary/RecoverableAmountsYTD/TaxMonth", "T")
             .NoPaymentForPeriod = GetNode(Doc, PreNod & "EmployerPaymentSummary/NoPaymentForPeriod", "T")
             .NoPaymentDateFrom = GetNode(Doc, PreNod & "EmployerPaymentSummary/NoPaymentDates/From", "D")
@@ -1748,7 +1748,7 @@ ErrHandler:
         ' year, giving 2025-04-05. Any other text keeps the fallback of the day before the next
         ' tax year start, for example a start of 2024-04-06 gives 2025-04-05.
         If System.Text.RegularExpressions.Regex.IsMatch(RTY, "^[0-9]{2}-[0-9]{2}$") Then
-            Dim Yr As Integer = 2000 + AlveNia.GlobalProcs.CIntS(Mid(RTY, 4, 2))
+            Dim Yr As Integer = 2000 + VELROLIXDataClasses.GlobalProcs.CIntS(Mid(RTY, 4, 2))
             Res = New Date(Yr, 4, 5)
         End If
 

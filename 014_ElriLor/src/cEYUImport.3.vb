@@ -7,7 +7,7 @@ Imports Microsoft.Office.Interop
 Imports VELROLIXBase
 Imports ElriLor.cEYUDataClasses
 Imports AlveNia
-Imports HSDXMLViewer.frmXMLViewer
+Imports VELROLIXXmlViewer.frmXMLViewer
 Imports System.Xml.XPath
 Partial Public Class cEYUImport
     Inherits _IImport

@@ -1,7 +1,7 @@
 Imports VELROLIXBase
 
 Imports Misc = VELROLIXBase.Misc
-Imports PayRoll = HSDRTIXML
+Imports PayRoll = HmrcRtiXml
 Imports VELROLIXSubmitter
 
 Partial Public Class cEYUImport
@@ -189,7 +189,7 @@ Partial Public Class cEYUImport
         If SplitFiles Then
             RI = RecordsPerFile
         End If
-        Dim P As PayRoll.cEYU = OpenObj(PI)
+        Dim P As PayRoll.EarlierYearUpdateBuilder = OpenObj(PI)
         Dim SBMTRStats As New SubmitterStats(P.HMRCOfficeRef, P.HMRCOfficeNo)
         Dim E As Long = 0
         For i As Object = 0 To RC - 1

@@ -1,14 +1,14 @@
 Imports VELROLIXBase
 Imports Microsoft.VisualBasic.FileIO
 Imports DorveTor
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports VELROLIXSubmitter
 Partial Public Class cEYUImport
     Implements VELROLIXBase._IImport
     ''' <summary>
     ''' Adds one employee and all of their payments to xmlObj, using the layout for UseTaxYearEnd.
     ''' </summary>
-    Private Sub AddEmployee(ByRef xmlObj As cEYU, ByVal R As EYURow, ByRef C As Long, ByRef StatRec As SubmitterStats)
+    Private Sub AddEmployee(ByRef xmlObj As EarlierYearUpdateBuilder, ByVal R As EYURow, ByRef C As Long, ByRef StatRec As SubmitterStats)
         xmlObj.InitEmployee2013()
         xmlObj.AddFullEmploymentDetails2013(R.EDNINO, R.EDTtl, R.EDFore1, R.EDFore2, R.EDInitials, R.EDSur, R.EDAddLine1, R.EDAddLine2, R.EDAddLine3, R.EDAddLine4, R.EDAddUKPostcode, R.EDAddForeignCountry, R.EDBirthDate, R.EDGender, R.EDPassportNumber, R.EDPtnrNINO, R.EDPtnrFore1, R.EDPtnrFore2, R.EDPtnrInitials, R.EDPtnrSur)
         ' C counts employees, not payments. It goes up even when Payts is Nothing or the year
@@ -84,7 +84,7 @@ Partial Public Class cEYUImport
         For P As Integer = 0 To CLng(UBound(PI))
             ' z is reset for each payroll, so it counts only that payroll's employees.
             Dim z As Integer = 0
-            Dim xmlObj As cEYU = OpenObj(PI(P))
+            Dim xmlObj As EarlierYearUpdateBuilder = OpenObj(PI(P))
             ' The office reference and number come from the object after OpenObj has run
             ' GenBody2013.
             Dim StatRec As New SubmitterStats(xmlObj.HMRCOfficeRef, xmlObj.HMRCOfficeNo)
@@ -105,8 +105,8 @@ Partial Public Class cEYUImport
     ''' Starts a document and writes the payroll header, which the caller reads for the office
     ''' reference and number.
     ''' </summary>
-    Private Function OpenObj(ByVal PI As Integer) As cEYU
-        Dim XML As New cEYU
+    Private Function OpenObj(ByVal PI As Integer) As EarlierYearUpdateBuilder
+        Dim XML As New EarlierYearUpdateBuilder
         XML.Init()
         GenBody2013(XML, PI)
         Return XML
@@ -115,7 +115,7 @@ Partial Public Class cEYUImport
     ''' Finishes the document, saves it under the next file name, and records its identifiers and
     ''' totals at a new index.
     ''' </summary>
-    Private Sub CloseFile(ByVal xmlObj As cEYU, ByRef FN() As String, ByRef Ret() As String, ByVal AddPI As Boolean, ByVal Sgle As Boolean, ByVal StatRec As SubmitterStats)
+    Private Sub CloseFile(ByVal xmlObj As EarlierYearUpdateBuilder, ByRef FN() As String, ByRef Ret() As String, ByVal AddPI As Boolean, ByVal Sgle As Boolean, ByVal StatRec As SubmitterStats)
         Dim V As Integer
         ' EndDocument runs before the XML text and the Gen values are read below.
         xmlObj.EndDocument(Properties.MaxFileSize)

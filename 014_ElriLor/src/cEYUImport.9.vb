@@ -64,7 +64,7 @@ Partial Public Class cEYUImport
 
     End Class
 
-    Private Sub GenBody2013(ByRef obj As HSDRTIXML.cEYU, ByRef prID As Integer)
+    Private Sub GenBody2013(ByRef obj As HmrcRtiXml.EarlierYearUpdateBuilder, ByRef prID As Integer)
         Dim PRN As String = ""
         Dim L As String = ""
         Dim CN As String = ""

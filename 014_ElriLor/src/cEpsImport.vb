@@ -220,7 +220,7 @@ Public Class cEPSImport
 
     Private Function GenerateXML2013(ByRef prID As Integer, Optional ByRef FN As String = "") As String
 
-        Dim EPSD As New HSDRTIXML.cEPS
+        Dim EPSD As New HmrcRtiXml.EmployerPaymentSummary
         EPSD.Init()
         GenBody2013(EPSD, prID)
 
@@ -255,7 +255,7 @@ Public Class cEPSImport
 
         Return XML
     End Function
-    Private Sub GenBody2013(ByRef obj As HSDRTIXML.cEPS, ByRef prID As Integer)
+    Private Sub GenBody2013(ByRef obj As HmrcRtiXml.EmployerPaymentSummary, ByRef prID As Integer)
         Dim PayRollName As String = ""
         Dim SenderOfficeRef As String = ""
         Dim SenderName As String = ""

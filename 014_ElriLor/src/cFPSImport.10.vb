@@ -189,7 +189,7 @@ Partial Public Class cFPSImport
             If b Then
                 GenLbl.Text = "Generating File " & CStr(i + 1) & " of " & CStr(li + 1)
             End If
-            Dim [CObj] As HSDRTIXML.cFPS = OpenObj(CInt(PI(i)), True, Comp)
+            Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(CInt(PI(i)), True, Comp)
             Dim fileStats As New VELROLIXSubmitter.SubmitterStats([CObj].HMRCOfficeRef, [CObj].HMRCOfficeNo)
             For j = 0 To RC - 1
                 If b Then IncGPB()
@@ -221,7 +221,7 @@ Partial Public Class cFPSImport
             ' Compression is decided per file from its own record count in FPS_Rec.
             Dim Comp As Boolean = FPS_Rec(j) >= FPS_COMPRESS
             ' Only the last file is opened with the last-file flag.
-            Dim [CObj] As HSDRTIXML.cFPS = OpenObj(PI, j = UBound(Files), Comp)
+            Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(PI, j = UBound(Files), Comp)
             Dim fileStats As New VELROLIXSubmitter.SubmitterStats([CObj].HMRCOfficeRef, [CObj].HMRCOfficeNo)
             Dim CP As New TextFieldParser(Files(j))
             Dim X() As String
@@ -274,7 +274,7 @@ Partial Public Class cFPSImport
         Dim Ret() As String = Nothing
         ' A regeneration is always compressed, whatever the record count.
         Dim NewStr As Boolean = RC >= FPS_COMPRESS Or IsRegen
-        Dim [CObj] As HSDRTIXML.cFPS = OpenObj(PI, True, NewStr)
+        Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(PI, True, NewStr)
         Dim rc2 As Integer = 0
         Dim fileStats As New VELROLIXSubmitter.SubmitterStats([CObj].HMRCOfficeRef, [CObj].HMRCOfficeNo)
 
@@ -311,8 +311,8 @@ Partial Public Class cFPSImport
 
 #End Region
 #Region "Open\close File"
-    Private Function OpenObj(ByRef PI As Integer, ByVal LastFile As Boolean, ByVal Compress As Boolean) As HSDRTIXML.cFPS
-        Dim Ret As New HSDRTIXML.cFPS
+    Private Function OpenObj(ByRef PI As Integer, ByVal LastFile As Boolean, ByVal Compress As Boolean) As HmrcRtiXml.cFPS
+        Dim Ret As New HmrcRtiXml.cFPS
         Ret.Init()
         GenBody2013(Ret, PI, LastFile, Compress)
         OpenObj = Ret
@@ -322,7 +322,7 @@ Partial Public Class cFPSImport
     ''' RecCount arrays. With no fixed name a new slot is appended; with a fixed name slot OverRideC
     ''' is overwritten, so every array must already reach that index.
     ''' </summary>
-    Private Sub CloseFile(ByVal xmlObj As HSDRTIXML.cFPS, ByRef FN() As String, ByRef AddPI As Boolean, ByRef Ret() As String, ByRef SubRC() As Integer, ByVal fRC As Integer, ByVal SetRet As Boolean, ByVal FixedFilename As String, ByVal OverRideC As Long, ByVal FixedFilenameFldr As String, ByVal StatRec As VELROLIXSubmitter.SubmitterStats)
+    Private Sub CloseFile(ByVal xmlObj As HmrcRtiXml.cFPS, ByRef FN() As String, ByRef AddPI As Boolean, ByRef Ret() As String, ByRef SubRC() As Integer, ByVal fRC As Integer, ByVal SetRet As Boolean, ByVal FixedFilename As String, ByVal OverRideC As Long, ByVal FixedFilenameFldr As String, ByVal StatRec As VELROLIXSubmitter.SubmitterStats)
         ' Must run before the XML, IRmark, dates and office fields are read below, because they
         ' describe the finished document.
         xmlObj.EndDocument2013(Properties.MaxFileSize)
@@ -413,7 +413,7 @@ Partial Public Class cFPSImport
         Me.GenOffNo(C) = xmlObj.GenHMRCOffNo
         Me.GenOffRef(C) = xmlObj.GenHMRCOffRef
         Me.Stats(C) = StatRec
-        Me.RecCount(C) = AlveNia.GlobalProcs.CLongS(StatRec.RC)
+        Me.RecCount(C) = VELROLIXDataClasses.GlobalProcs.CLongS(StatRec.RC)
     End Sub
 #End Region
 #End Region

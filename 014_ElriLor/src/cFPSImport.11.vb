@@ -1,4 +1,4 @@
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports VELROLIXBase
 Imports System.Text.RegularExpressions
 Imports VELROLIXSubmitter

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports Microsoft.VisualBasic.Compatibility.VB6
 Imports VELROLIXBase
 Imports VELROLIXBase.DataMethods
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports VELROLIXDataClasses
 Imports VELROLIXDataClasses.Structures
 Imports VELROLIXSubmissions

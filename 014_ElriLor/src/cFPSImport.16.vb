@@ -4,7 +4,7 @@ Imports VELROLIXDataClasses
 Imports AlveNia
 Imports VELROLIXSubmissions
 Imports DorveTor
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports VELROLIXSubmitter
 Imports VELROLIXXmlViewer
 
@@ -333,7 +333,7 @@ Partial Public Class cFPSImport : Implements _IImport
         Return Ret
     End Function
 
-    Public Sub DispExceptions(ByVal Es() As hsdbase.Exceptions, ByVal EC As Long) Implements _IImport.DispExceptions
+    Public Sub DispExceptions(ByVal Es() As VELROLIXBase.Exceptions, ByVal EC As Long) Implements _IImport.DispExceptions
         Dim ES1 As New frmExc
         If FPS_ExceptionsToFile = False Then
             ES1.Text = "   Full Payment Submission Exceptions"

@@ -561,7 +561,7 @@ Partial Public Class cFPSImport
 			End Set
 		End Property
 
-		Public ReadOnly Property NILtrAndVl(index As Int32) As LnV
+		Default Public ReadOnly Property NILtrAndVl(index As Int32) As LnV
 			Get
 				' Out of range returns Nothing. The bound is the count in use, not the array
 				' length.

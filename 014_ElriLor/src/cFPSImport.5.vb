@@ -91,7 +91,7 @@ Partial Public Class cFPSImport
             ' Appended files are not validated here. ValidateMerged can validate the whole
             ' combined Rows in one pass.
             If Not AddToExist Then
-                SkipVal = My.Settings.SkipValidation
+                SkipVal = Properties.SkipValidation
                 If FPS_ExceptionsToFile Then Call CreateFile(File)
                 Exc_RecNumber = 0
                 Exc_RecCount = RC
@@ -141,7 +141,7 @@ Partial Public Class cFPSImport
             PB.Maximum = CInt(RC)
             PB.Value = 0
 
-            SkipVal = My.Settings.SkipValidation
+            SkipVal = Properties.SkipValidation
             If FPS_ExceptionsToFile Then Call CreateFile(File)
             Exc_RecNumber = 0
             Exc_RecCount = RC
@@ -256,7 +256,7 @@ Partial Public Class cFPSImport
 
         Dim SplitPoint As Long
 
-        SplitPoint = My.Settings.ForceSplit
+        SplitPoint = Properties.ForceSplit
         ' A file at or over ForceSplit is split even if splitting was not asked for. A requested
         ' split is capped at ForceSplit rows per part. For example, ForceSplit 5000 and
         ' RecordsPerFile 8000 give parts of 5000.
@@ -265,7 +265,7 @@ Partial Public Class cFPSImport
             NF = SplitPoint
             Call UpdateInitPB(500, 3)
         ElseIf FPS_SplitFile Then
-            NF = My.Settings.RecordsPerFile
+            NF = Properties.RecordsPerFile
             If NF > SplitPoint Then NF = SplitPoint
         End If
 
@@ -325,7 +325,7 @@ Partial Public Class cFPSImport
                     NoExcPs = 0
                     ' In split mode the rows stay in the part files and Rows is not replaced (MR
                     ' stays False). With SkipValidation set, nothing is read here.
-                    If Not My.Settings.SkipValidation Then
+                    If Not Properties.SkipValidation Then
                         For Fi As Integer = 0 To MaxF
                             ' XRef is the row position reached before this part. Passing it as the
                             ' offset makes reported row numbers continue across parts.
@@ -727,7 +727,7 @@ Partial Public Class cFPSImport
             Lbl.Text = "Loading: Full Payment Submission"
             Lbl.Refresh()
 
-            SkipVal = My.Settings.SkipValidation
+            SkipVal = Properties.SkipValidation
 
             Dim GD As Boolean = False
 
@@ -776,7 +776,7 @@ Partial Public Class cFPSImport
         Dim SI As Long, CM As Integer
         Const P As String = "Validation: Full Payment Submission: Record - "
 
-        UsePR = IsAuto OrElse My.Settings.UsePAYERefFromSS
+        UsePR = IsAuto OrElse Properties.UsePAYERefFromSS
 
         For I As Long = 0 To RC - 1
             Exc_RecNumber += 1

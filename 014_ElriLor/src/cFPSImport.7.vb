@@ -1,7 +1,7 @@
 Imports VELROLIXBase
 Imports VELROLIXBase.ColMatching.Frmts
 Imports VELROLIXBase.Misc
-Imports HSDRTIXML
+Imports HmrcRtiXml
 Imports System.Text.RegularExpressions
 Imports VELROLIXBase.SpreadsheetCols
 

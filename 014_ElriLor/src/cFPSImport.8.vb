@@ -2,7 +2,7 @@ Imports DorveTor
 Imports VELROLIXBase.Logging
 Imports VELROLIXSubmissions
 Imports VELROLIXXmlViewer
-Imports HSDRTIXML
+Imports HmrcRtiXml
 
 Partial Public Class cFPSImport
     Implements VELROLIXBase._IImport

@@ -1,6 +1,6 @@
 Imports VELROLIXBase.ColMatching
 Imports VELROLIXBase.General
-Imports HSDRTIXML.RTIConsts
+Imports HmrcRtiXml.RTIConsts
 
 
 Public Class cNVRImport
@@ -904,7 +904,7 @@ L0:
 		Dim K As Integer
 		For J = 0 To UBound(PI)
 			K = 0
-			Dim O As HSDRTIXML.cNVR = OpenObj(PI(J))
+			Dim O As HmrcRtiXml.NinoVerificationMessage = OpenObj(PI(J))
 			Dim pSStat As New VELROLIXSubmitter.SubmitterStats(O.HMRCOfficeRef, O.HMRCOfficeNo)
 			For I = 0 To RC - 1
 				If PI(J) = RS(I).PRID Then
@@ -934,7 +934,7 @@ L0:
 			MaxPerFile = Properties.RecordsPerFile
 		End If
 
-		Dim nNVR As HSDRTIXML.cNVR = OpenObj(PI)
+		Dim nNVR As HmrcRtiXml.NinoVerificationMessage = OpenObj(PI)
 		Dim pSStat As New VELROLIXSubmitter.SubmitterStats(nNVR.HMRCOfficeRef, nNVR.HMRCOfficeNo)
 		For CurRowFl = 0 To RC - 1
 			' Add the employee to the file
@@ -958,10 +958,10 @@ L0:
 		nNVR = Nothing
 		Return Ret
 	End Function
-	Private Function OpenObj(ByVal PI As Integer) As HSDRTIXML.cNVR
-		Dim Ret As HSDRTIXML.cNVR
+	Private Function OpenObj(ByVal PI As Integer) As HmrcRtiXml.NinoVerificationMessage
+		Dim Ret As HmrcRtiXml.NinoVerificationMessage
 
-		Ret = New HSDRTIXML.cNVR
+		Ret = New HmrcRtiXml.NinoVerificationMessage
 		Ret.Init()
 
 		GenBody2013(Ret, PI)
@@ -972,7 +972,7 @@ L0:
 	''' Each call appends one entry at the same index Cnt to Ret, FN, the Gen arrays, Stats and
 	''' RecCount. SubmitXML hands these to the submitter side by side, so they must stay parallel.
 	''' </summary>
-	Private Sub CloseFile(ByVal xmlObj As HSDRTIXML.cNVR, ByRef FN() As String, ByRef Ret() As String, ByVal AddPI As Boolean, ByVal StatRec As VELROLIXSubmitter.SubmitterStats)
+	Private Sub CloseFile(ByVal xmlObj As HmrcRtiXml.NinoVerificationMessage, ByRef FN() As String, ByRef Ret() As String, ByVal AddPI As Boolean, ByVal StatRec As VELROLIXSubmitter.SubmitterStats)
 		Dim N As String
 		Dim Cnt As Integer = 0
 
@@ -1032,7 +1032,7 @@ L0:
 		ReDim Preserve RecCount(Cnt)
 		RecCount(Cnt) = StatRec.RC
 	End Sub
-	Private Sub GenBody2013(ByRef obj As HSDRTIXML.cNVR, ByRef prID As Integer)
+	Private Sub GenBody2013(ByRef obj As HmrcRtiXml.NinoVerificationMessage, ByRef prID As Integer)
 		Dim PayRoll As String = ""
 		Dim OffRef As String = ""
 		Dim SndName As String = ""
