@@ -23,15 +23,15 @@ Friend Class CNIRates
         Return True
     End Function
 
-    Private Function GetNode(ByVal Name As String, ByVal Dt As Date) As XmlElement
+    Friend Function GetNode(ByVal Name As String, ByVal Dt As Date, Optional ByVal Filter As String = "") As XmlElement
         If Doc Is Nothing Then Return Nothing
-        For Each N As XmlElement In Doc.SelectNodes("n:VELROLIXTaxRates/n:Rates/n:" & Name, NS)
+        For Each N As XmlElement In Doc.SelectNodes("n:VELROLIXTaxRates/n:Rates/n:" & Name & Filter, NS)
             If CDate(N.GetAttribute("StartDate")) <= Dt.Date AndAlso CDate(N.GetAttribute("EndDate")) >= Dt.Date Then Return N
         Next
         Return Nothing
     End Function
 
-    Private Function GetValue(ByVal N As XmlElement, ByVal Attr As String) As Decimal
+    Friend Function GetValue(ByVal N As XmlElement, ByVal Attr As String) As Decimal
         If N Is Nothing OrElse Not N.HasAttribute(Attr) Then Return 0
         Return Decimal.Parse(N.GetAttribute(Attr), Globalization.CultureInfo.InvariantCulture)
     End Function

@@ -5,6 +5,9 @@ Public Module Constants_Renamed
     ''' </summary>
     Public Enum Srcs
         NI
+        PAYE
+        SL
+        DEA
     End Enum
 
     ''' <summary>
