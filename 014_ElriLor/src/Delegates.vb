@@ -14,3 +14,7 @@ Public Delegate Sub ShowEPSImport()
 Public Delegate Sub LoadALData(PRID As Integer, ByRef ApprLevy As String, ByRef AnnALAmt As String)
 Public Delegate Function IsALNotReq(PRID As Integer) As Boolean
 Public Delegate Sub SetBoxs(frm As EPSDecReq)
+
+Namespace [Delegate]
+    Public Delegate Sub IncFileProg(IncTag As Boolean)
+End Namespace

@@ -1,5 +1,5 @@
 Imports VELROLIXSubmitter.Misc
-Imports VELROLIXXmlViewer.VELROLIXXmlViewer
+Imports VELROLIXXmlViewer.HSDXMLViewer
 Imports VELROLIXBase.Errhandling
 Imports AlveNia
 Imports VELROLIXDataClasses
