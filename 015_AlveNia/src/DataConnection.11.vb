@@ -220,10 +220,10 @@ Partial Public Class DataConnection
                 SB.SetParameters(cmd)
                 cmd.ExecuteNonQuery()
                 If SB.IsInsert Then
-                    ' LastID runs on the same connection, before it is closed, so that it reads
+                    ' IDENTITY runs on the same connection, before it is closed, so that it reads
                     ' the key of the row just inserted; the key is written back through the ByRef
                     ' Emp.
-                    Emp.ID = CLongS(LastID(cnn))
+                    Emp.ID = CLongS(IDENTITY(cnn))
                 End If
                 ' Reached only after the statement succeeds; on an error Emp keeps its ID and
                 ' SetOrigs is not called.
@@ -300,7 +300,7 @@ Partial Public Class DataConnection
                 cmd.ExecuteNonQuery()
                 If SB.IsInsert Then
                     ' As in SaveEmployment, the key is read on this connection before it closes.
-                    Emp.ID = CLongS(LastID(cnn))
+                    Emp.ID = CLongS(IDENTITY(cnn))
                 End If
                 Emp.SetOrigs()
                 If Not (cnn Is Nothing) Then
@@ -442,7 +442,7 @@ Partial Public Class DataConnection
                     SQuery.Parameters.AddWithValue("[DocRef]", GetDocumentRef(cnn, payrollID))
                     SQuery.Parameters.AddWithValue("[Stat]", "SUCCESS")
                     SQuery.ExecuteNonQuery()
-                    ID = CLongS(LastID(cnn))
+                    ID = CLongS(IDENTITY(cnn))
                 End If
                 If Not (cnn Is Nothing) Then
                     cnn.Close()
@@ -480,7 +480,7 @@ Partial Public Class DataConnection
                     SQuery.Parameters.AddWithValue("[DocRef]", GetDocumentRef(cnn, payrollID))
                     SQuery.Parameters.AddWithValue("[Stat]", "SUCCESS")
                     SQuery.ExecuteNonQuery()
-                    ID = CLongS(LastID(cnn))
+                    ID = CLongS(IDENTITY(cnn))
                 End If
                 If Not (cnn Is Nothing) Then
                     cnn.Close()

@@ -162,7 +162,7 @@ Partial Public Class DataConnection
         If Con IsNot Nothing Then
           ' Reads the stored year end, using Def as given to the read, then writes it back moved
           ' by NoYrs. A negative NoYrs moves it earlier.
-          CurrTaxYearEndDate(Con, prID) = CurrTaxYearEndDate(Con, prID, Def).AddYears(NoYrs)
+          CurrTaxYearEndDate(Con, prID, Def) = CurrTaxYearEndDate(Con, prID, Def).AddYears(NoYrs)
           Con.Close()
         End If
       End If

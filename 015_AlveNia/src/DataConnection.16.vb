@@ -176,7 +176,7 @@ Partial Public Class DataConnection
                     Cmd.ExecuteNonQuery()
                     ' The new ID is read on the same connection straight after the insert, before
                     ' the connection is closed.
-                    retVal = CLong(Me(Con))
+                    retVal = CLng(Me(Con))
                 End If
             End If
             Con.Close()

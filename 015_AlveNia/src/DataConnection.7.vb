@@ -144,7 +144,7 @@ Partial Public Class DataConnection
                 End With
                 ' The identity is read on the same connection straight after the yearEnds insert
                 ' and before any P60 insert, so it refers to the yearEnds row.
-                Dim yeID As String = Me.GetIdentity(PC)
+                Dim yeID As String = IDENTITY(PC)
                 ' R must not be Nothing. UBound on Nothing raises an error, which is caught and
                 ' shown as a message.
                 For i As Integer = 0 To UBound(R)
@@ -217,7 +217,7 @@ Partial Public Class DataConnection
                     .SetParameters(C)
                     C.ExecuteNonQuery()
                 End With
-                Dim yeID As String = Me.GetIdentity(PC)
+                Dim yeID As String = IDENTITY(PC)
                 ' IDV is ByRef and is assigned before the P60 inserts. The caller therefore
                 ' receives the yearEndID even when a later insert fails.
                 IDV = yeID
@@ -397,7 +397,7 @@ Partial Public Class DataConnection
                     C.ExecuteNonQuery()
                     ' The identity is read on the same connection straight after the insert, so it
                     ' refers to this yearEnds row.
-                    CreateYEarEnd = CDecL(Me.GetIdentity(PC))
+                    CreateYEarEnd = CDecL(IDENTITY(PC))
                 End With
             End If
         Catch Ex As Exception

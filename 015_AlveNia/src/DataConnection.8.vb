@@ -23,7 +23,7 @@ Partial Public Class DataConnection
                 cnn = Connection
                 If cnn Is Nothing Then
                 Else
-                    dbReader = get_FullEmployeesList(cnn, pID)
+                    dbReader = FullEmployeesList(cnn, pID)
                     Do While dbReader.Read()
                         intIndex += 1
                         ' Grows the array by one slot per row, copying the earlier slots each
@@ -161,7 +161,7 @@ Partial Public Class DataConnection
             ' negative.
             If cnn Is Nothing OrElse PRID <= 0 Then
             Else
-                lngResult = get_NumberOfRecordsToSubnmit(cnn, PRID)
+                lngResult = NumberOfRecordsToSubnmit(cnn, PRID)
             End If
             ' Each call closes the connection it got from Connection, whether or not a query was
             ' run.
@@ -200,7 +200,7 @@ Partial Public Class DataConnection
             ' with no payments.
             If cnn Is Nothing OrElse PRID <= 0 Then
             Else
-                lngResult = get_NumberOfPayments(cnn, PRID)
+                lngResult = NumberOfPayments(cnn, PRID)
             End If
             If cnn Is Nothing Then
             Else
@@ -237,7 +237,7 @@ Partial Public Class DataConnection
                 Else
                     ' Same field mapping as GetEmployees, but the rows come from the list of
                     ' employees still to be submitted for this run.
-                    dbReader = get_ToBeSubmitedEmployeesList(cnn, pID)
+                    dbReader = ToBeSubmitedEmployeesList(cnn, pID)
                     Do While dbReader.Read()
                         intIndex += 1
                         ReDim Preserve strrary(intIndex)

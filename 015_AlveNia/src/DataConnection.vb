@@ -68,7 +68,7 @@ Partial Public Class DataConnection
             End Try
         End Get
     End Property
-    Private ReadOnly Property IDENTITY(ByVal DB As OleDbConnection) As String
+    Default Friend ReadOnly Property IDENTITY(ByVal DB As OleDbConnection) As String
         Get
             Dim Rv As String = ""
             Try
@@ -95,7 +95,7 @@ Partial Public Class DataConnection
             Try
                 ' Returns 0 when no year-end row matches or the query fails, so 0 stands for none
                 ' found.
-                Dim dbcomm As New OleDbCommand("SELECT yearEndID FROM YearEndes WHERE payrollID=? AND taxYearEndDate=?", DB)
+                Dim dbcomm As New OleDbCommand("SELECT yearEndID FROM yearEnds WHERE payrollID=? AND taxYearEndDate=?", DB)
                 dbcomm.Parameters.AddWithValue("[prID]", prID)
                 dbcomm.Parameters.AddWithValue("[TYED]", FormatXD(TaxYrEndDate))
                 Dim dbreader As OleDbDataReader = dbcomm.ExecuteReader
