@@ -95,7 +95,7 @@ Public Module Gateway
         If CorrID <> "" Then Faults.Add("CorrelationID must be empty on a submission.")
         If Txt(Doc, NS, "g:Header/g:SenderDetails/g:IDAuthentication/g:SenderID") = "" Then Faults.Add("SenderID is missing.")
         If Txt(Doc, NS, "g:Header/g:SenderDetails/g:IDAuthentication/g:Authentication/g:Value") = "" Then Faults.Add("Authentication value is missing.")
-        Dim Body As XmlElement = Doc.SelectSingleNode("g:Body", NS)
+        Dim Body As XmlElement = Root.SelectSingleNode("g:Body", NS)
         If Body Is Nothing OrElse Body.SelectSingleNode("*[local-name()='IRenvelope']") Is Nothing Then Faults.Add("Body holds no IRenvelope.")
         If Faults.Count > 0 Then
             Return Reply("error", Fn, "", Cls, Errors("Gateway", "1001", "fatal", String.Join(" ", Faults.ToArray())))

@@ -1,0 +1,159 @@
+Imports System.IO
+Imports Mono.Data.Sqlite
+Imports Xunit
+
+''' <summary>
+''' Submissions through cSubmit to the gateway stand-in (started here on 127.0.0.1), and the archive
+''' rule of the submission records, on a payroll database laid out as the program finds it.
+''' </summary>
+Public Class SubmitterTests
+    Implements IDisposable
+
+    Private Shared ReadOnly GatewayStarted As Boolean = StartGateway()
+    Private Const URL As String = "http://127.0.0.1:8731/submission"
+    Private ReadOnly AppData As String = Path.Combine(Path.GetTempPath(), "SubmitterTests" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Fldr As String = Path.Combine(AppData, "FPS") & Path.DirectorySeparatorChar
+
+    Private Shared Function StartGateway() As Boolean
+        Gateway.Gateway.Start()
+        Return True
+    End Function
+
+    Public Sub New()
+        Assert.True(GatewayStarted)
+        Directory.CreateDirectory(Fldr)
+        Dim DB As String = Path.Combine(AppData, "Settings", "Database")
+        Directory.CreateDirectory(DB)
+        Using C As New SqliteConnection("Data Source=" & Path.Combine(DB, "Payrolls.mdb"))
+            C.Open()
+            Const Cols As String = "[SubmissionType] TEXT(50), [SenderID] TEXT(50), [TimeStamp] DATETIME, [xmlFile] MEMO, [IRmark] TEXT(255), [Status] TEXT(50), [ClassString] TEXT(50), [documentRef] TEXT(50), [CorrelationID] TEXT(255), [RecFile] MEMO, [ErrorFile] MEMO, [MinDate] DATETIME, [MaxDate] DATETIME, [SubToServer] BIT, [TestServer] BIT, [TestInLive] BIT, [doNotRequestResp] BIT"
+            Exec(C, "CREATE TABLE submissions([subID] INTEGER PRIMARY KEY AUTOINCREMENT, " & Cols & ")")
+            Exec(C, "CREATE TABLE ArcSubmissions([subID] LONG PRIMARY KEY, " & Cols & ")")
+            Exec(C, "CREATE TABLE Version([Number] LONG, [SubmissionArchiveDate] DATETIME)")
+            Exec(C, "INSERT INTO Version([Number]) VALUES (16)")
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(AppData, True)
+    End Sub
+
+    Private Shared Function Exec(ByVal C As SqliteConnection, ByVal SQL As String) As Object
+        Using Cmd As New SqliteCommand(SQL, C)
+            Return Cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Function Query(ByVal SQL As String) As Object
+        Using C As New SqliteConnection("Data Source=" & Path.Combine(AppData, "Settings", "Database", "Payrolls.mdb"))
+            C.Open()
+            Return Exec(C, SQL)
+        End Using
+    End Function
+
+    ''' <summary>An FPS built by the program's own builder, IRmark included, kept as a file.</summary>
+    Private Function WriteFPS(ByVal FN As String, ByRef IRmark As String) As String
+        Dim F As New HmrcRtiXml.cFPS
+        F.Init()
+        F.SndrName = "ISV123" : F.SndrPassword = "testing1"
+        F.HMRCOfficeNo = "123" : F.HMRCOfficeRef = "AB45678"
+        F.URI = "1234" : F.PROD = "RTI" : F.VER = "1.0" : F.TIMESTAMP = "2025-06-30T10:00:00"
+        F.DocumentNS = "http://www.govtalk.gov.uk/taxation/PAYE/RTI/FullPaymentSubmission/25-26/1"
+        F.ECON = "E1234567890" : F.RelatedTaxYear = "25-26"
+        F.StartDoc2013()
+        F.InitEmployee2013()
+        F.AddFullEmploymentDetails2013("AB123456C", "Mr", "John", "", "J", "Smith", "1 High St", "Town", "", "", "AB1 2CD", "",
+                                       "1980-01-01", "M", "", "", "", "", "", "")
+        F.AddEmployments2013(2026, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "E001", "", "", "", "", "",
+                             "6000.00", "1200.00", "", "", "", "", "", "")
+        F.AddEmploymentPayt(2026, "", False, "M1", "2025-06-30", "", "", "3", "1", "", "", "A", "1257L", "", "",
+                             "3000.00", "", "", "2443.84", "", "", "", "", "", "400.00", "", "", "", "", "", "",
+                             "", "", "", "", "", "", False, "", False, "", "", False, "", "", "", "", "")
+        F.AddEmptNIRec2016("A", "3000.00", "9000.00", "1599.00", "1563.00", "5856.00", "387.45", "1162.35", "156.16", "468.48")
+        F.EndDocument2013(0)
+        IRmark = F.GenIRMArk
+        File.WriteAllText(Fldr & FN, F.XML)
+        Return F.XML
+    End Function
+
+    Private Function NewSubmitter(ByVal IRmark As String, ByVal Subs As List(Of String)) As VELROLIXSubmitter.cSubmit
+        Dim S As New VELROLIXSubmitter.cSubmit
+        S.AppPath = AppData : S.RegPath = "RTISUB" : S.DOCDESC = "FPS" : S.Sender = "7"
+        S.GenIRMark = {IRmark} : S.GenClass = {"HMRC-PAYE-RTI-FPS"} : S.GenOffNo = {"123"} : S.GenOffRef = {"AB45678"}
+        S.SetSubmitted = Sub(CorrID As String, ID As String) Subs.Add("set " & ID)
+        S.ClearSubmitted = Sub(CorrID As String, ID As String) Subs.Add("clear " & ID)
+        Return S
+    End Function
+
+    <Fact>
+    Public Sub FPSSubmittedComesBackAcceptedWithItsIRmark()
+        Dim IRmark As String = ""
+        WriteFPS("FPS-1.xml", IRmark)
+        Dim Subs As New List(Of String)
+        Dim Moved As New List(Of String)
+        Dim Rec As String = ""
+        Dim Ok As Boolean = NewSubmitter(IRmark, Subs).HMRCSubmitXML(Nothing, Sub(T As String) Moved.Add(T), URL, Fldr, "FPS-1.xml", "Report Type: Full Payment Submission", "FPS", Rec, True)
+
+        Assert.True(Ok)
+        Assert.Equal(Fldr & "Rec FPS-1.xml", Rec)
+        Dim R As New XmlDocument
+        R.Load(Rec)
+        Assert.Equal("response", R.GetElementsByTagName("Qualifier")(0).InnerText)
+        Assert.Contains(IRmark, R.GetElementsByTagName("IRmarkReceipt")(0).InnerText)
+        Assert.Equal({"FPS"}, Moved.ToArray())
+        Assert.Equal({"set 1"}, Subs.ToArray())
+        Assert.Equal("SUCCESS", Query("SELECT Status FROM submissions WHERE subID=1"))
+        Assert.Equal(IRmark, Query("SELECT IRmark FROM submissions WHERE subID=1"))
+        Assert.Equal(Rec, Query("SELECT RecFile FROM submissions WHERE subID=1"))
+        ' The answer was deleted from the gateway once kept.
+        Dim CorrID As String = Query("SELECT CorrelationID FROM submissions WHERE subID=1")
+        Assert.Contains("<Qualifier>error</Qualifier>", Gateway.Gateway.Handle(
+            "<GovTalkMessage xmlns='http://www.govtalk.gov.uk/CM/envelope'><EnvelopeVersion>2.0</EnvelopeVersion><Header><MessageDetails><Class>HMRC-PAYE-RTI-FPS</Class><Qualifier>poll</Qualifier><Function>submit</Function><CorrelationID>" & CorrID & "</CorrelationID></MessageDetails></Header></GovTalkMessage>", URL))
+    End Sub
+
+    <Fact>
+    Public Sub WrongIRmarkComesBackWithTheError()
+        Dim IRmark As String = ""
+        Dim Xml As String = WriteFPS("FPS-2.xml", IRmark)
+        ' One figure changed after the mark was made: the mark no longer matches the body.
+        Xml = Xml.Replace("3000.00", "3000.01")
+        Dim Subs As New List(Of String)
+        Dim Rec() As String = Nothing
+        Dim Res() As Boolean = NewSubmitter(IRmark, Subs).HMRCSubmitXMLString(Nothing, Nothing, URL, {Xml}, Fldr, {"FPS-2.xml"}, "FPS", "FPS", Rec, True)
+
+        Assert.False(Res(0))
+        Assert.Equal(Fldr & "Err FPS-2.xml", Rec(0))
+        Dim E As New XmlDocument
+        E.Load(Rec(0))
+        Assert.Equal("error", E.GetElementsByTagName("Qualifier")(0).InnerText)
+        Assert.Equal("2021", E.GetElementsByTagName("Number")(0).InnerText)
+        Assert.StartsWith("The supplied IRmark is incorrect: received " & IRmark, E.GetElementsByTagName("Text")(0).InnerText)
+        Assert.Equal({"set 1", "clear 1"}, Subs.ToArray())
+        Assert.Equal("ERROR", Query("SELECT Status FROM submissions WHERE subID=1"))
+        Assert.Equal(Rec(0), Query("SELECT ErrorFile FROM submissions WHERE subID=1"))
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveSubmissionsMovesAnsweredRecordsOlderThanThePreviousTaxYear()
+        Dim TYStart As New Date(Today.Year, 4, 6)
+        If Today < TYStart Then TYStart = TYStart.AddYears(-1)
+        Dim Before As String = TYStart.AddYears(-1).AddDays(-1).ToString("yyyy-MM-dd HH:mm:ss")
+        Dim After As String = TYStart.AddYears(-1).AddDays(1).ToString("yyyy-MM-dd HH:mm:ss")
+        Using C As New SqliteConnection("Data Source=" & Path.Combine(AppData, "Settings", "Database", "Payrolls.mdb"))
+            C.Open()
+            Exec(C, "INSERT INTO submissions(SubmissionType, SenderID, [TimeStamp], Status) VALUES ('FPS', '7', '" & Before & "', 'SUCCESS')")
+            Exec(C, "INSERT INTO submissions(SubmissionType, SenderID, [TimeStamp], Status) VALUES ('FPS', '7', '" & Before & "', 'AWAITING')")
+            Exec(C, "INSERT INTO submissions(SubmissionType, SenderID, [TimeStamp], Status) VALUES ('EPS', '7', '" & After & "', 'SUCCESS')")
+        End Using
+
+        VELROLIXSubmissions.SubmissionRecs.ArchiveSubmissions("RTISUB", AppData)
+
+        Assert.Equal("1", CStr(Query("SELECT group_concat(subID) FROM ArcSubmissions")))
+        Assert.Equal("2,3", CStr(Query("SELECT group_concat(subID) FROM submissions")))
+        Assert.Equal(Today, CDate(Query("SELECT SubmissionArchiveDate FROM Version")))
+        ' Run again the same day, the rule does nothing more.
+        Query("UPDATE submissions SET Status='SUCCESS' WHERE subID=2")
+        VELROLIXSubmissions.SubmissionRecs.ArchiveSubmissions("RTISUB", AppData)
+        Assert.Equal("2,3", CStr(Query("SELECT group_concat(subID) FROM submissions")))
+    End Sub
+End Class
