@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports HSDDATACLASSES
+Imports VELROLIXDataClasses
 
 Partial Public Class DataConnection
     ''' <summary>
