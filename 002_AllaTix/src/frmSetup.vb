@@ -947,10 +947,10 @@ Public Class frmSetup
         Select Case VELROLIXProxySet.Settings.ProxyOption(Properties.UserSettingsFile)
             Case VELROLIXProxySet.Settings.ProxyOptions.NoProxy
                 wReq.Proxy = Nothing
-            Case VELROLIXProxySet.Settings.ProxyOptions.DefProxy
+            Case VELROLIXProxySet.Settings.ProxyOptions.DefaultProxy
                 wReq.Proxy = New Net.WebProxy(VELROLIXProxySet.DefaultProxys.GetProxyServerName,
                                               Val(VELROLIXProxySet.DefaultProxys.GetProxyServerPort))
-            Case VELROLIXProxySet.Settings.ProxyOptions.UseSet
+            Case VELROLIXProxySet.Settings.ProxyOptions.ApplicationStored
                 wReq.Proxy = New Net.WebProxy(VELROLIXProxySet.Settings.ProxyServer(Properties.UserSettingsFile),
                                           Val(VELROLIXProxySet.Settings.ProxyPort(Properties.UserSettingsFile)))
         End Select

@@ -1066,7 +1066,7 @@ Friend Class mainMenu
     End Sub
 
     Private Sub ProxyServerSerttingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ProxyServerSerttingToolStripMenuItem.Click
-        HSDProxySet.Settings.Showsettings(Properties.UserSettingsFile)
+        VELROLIXProxySet.Settings.Showsettings(Properties.UserSettingsFile)
     End Sub
 
     Private Sub AdvancedSettingsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AdvancedSettingsToolStripMenuItem.Click
