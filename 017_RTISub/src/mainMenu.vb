@@ -919,7 +919,7 @@ Friend Class mainMenu
     End Sub
 
     Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
-        aboutHSD.ShowDialog()
+        Call New aboutVELROLIX().ShowDialog()
     End Sub
 
     Private Sub HMRWebsiteRTIGuidanceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HMRWebsiteRTIGuidanceToolStripMenuItem.Click
