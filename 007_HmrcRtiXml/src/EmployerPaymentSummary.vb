@@ -41,6 +41,8 @@ Public Class EmployerPaymentSummary
     Public ALTaxMonth As String
     Public RecAmntsYTDSPBPRecovered As String
     Public RecAmntsYTDNICCompensationOnSPBP As String
+    Public RecAmntsYTDSNCPRecovered As String
+    Public RecAmntsYTDNICCompensationOnSNCP As String
 
     'De Minimis State Aid Variables...
     Public DeMinimisStateAid_Agri As String
@@ -325,6 +327,8 @@ Public Class EmployerPaymentSummary
         m_RecAmntsYTDCISDeductionsSuffered = "" 'pound
         RecAmntsYTDSPBPRecovered = ""
         RecAmntsYTDNICCompensationOnSPBP = ""
+        RecAmntsYTDSNCPRecovered = ""
+        RecAmntsYTDNICCompensationOnSNCP = ""
 
         'De Minimis State Aid Variables...
         DeMinimisStateAid_Agri = ""
@@ -498,7 +502,7 @@ Public Class EmployerPaymentSummary
 
         ' The SPBP fields only count toward creating the block from 2021 onward. Before that they
         ' are ignored even if set.
-        If m_RecAmntsYTDSMPRecovered <> "" Or m_RecAmntsYTDOSPPRecovered <> "" Or m_RecAmntsYTDSAPRecovered <> "" Or m_RecAmntsYTDASPPRecovered <> "" Or m_RecAmntsYTDNICCompensationOnSMP <> "" Or m_RecAmntsYTDNICCompensationOnOSPP <> "" Or m_RecAmntsYTDNICCompensationOnSAP <> "" Or m_RecAmntsYTDNICCompensationOnASPP <> "" Or m_RecAmntsYTDCISDeductionsSuffered <> "" Or (is2021OrAbove And (RecAmntsYTDSPBPRecovered <> "" Or RecAmntsYTDNICCompensationOnSPBP <> "")) Then
+        If m_RecAmntsYTDSMPRecovered <> "" Or m_RecAmntsYTDOSPPRecovered <> "" Or m_RecAmntsYTDSAPRecovered <> "" Or m_RecAmntsYTDASPPRecovered <> "" Or m_RecAmntsYTDNICCompensationOnSMP <> "" Or m_RecAmntsYTDNICCompensationOnOSPP <> "" Or m_RecAmntsYTDNICCompensationOnSAP <> "" Or m_RecAmntsYTDNICCompensationOnASPP <> "" Or m_RecAmntsYTDCISDeductionsSuffered <> "" Or (is2021OrAbove And (RecAmntsYTDSPBPRecovered <> "" Or RecAmntsYTDNICCompensationOnSPBP <> "")) Or (UseTaxYearEnd >= 2026 And (RecAmntsYTDSNCPRecovered <> "" Or RecAmntsYTDNICCompensationOnSNCP <> "")) Then
             Dim Node As XmlNode
             Node = GenNode(Obj, "RecoverableAmountsYTD", "")
             ' TaxMonth is written only for an exact "1" to "12". "01", "0" or "13" silently drops
@@ -516,11 +520,13 @@ Public Class EmployerPaymentSummary
             ' Same test as is2021OrAbove. The SPBP elements sit between ShPP and the NIC
             ' compensation lines.
             If Not (UseTaxYearEnd < lVTYEDATE_2021) Then AddNodeAmt(Node, "SPBPRecovered", RecAmntsYTDSPBPRecovered, "PZ", False)
+            If UseTaxYearEnd >= 2026 Then AddNodeAmt(Node, "SNCPRecovered", RecAmntsYTDSNCPRecovered, "PZ", False)
             AddNodeAmt(Node, "NICCompensationOnSMP", m_RecAmntsYTDNICCompensationOnSMP, "PZ", False)
             AddNodeAmt(Node, "NICCompensationOnSPP", m_RecAmntsYTDNICCompensationOnOSPP, "PZ", False)
             AddNodeAmt(Node, "NICCompensationOnSAP", m_RecAmntsYTDNICCompensationOnSAP, "PZ", False)
             AddNodeAmt(Node, "NICCompensationOnShPP", m_RecAmntsYTDNICCompensationOnASPP, "PZ", False)
             If Not (UseTaxYearEnd < lVTYEDATE_2021) Then AddNodeAmt(Node, "NICCompensationOnSPBP", RecAmntsYTDNICCompensationOnSPBP, "PZ", False)
+            If UseTaxYearEnd >= 2026 Then AddNodeAmt(Node, "NICCompensationOnSNCP", RecAmntsYTDNICCompensationOnSNCP, "PZ", False)
             AddNodeAmt(Node, "CISDeductionsSuffered", m_RecAmntsYTDCISDeductionsSuffered, "PZ", False)
             Node = Nothing
         End If
@@ -594,6 +600,93 @@ Public Class EmployerPaymentSummary
     Public Function CreateRTIRet(ByRef Obj As XmlNode) As XmlNode
         CreateRTIRet = GenNode(Obj, "RTI", "")
     End Function
+
+    ''' <summary>
+    ''' Builds the envelope down to an empty EmployerPaymentSummary; each GenerateDoc then adds
+    ''' the blocks its tax year's schema holds, in schema order, and EndDoc closes it.
+    ''' </summary>
+    Protected Sub StartDoc()
+        SetDefs()
+        Dim p As XmlNode = CreateRoot("GovTalkMessage", "")
+        AddNode(p, "EnvelopeVersion", "2.0", False)
+        AppendHeader(p)
+        AppendGovTalkDetails(p)
+        GenNode(p, "Body", "")
+        CreateEPSIREnv(BodyNode)
+        CreateEPSIRHeader(IREnvNode)
+        CreateEPSRet(IREnvNode)
+    End Sub
+
+    ''' <summary>
+    ''' RelatedTaxYear and FinalSubmission close the summary; the IRmark goes on last.
+    ''' </summary>
+    Protected Sub EndDoc(ByVal MaxSL As Long)
+        AddNodeV3(EPSNodes, "RelatedTaxYear", m_RelatedTaxYear)
+        If m_BecauseSchemeCeased Or m_ForYear Then
+            Dim p As XmlNode = GenNode(EPSNodes, "FinalSubmission", "")
+            If m_BecauseSchemeCeased Then AddNode(p, "BecauseSchemeCeased", "yes", False)
+            AddNode(p, "DateSchemeCeased", m_DateSchemeCeased, True)
+            If m_ForYear Then AddNode(p, "ForYear", "yes", False)
+        End If
+        AddIRMark(XMLDoc, GenIRMArk, MaxSL)
+    End Sub
+
+    ''' <summary>
+    ''' 2013-14: no employment allowance, COTAXRef or bank account yet.
+    ''' </summary>
+    Public Sub GenerateDoc2013()
+        StartDoc()
+        AddEmpRefElement(EPSNodes)
+        AddNoPymtFrPrd(EPSNodes)
+        AddPrdOfInActy(EPSNodes)
+        AddYTDVal2014(EPSNodes)
+        EndDoc(0)
+    End Sub
+
+    ''' <summary>
+    ''' 2014-15: OSPP and ASPP names for the recoverable amounts.
+    ''' </summary>
+    Public Sub GenerateDoc2014(ByVal MaxSL As Long)
+        StartDoc()
+        AddEmpRefElementCOTAXRef(EPSNodes)
+        AddNoPymtFrPrd(EPSNodes)
+        AddPrdOfInActy(EPSNodes)
+        AddEmpAllceInd(EPSNodes)
+        AddYTDVal2014(EPSNodes)
+        AddAccount(EPSNodes)
+        EndDoc(MaxSL)
+    End Sub
+
+    ''' <summary>
+    ''' 2015-16 and 2016-17: SPP and ShPP names.
+    ''' </summary>
+    Public Sub GenerateDoc2015(ByVal MaxSL As Long)
+        StartDoc()
+        AddEmpRefElementCOTAXRef(EPSNodes)
+        AddNoPymtFrPrd(EPSNodes)
+        AddPrdOfInActy(EPSNodes)
+        AddEmpAllceInd(EPSNodes)
+        AddYTDVal2015(EPSNodes)
+        AddAccount(EPSNodes)
+        EndDoc(MaxSL)
+    End Sub
+
+    ''' <summary>
+    ''' 2017-18 on: adds de minimis state aid and the apprenticeship levy; the blocks that came
+    ''' later (SPBP, SNCP, the state aid) follow the period end's year.
+    ''' </summary>
+    Public Sub GenerateDoc2017(ByVal MaxSL As Long)
+        StartDoc()
+        AddEmpRefElementCOTAXRef(EPSNodes)
+        AddNoPymtFrPrd(EPSNodes)
+        AddPrdOfInActy(EPSNodes)
+        AddEmpAllceInd(EPSNodes)
+        AddDeMinimisStateAid(EPSNodes)
+        AddYTDVal2015(EPSNodes)
+        AddAppLevy(EPSNodes)
+        AddAccount(EPSNodes)
+        EndDoc(MaxSL)
+    End Sub
 
     ''' <summary>
     ''' Calendar year of m_PeriodEnd, parsed with the current culture's date settings. If the value

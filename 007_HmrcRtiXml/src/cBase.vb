@@ -111,18 +111,18 @@ Public MustInherit Class cBase
         End Set
     End Property
 
-    Public Property SoftwareVersion() As String
+    Public Property VER() As String
         Get
-            SoftwareVersion = m_VER
+            VER = m_VER
         End Get
         Set(ByVal Value As String)
             m_VER = Value
         End Set
     End Property
 
-    Public Property GatewayTestFlag() As String
+    Public Property TS() As String
         Get
-            GatewayTestFlag = m_TS
+            TS = m_TS
         End Get
         Set(ByVal Value As String)
             m_TS = Value
@@ -928,7 +928,7 @@ Public MustInherit Class cBase
 
         ' When the flag is false the value is blank and no GatewayTest element is written. When it
         ' is true the value is "1".
-        AddNode(MsgD, "GatewayTest", IIf(mMisc.StringToBool(GatewayTestFlag), "1", ""), False)
+        AddNode(MsgD, "GatewayTest", IIf(mMisc.StringToBool(TS), "1", ""), False)
 
         SndrD = GenNode(Hdr, "SenderDetails")
 
@@ -980,7 +980,7 @@ Public MustInherit Class cBase
 
         AddNode(Chan, "URI", URI, False)
         AddNode(Chan, "Product", PROD, False)
-        AddNode(Chan, "Version", SoftwareVersion, False)
+        AddNode(Chan, "Version", VER, False)
 
         ' The timestamp goes inside ChannelRouting, after Channel.
         mMisc.AddTimeStamp(m_TIMESTAMP, XMLDoc, ChanRoute)

@@ -285,7 +285,8 @@ Public Class cFPS
             ByRef FTDEmpeePenContribnsNotPaidYTD As String,
             HasPGLoan As String,
             PGLoanTD As String,
-            Optional OffPayrollWorker As String = "")
+            Optional OffPayrollWorker As String = "",
+            Optional WorkplacePostcode As String = "")
         Dim PGL As String = ""
         Dim PGLTD As String = ""
         Dim OPW As String = ""
@@ -322,6 +323,9 @@ Public Class cFPS
         ' flag is non-empty, even if none is true, which can leave it empty. An empty Starter is
         ' dropped here. It must run before PayId and later elements are added.
         RemoverStarter(LastEmpt)
+        ' The employee's workplace postcode (freeport and investment zone letters) is in the schema
+        ' from 2026, between Starter and PayId.
+        If TaxYearEnd >= 2026 Then AddNode(LastEmpt, "EmployeeWorkplacePostcode", WorkplacePostcode, False)
         AddPayID(LastEmpt, PayID, PayIdChgdPayrollIdChangedIndicator, PayIdChgdOldPayrollId)
         If StringToBool(PaymentToANonIndividual) Then AddNode(LastEmpt, "PaymentToANonIndividual", "yes", False)
         If StringToBool(IrrEmp) Then AddNode(LastEmpt, "IrrEmp", "yes", False)
@@ -395,7 +399,10 @@ Public Class cFPS
             PGLoan As String,
             Optional Class1ANICsYTD As String = "",
             Optional SPBPYTD As String = "",
-            Optional IsRefund As Boolean = False)
+            Optional IsRefund As Boolean = False,
+            Optional PCELS As Boolean = False,
+            Optional SALS As Boolean = False,
+            Optional SNCPYTD As String = "")
         ' Widens the earliest and latest payment dates seen across all payments. Input that is not
         ' a date is ignored.
         SetDT(PmtDate)
@@ -424,6 +431,12 @@ Public Class cFPS
         If TaxYearEnd <= 2021 Then
             DRI = DRincome
         End If
+        ' The pension commencement excess and stand-alone lump sum flags and SNCPYTD apply from 2026.
+        If TaxYearEnd < 2026 Then
+            PCELS = False
+            SALS = False
+            SNCPYTD = ""
+        End If
         AddFullFPSPayt(LastEmpt,
                 BacsHashCode, BHCIsHashed, PayFreq,
                 PmtDate, LateReason,
@@ -436,7 +449,7 @@ Public Class cFPS
                 EmpeePenContribnsNotPaid, StudentLoanRecovered, TaxDeductedOrRefunded,
                 OnStrike, UnpaidAbsence, SMPYTD, SPPYTD, SAPYTD, ShPPYTD,
                 TCP1, TCP1Typ, TCP2, TCP2Typ, TCP3, TCP3Typ, FPAR, TCR, PDB,
-                FDTP, FDNTP, SerIllHlthLS, SLPtyp, C1_ANIC_Term, C1_ANIC_TY, DRI, PGL, C1ANICs, SPBP, IsRefund)
+                FDTP, FDNTP, SerIllHlthLS, SLPtyp, C1_ANIC_Term, C1_ANIC_TY, DRI, PGL, C1ANICs, SPBP, IsRefund, PCELS, SALS, SNCPYTD)
     End Sub
     Public Sub AddEmptNIRec2016(ByRef NIletter As String,
             ByRef GrossEarningsForNICsInPd As String,
@@ -703,7 +716,10 @@ Public Class cFPS
             PGLoan As String,
             Class1ANICsYTD As String,
             SPBPYTD As String,
-            IsRefund As Boolean)
+            IsRefund As Boolean,
+            PCELS As Boolean,
+            SALS As Boolean,
+            SNCPYTD As String)
         Dim P As Xml.XmlNode
         Dim q As Xml.XmlNode
         Dim SMPSP As String
@@ -759,10 +775,11 @@ Public Class cFPS
         AddNodeAmt(P, "SAPYTD", SAP, SMPSP, False)
         AddNodeAmt(P, "ShPPYTD", ShPP, SMPSP, False)
         If SPBPYTD <> "" Then AddNodeAmt(P, "SPBPYTD", SPBPYTD, SMPSP, False)
+        If SNCPYTD <> "" Then AddNodeAmt(P, "SNCPYTD", SNCPYTD, SMPSP, False)
         AddTCPNode(P, TCP1, TCP1T)
         AddTCPNode(P, TCP2, TCP2T)
         AddTCPNode(P, TCP3, TCP3T)
-        AddFPNode(P, FPAR, PDB, FDTP, FDNTP, SerIllHlthLS)
+        AddFPNode(P, FPAR, PDB, FDTP, FDNTP, SerIllHlthLS, PCELS, SALS)
         If DRIncome <> "" Then AddNodeAmt(P, "DRincome", DRIncome, "A", False)
         P = Nothing
         q = Nothing
@@ -862,7 +879,7 @@ Public Class cFPS
             p = Nothing
         End If
     End Sub
-    Protected Sub AddFPNode(ByRef Obj As Xml.XmlNode, ByRef FPAR As Boolean, ByRef PDB As Boolean, ByRef FDTP As String, ByRef FDNTP As String, ByRef SerIllHlthLS As Boolean)
+    Protected Sub AddFPNode(ByRef Obj As Xml.XmlNode, ByRef FPAR As Boolean, ByRef PDB As Boolean, ByRef FDTP As String, ByRef FDNTP As String, ByRef SerIllHlthLS As Boolean, PCELS As Boolean, SALS As Boolean)
         Dim w As Boolean
         Dim p As Boolean
         Dim f As Xml.XmlNode
@@ -873,7 +890,7 @@ Public Class cFPS
         w = WillAddAmtNode(FDTP, "A", False)
         p = WillAddAmtNode(FDNTP, "A", False)
 
-        If SerIllHlthLS Or FPAR Or PDB Or w Or p Then
+        If SerIllHlthLS Or FPAR Or PDB Or PCELS Or SALS Or w Or p Then
             f = GenNode(Obj, "FlexibleDrawdown", "")
             If FPAR Then
                 AddNode(f, "FlexiblyAccessingPensionRights", "yes", False)
@@ -884,6 +901,8 @@ Public Class cFPS
             If SerIllHlthLS Then
                 AddNode(f, "SeriousIllHealthLumpSum", "yes", False)
             End If
+            If PCELS Then AddNode(f, "PensionCommencementExcessLumpSum", "yes", False)
+            If SALS Then AddNode(f, "StandAloneLumpSum", "yes", False)
             AddNodeAmt(f, "TaxablePayment", FDTP, "A", False)
             AddNodeAmt(f, "NontaxablePayment", FDNTP, "A", False)
             f = Nothing

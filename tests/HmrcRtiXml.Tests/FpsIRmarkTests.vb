@@ -10,7 +10,7 @@ Public Class FpsIRmarkTests
         F.Init()
         F.SndrName = "ISV123" : F.SndrPassword = "testing1"
         F.HMRCOfficeNo = "123" : F.HMRCOfficeRef = "AB45678"
-        F.URI = "1234" : F.PROD = "RTI" : F.SoftwareVersion = "1.0" : F.TIMESTAMP = "2025-06-30T10:00:00"
+        F.URI = "1234" : F.PROD = "RTI" : F.VER = "1.0" : F.TIMESTAMP = "2025-06-30T10:00:00"
         F.DocumentNS = "http://www.govtalk.gov.uk/taxation/PAYE/RTI/FullPaymentSubmission/25-26/1"
         F.ECON = "E1234567890" : F.RelatedTaxYear = "25-26"
         F.StartDoc2013()
