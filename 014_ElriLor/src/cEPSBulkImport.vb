@@ -1230,9 +1230,8 @@ ErrHandler:
             obj.ALAnnAllowance = R.ALAnnualAllce
             obj.ALLevyDueYTD = R.ALLevyDueYTD
             obj.ALTaxMonth = R.ALTaxMonth
-            ' The second argument is True for tax years ending 2023 or later. It is passed to the
-            ' 2017 generator, which handles every year from 2018.
-            obj.GenerateDoc2017(MaxFileSize, (GetTaxYearEnd(R) >= 2023))
+            ' The 2017 generator handles every year from 2018.
+            obj.GenerateDoc2017(MaxFileSize)
         ElseIf GetTaxYearEnd(R) >= 2016 Then
             obj.GenerateDoc2015(MaxFileSize)
         ElseIf GetTaxYearEnd(R) = 2015 Then

@@ -367,7 +367,7 @@ Public Class cEPSImport
             obj.ALAnnAllowance = ALAnnualAllce
             obj.ALLevyDueYTD = ALLevyDueYTD
             obj.ALTaxMonth = ALTaxMonth
-            obj.GenerateDoc2017(Properties.MaxFileSize, (UseTaxYearEnd >= 2023))
+            obj.GenerateDoc2017(Properties.MaxFileSize)
         ElseIf UseTaxYearEnd >= 2016 Then
             obj.GenerateDoc2015(Properties.MaxFileSize)
         ElseIf UseTaxYearEnd = 2015 Then

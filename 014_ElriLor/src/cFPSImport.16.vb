@@ -189,7 +189,7 @@ Partial Public Class cFPSImport : Implements _IImport
             End If
             NIObj.NICalcs(PayDate, GPSNIC, NILetter, ProcPer, TotalLEL, EmployeeNICDue,
                                     TotLELToPTtD, BffRndIn, PTtoUELtDEI, PTtoUELtDPH,
-                                    TotGEforNICcs, TotalEmployerNIC, TotalEmployeeNIC, ProcPC, False, 0, 0)
+                                    TotGEforNICcs, TotalEmployerNIC, TotalEmployeeNIC, ProcPC, False)
 
             ' Year-to-date fields are the previous YTD plus this payment's amounts.
             R.Payts(0).EtNILnVGEForNICsYTD(n) = (FormatC2(CDecS(R.Payts(0).PrevGrossEarningsForNICsYTD(n)) + CDecS(R.Payts(0).EtNILnVPaySubjectToNIC(n))))

@@ -1,6 +1,5 @@
 Imports VELROLIXBase.ColMatching
 Imports VELROLIXBase.General
-Imports HmrcRtiXml.RTIConsts
 
 
 Public Class cNVRImport
