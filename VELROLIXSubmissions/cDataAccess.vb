@@ -41,7 +41,7 @@ Public Class cDataAccess
     Private Function Rows(ByVal SQL As String, ByVal ParamArray Vals() As Object) As List(Of Dictionary(Of String, Object))
         Dim L As New List(Of Dictionary(Of String, Object))
         Dim R As OleDbDataReader = Cmd(SQL, Vals).ExecuteReader()
-        Dim Cols() As String = {"subID", "SubmissionType", "SenderID", "TimeStamp", "xmlFile", "IRmark", "Status", "CorrelationID", "RecFile", "ErrorFile"}
+        Dim Cols() As String = {"subID", "SubmissionType", "SenderID", "TimeStamp", "xmlFile", "IRmark", "Status", "ClassString", "CorrelationID", "RecFile", "ErrorFile"}
         Do While R.Read()
             Dim D As New Dictionary(Of String, Object)
             For Each C As String In Cols
@@ -53,7 +53,7 @@ Public Class cDataAccess
         Return L
     End Function
 
-    Private Const SELSUB As String = "SELECT subID, SubmissionType, SenderID, [TimeStamp], xmlFile, IRmark, Status, CorrelationID, RecFile, ErrorFile FROM submissions "
+    Private Const SELSUB As String = "SELECT subID, SubmissionType, SenderID, [TimeStamp], xmlFile, IRmark, Status, ClassString, CorrelationID, RecFile, ErrorFile FROM submissions "
 
     ''' <summary>A submission record for a document the gateway acknowledged (or refused); returns its subID.</summary>
     Public Function AddSubmission(ByVal Sender As String, ByVal Typ As String, ByVal XMLFile As String, ByVal Status As String, ByVal IRmark As String,
@@ -101,7 +101,7 @@ Public Class cDataAccess
         Return L
     End Function
 
-    ''' <summary>One submission record: subID, SubmissionType, SenderID, TimeStamp, xmlFile, IRmark, Status, CorrelationID, RecFile, ErrorFile.</summary>
+    ''' <summary>One submission record: subID, SubmissionType, SenderID, TimeStamp, xmlFile, IRmark, Status, ClassString, CorrelationID, RecFile, ErrorFile.</summary>
     Public Function GetSubmission(ByVal SubID As Long) As Dictionary(Of String, Object)
         Dim L = Rows(SELSUB & "WHERE subID=?;", SubID)
         Return If(L.Count > 0, L(0), Nothing)

@@ -1,4 +1,5 @@
-Public Module Misc
+''' <summary>The call-backs a submission makes, and the product details the importers hand on.</summary>
+Public Class Misc
     Public Delegate Function SubmitStatistics(ByVal DataAcc As VELROLIXSubmissions.cDataAccess, ByRef Typ As String, ByRef Success As Boolean, ByVal SurFix As String, ByVal CorrID As String, ByVal Status As String, ByVal Stats As SubmitterStats) As Boolean
     Public Delegate Sub MoveReceipt(ByVal Typ As String)
     Public Delegate Function UpdateSubmitStatistics(ByVal CorrID As String, ByVal Status As String, ByVal ErrMsg As String) As Boolean
@@ -12,4 +13,4 @@ Public Module Misc
         Public Shared Property PRODNM As String = ""
         Public Shared Property PRODVER As String = ""
     End Class
-End Module
+End Class
