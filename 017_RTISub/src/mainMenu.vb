@@ -3,8 +3,8 @@ Option Explicit On
 
 Imports HSDDPS
 Imports ElriLor
-Imports HSDSubmitter
-Imports HSDSubmitter.Misc
+Imports VELROLIXSubmitter
+Imports VELROLIXSubmitter.Misc
 Imports HSDPayrollUser
 Imports AlveNia
 Imports HSDPayrollImport
@@ -40,7 +40,7 @@ Friend Class mainMenu
         ' Errors from initialising the viewer are shown to the user and not rethrown, so startup
         ' continues without it.
         Try
-            HSDXmlViewer.HSDXMLViewer.InitViewer()
+            VELROLIXXmlViewer.HSDXMLViewer.InitViewer()
             My.Application.DoEvents()
         Catch ex As Exception
             ' An error occurred, so just ignore it for now
@@ -849,8 +849,8 @@ Friend Class mainMenu
         frm.SetYearFlag = False
         frm.CurrentTaxYearStartDate = RTI.CurrentTaxYearStartDate
         frm.MoveEPS = New ElriLor.MoveEPS(AddressOf MoveXSL.MoveEPS)
-        frm.SubmitStatistics = New HSDSubmitter.Misc.SubmitStatistics(AddressOf SubStats.SubmitStatistics)
-        frm.MoveReceipt = New HSDSubmitter.Misc.MoveReceipt(AddressOf MoveXSL.MoveReceipt)
+        frm.SubmitStatistics = New VELROLIXSubmitter.Misc.SubmitStatistics(AddressOf SubStats.SubmitStatistics)
+        frm.MoveReceipt = New VELROLIXSubmitter.Misc.MoveReceipt(AddressOf MoveXSL.MoveReceipt)
         frm.NextFileName = New ElriLor.NextFileName(AddressOf Properties.NextFileName)
         frm.LoadPRData = New ElriLor.LoadPRData(AddressOf PayrollsData.LoadPRData)
     End Sub
@@ -880,7 +880,7 @@ Friend Class mainMenu
             MsgBox("Return has not been submitted yet.", MsgBoxStyle.Information, "View Receipt")
             Exit Sub
         End If
-        HSDXmlViewer.HSDXMLViewer.ShowXML(EPSRecFile, False)
+        VELROLIXXmlViewer.HSDXMLViewer.ShowXML(EPSRecFile, False)
     End Sub
 #End Region
 
@@ -949,11 +949,11 @@ Friend Class mainMenu
         history.AppDataPath = Properties.AppDataPath
         history.SubServer = Properties.SubServer
         history.SERVSTAT = Properties.SERVSTAT
-        history.PopulatePRCB = New HSDSubmitter.PopulatePRCB(AddressOf My.Application.DataCon.PopulatePRCB)
-        history.LoadPRDataForDPS = New HSDSubmitter.LoadPRDataForDPS(AddressOf PayrollsData.LoadPRDataForDPS)
-        history.MoveReceipt = New HSDSubmitter.MoveReceipt(AddressOf MoveXSL.MoveReceipt)
-        history.NextFileName = New HSDSubmitter.NextFileName(AddressOf Properties.NextFileName)
-        history.UpdStats = New HSDSubmitter.Misc.UpdateSubmitStatistics(AddressOf SubStats.UpdateStatus)
+        history.PopulatePRCB = New VELROLIXSubmitter.PopulatePRCB(AddressOf My.Application.DataCon.PopulatePRCB)
+        history.LoadPRDataForDPS = New VELROLIXSubmitter.LoadPRDataForDPS(AddressOf PayrollsData.LoadPRDataForDPS)
+        history.MoveReceipt = New VELROLIXSubmitter.MoveReceipt(AddressOf MoveXSL.MoveReceipt)
+        history.NextFileName = New VELROLIXSubmitter.NextFileName(AddressOf Properties.NextFileName)
+        history.UpdStats = New VELROLIXSubmitter.Misc.UpdateSubmitStatistics(AddressOf SubStats.UpdateStatus)
         history.ShowDialog()
 
     End Sub
