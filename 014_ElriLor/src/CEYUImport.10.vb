@@ -2,7 +2,7 @@ Imports VELROLIXBase
 Imports hsdpd = AlveNia
 
 Partial Public Class cEYUImport
-    Implements _IImport
+    Inherits _IImport
 
 
     ''' <summary>

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports VELROLIXBase
 
 Partial Public Class cEYUImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Builds the list of accepted headings for the year in UseTaxYearEnd. Each year test below

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports VELROLIXBase
 
-Partial Public Class cEYUImport : Implements _IImport
+Partial Public Class cEYUImport : Inherits _IImport
 
 #Region " Date Setting "
 

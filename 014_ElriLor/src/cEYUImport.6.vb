@@ -5,7 +5,7 @@ Imports System.Text.RegularExpressions
 Imports Microsoft.VisualBasic.Compatibility
 
 Partial Public Class cEYUImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Checks one imported employee record against the rules for the tax year in UseTaxYearEnd.

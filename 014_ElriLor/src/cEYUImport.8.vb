@@ -4,7 +4,7 @@ Imports DorveTor
 Imports HmrcRtiXml
 Imports VELROLIXSubmitter
 Partial Public Class cEYUImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
     ''' <summary>
     ''' Adds one employee and all of their payments to xmlObj, using the layout for UseTaxYearEnd.
     ''' </summary>

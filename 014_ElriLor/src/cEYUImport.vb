@@ -16,7 +16,7 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading.Thread
 
 Partial Public Class cEYUImport
-    Implements _IImport
+    Inherits _IImport
 
     Public CSV_Delimeter As String
     Public CSV_IncHdrs As Boolean

@@ -1,7 +1,7 @@
 Imports Microsoft.VisualBasic.FileIO
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
 
 #Region "Properties"

@@ -13,7 +13,7 @@ Imports System.Text.RegularExpressions
 Imports VELROLIXSubmitter
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Returns one PDETS per Employment child of N, in document order. With no Employment nodes the
@@ -344,7 +344,7 @@ Partial Public Class cFPSImport
     ''' <summary>
     ''' Checks the rows loaded into Rows.
     ''' </summary>
-    Public Function ValidatePaymentDates(RetDate As Date) As Boolean Implements VELROLIXBase._IImport.ValidatePaymentDates
+    Public Function ValidatePaymentDates(RetDate As Date) As Boolean
         Return ValidatePaymentDates(RetDate, Rows)
     End Function
     ''' <summary>
@@ -406,7 +406,7 @@ Partial Public Class cFPSImport
     ''' Returns True when no letter slot in any payment matches the pattern, and False as soon as
     ''' one does. Rows and each row's Payts must be set, or the loops throw.
     ''' </summary>
-    Public Function HasDELNONILetter() As Boolean Implements VELROLIXBase._IImport.HasDELNONILetter
+    Public Function HasDELNONILetter() As Boolean
         Dim Match As String = "^[DELNO]$"
         If UseTaxYearEnd >= 2016 Then
             ' From tax year end 2016 the allowed single letters are DEIKLNOV. The anchors mean
@@ -435,7 +435,7 @@ Partial Public Class cFPSImport
     ''' A blank or invalid S passes. A valid date must be after fDT minus Y years and no later than
     ''' fDT. Example: fDT 1 Jun 2024 and Y 2 accept 2 Jun 2022 through 1 Jun 2024.
     ''' </summary>
-    Public Function ValidateDateRngV2(S As String, fDT As Date, Y As Short) As Boolean Implements VELROLIXBase._IImport.ValidateDateRng
+    Public Function ValidateDateRngV2(S As String, fDT As Date, Y As Short) As Boolean
 
         ValidateDateRngV2 = True
         Dim Isokay As Boolean = True

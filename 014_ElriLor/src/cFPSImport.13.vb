@@ -3,7 +3,7 @@ Imports VELROLIXDataClasses
 Imports AlveNia
 Imports VELROLIXBase.Utilities
 
-Partial Public Class cFPSImport : Implements VELROLIXBase._IImport
+Partial Public Class cFPSImport : Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Builds one PRecs per employment record of this employee on this payroll. Returns Nothing,

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports VELROLIXSubmissions
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Adds one row per not-yet-submitted employee for each payroll whose current tax year ends in
@@ -172,10 +172,10 @@ Partial Public Class cFPSImport
     ''' The success flag from SaveSubRec is discarded. Failures show up only through its message
     ''' box.
     ''' </summary>
-    Public Sub SetSubmitted(RecID As String) Implements VELROLIXBase._IImport.SetSubmitted
+    Public Sub SetSubmitted(RecID As String)
         SaveSubRec(RecID)
     End Sub
-    Public Sub ClearSubmitted(RecID As String) Implements VELROLIXBase._IImport.ClearSubmitted
+    Public Sub ClearSubmitted(RecID As String)
         ClearSubRec(RecID)
     End Sub
 

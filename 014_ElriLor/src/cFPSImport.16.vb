@@ -8,7 +8,7 @@ Imports HmrcRtiXml
 Imports VELROLIXSubmitter
 Imports VELROLIXXmlViewer
 
-Partial Public Class cFPSImport : Implements _IImport
+Partial Public Class cFPSImport : Inherits _IImport
     ''' <summary>
     ''' Months are counted from the 6th, so 5 May is month 1 and 6 May is month 2. 1 to 5 April
     ''' wraps to month 12. The result is rounded up to a multiple of P, so month 4 with P = 3 gives
@@ -333,7 +333,7 @@ Partial Public Class cFPSImport : Implements _IImport
         Return Ret
     End Function
 
-    Public Sub DispExceptions(ByVal Es() As VELROLIXBase.Exceptions, ByVal EC As Long) Implements _IImport.DispExceptions
+    Public Sub DispExceptions(ByVal Es() As VELROLIXBase.Exceptions, ByVal EC As Long)
         Dim ES1 As New frmExc
         If FPS_ExceptionsToFile = False Then
             ES1.Text = "   Full Payment Submission Exceptions"

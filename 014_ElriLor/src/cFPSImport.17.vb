@@ -4,7 +4,7 @@ Imports AlveNia
 Imports VELROLIXDataClasses
 
 Partial Public Class cFPSImport
-	Implements _IImport
+	Inherits _IImport
 
 	Public Function ValidLateReasons(SetMissingLateReason As Boolean, Optional prIDS As String() = Nothing) As Boolean
 

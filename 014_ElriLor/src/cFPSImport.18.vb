@@ -4,7 +4,7 @@ Imports VELROLIXBase.Logit
 
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     Partial Class CalcHdrYTD
 

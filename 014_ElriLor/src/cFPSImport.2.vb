@@ -1,7 +1,7 @@
 Imports VELROLIXBase.ColMatching
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' Rebuilds the accepted column list for the FPS import on every call. Which columns are added

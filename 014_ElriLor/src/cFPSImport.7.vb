@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports VELROLIXBase.SpreadsheetCols
 
 Partial Public Class cFPSImport
-    Implements _IImport
+    Inherits _IImport
 
     ''' <summary>
     ''' Builds one FPSRow holding a single payment from one input row. Fields introduced or

@@ -5,7 +5,7 @@ Imports VELROLIXXmlViewer
 Imports HmrcRtiXml
 
 Partial Public Class cFPSImport
-    Implements VELROLIXBase._IImport
+    Inherits VELROLIXBase._IImport
 
     ''' <summary>
     ''' True means the reduced record fits. A missing start date, a secondment, or a flagged pension

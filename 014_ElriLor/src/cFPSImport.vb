@@ -13,7 +13,7 @@ Imports VELROLIXBase.File
 Imports VELROLIXBase.Payroll.Generation
 
 Partial Public Class cFPSImport
-    Implements _IImport
+    Inherits _IImport
 
     Public IsAuto As Boolean
     'Members
