@@ -31,8 +31,9 @@ Public Class SubmissionRecs
     ''' move, keeping their IDs, from submissions to ArcSubmissions; the date is then set to today.
     ''' </summary>
     Public Shared Sub ArchiveSubmissions(ByVal APP_REF As String, ByVal AppDataPath As String)
-        Dim DA As cDataAccess = GetDataAccessComp(APP_REF, AppDataPath)
+        Dim DA As cDataAccess = Nothing
         Try
+            DA = GetDataAccessComp(APP_REF, AppDataPath)
             Dim Last As Object = DA.Value("SELECT SubmissionArchiveDate FROM Version;")
             If Last Is Nothing OrElse IsDBNull(Last) OrElse CDate(Last) < Today Then
                 Dim TYStart As New Date(Today.Year, 4, 6)
@@ -43,9 +44,9 @@ Public Class SubmissionRecs
                 DA.Exec("UPDATE Version SET SubmissionArchiveDate=?;", Today)
             End If
         Catch ex As Exception
-            ' A database without the archive table yet (before the upgrade) is left as it is.
+            ' A database that is missing or has no archive table yet is left as it is.
             Debug.WriteLine(ex.Message)
         End Try
-        DA.Close()
+        If DA IsNot Nothing Then DA.Close()
     End Sub
 End Class

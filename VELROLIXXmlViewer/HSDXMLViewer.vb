@@ -60,7 +60,7 @@ Public Class HSDXMLViewer
                 Return Net.WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Replace(Html, "<[^>]+>", " "))
             End If
             Dim SB As New Text.StringBuilder
-            Using W As XmlWriter = XmlWriter.Create(SB, New XmlWriterSettings With {.Indent = True, .NewLineChars = vbCrLf})
+            Using W As XmlWriter = XmlWriter.Create(SB, New XmlWriterSettings With {.Indent = True, .NewLineChars = vbCrLf, .OmitXmlDeclaration = True})
                 Doc.Save(W)
             End Using
             Return SB.ToString()
