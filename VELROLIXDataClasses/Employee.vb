@@ -16,7 +16,10 @@ Public Class Employee
     Public P45TaxCode, P45BasisNonCumulative, P45TotalPay, P45TotalTax, P45LeavingDate, StartingForm As String
     Public regPayAmount, IsRegHours, RegNoHours, RegHourRate, IsRegDays, RegNoDays, RegDayRate As String
     Public TaxWkOfApptOfDirector, PFTDTaxYearEndDate, PFTDGross, PFTDTax, RegTxblAmt, RegNonTxblAmt As String
-    Public RegPaytTyp As String
+    Public RegPaytTyp, SCON, OffPRWrkr, StrPostGradLoan, WorkPlacePC, PFTDSMP, PFTDSPP, PFTDSAP As String
+    Public PFTDShPP, PFTDSL, PFTDSPBP, PFTDSNCP, PFTDBenTaxedViaPR, PFTDEmpeePenContsUPNA As String
+    Public PFTDEmpeePenContsNUPNA, PFTDPGLoan, PNonNICTermPayt, PFTDNILetter, PFTDLEL, PFTDLELToPT As String
+    Public PFTDPTToUEL, PFTDEmployerNI, PFTDEmployeeNI, PFTDGrossForNI As String
 
     Private o_PRID As Long
     Private o_PaymentToNonInd, o_Ttl, o_Fore1, o_Fore2, o_Initials, o_Sur, o_Gender, o_BirthDate As String
@@ -290,7 +293,11 @@ Public Class Employee
         P45TotalTax = "" : P45LeavingDate = "" : StartingForm = "" : regPayAmount = "" : IsRegHours = ""
         RegNoHours = "" : RegHourRate = "" : IsRegDays = "" : RegNoDays = "" : RegDayRate = ""
         TaxWkOfApptOfDirector = "" : PFTDTaxYearEndDate = "" : PFTDGross = "" : PFTDTax = "" : RegTxblAmt = ""
-        RegNonTxblAmt = "" : RegPaytTyp = ""
+        RegNonTxblAmt = "" : RegPaytTyp = "" : SCON = "" : OffPRWrkr = "" : StrPostGradLoan = ""
+        WorkPlacePC = "" : PFTDSMP = "" : PFTDSPP = "" : PFTDSAP = "" : PFTDShPP = "" : PFTDSL = ""
+        PFTDSPBP = "" : PFTDSNCP = "" : PFTDBenTaxedViaPR = "" : PFTDEmpeePenContsUPNA = ""
+        PFTDEmpeePenContsNUPNA = "" : PFTDPGLoan = "" : PNonNICTermPayt = "" : PFTDNILetter = "" : PFTDLEL = ""
+        PFTDLELToPT = "" : PFTDPTToUEL = "" : PFTDEmployerNI = "" : PFTDEmployeeNI = "" : PFTDGrossForNI = ""
         SetOrigs()
     End Sub
 

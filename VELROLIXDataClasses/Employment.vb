@@ -13,7 +13,10 @@ Public Class Employment
     Public TrivialCommutationPayment, TCPType, SCON, UCFPLSNonTax, UCFPLSTot, UseEmeTaxCode, PaytTyp As String
     Public NILV As NILettersV()
     Public SSPID, SMPID, OSPPID, ASPPID, SAPID As Long()
-    Public ExtRef As String
+    Public ExtRef, IsDirector, DirectorsNIC, DRIncome, slPlanType, DEA, OnStrike As String
+    Public BenefitsTaxedViaPayroll, EmpeeContribnsPaid, EmpeeContribnsNotPaid As String
+    Public ItemsSubjectToClass1NIC, StudentLoanRecovered, PostGradLoan, SSPYTD, SMPYTD, OSPPYTD As String
+    Public SAPYTD, ASPPYTD, ShPPYTD, SPBPYTD, SNCPYTD, NonNICTermPayt As String
 
     Private o_EmpID As Long
     Private o_FPSSubmitted, o_Refunded As Boolean
@@ -230,6 +233,11 @@ Public Class Employment
         PayAfterStatDedns = "" : TaxDeductedOrRefunded = "" : TrivialCommutationPayment = "" : TCPType = ""
         SCON = "" : UCFPLSNonTax = "" : UCFPLSTot = "" : UseEmeTaxCode = "" : PaytTyp = "" : NILV = Nothing
         SSPID = Nothing : SMPID = Nothing : OSPPID = Nothing : ASPPID = Nothing : SAPID = Nothing : ExtRef = ""
+        IsDirector = "" : DirectorsNIC = "" : DRIncome = "" : slPlanType = "" : DEA = "" : OnStrike = ""
+        BenefitsTaxedViaPayroll = "" : EmpeeContribnsPaid = "" : EmpeeContribnsNotPaid = ""
+        ItemsSubjectToClass1NIC = "" : StudentLoanRecovered = "" : PostGradLoan = "" : SSPYTD = "" : SMPYTD = ""
+        OSPPYTD = "" : SAPYTD = "" : ASPPYTD = "" : ShPPYTD = "" : SPBPYTD = "" : SNCPYTD = ""
+        NonNICTermPayt = ""
         SetOrigs()
     End Sub
 

@@ -65,4 +65,24 @@ Public Class NestEmployer
         SetOrigs()
     End Sub
 
+    ''' <summary>
+    ''' A record not yet saved with nothing entered in it.
+    ''' </summary>
+    Public ReadOnly Property IsBlank As Boolean
+        Get
+            Return NESTEmployerID <= 0 AndAlso NESTEmployerReferenceNumber = "" AndAlso OrganizationName = "" AndAlso
+                NESTUserID = "" AndAlso NESTPassword = "" AndAlso PAYEOffNo = "" AndAlso PAYEOffRef = ""
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when any field differs from its value at the last SetOrigs.
+    ''' </summary>
+    Public ReadOnly Property IsTouched As Boolean
+        Get
+            Return Touched_NESTEmployerReferenceNumber OrElse Touched_OrganizationName OrElse Touched_EmployerStatus OrElse
+                Touched_NESTUserID OrElse Touched_NESTPassword OrElse Touched_PAYEOffNo OrElse Touched_PAYEOffRef
+        End Get
+    End Property
+
 End Class
