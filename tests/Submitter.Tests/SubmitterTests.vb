@@ -9,18 +9,21 @@ Imports Xunit
 Public Class SubmitterTests
     Implements IDisposable
 
-    Private Shared ReadOnly GatewayStarted As Boolean = StartGateway()
-    Private Const URL As String = "http://127.0.0.1:8731/submission"
+    Private Shared ReadOnly URL As String = StartGateway()
     Private ReadOnly AppData As String = Path.Combine(Path.GetTempPath(), "SubmitterTests" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Fldr As String = Path.Combine(AppData, "FPS") & Path.DirectorySeparatorChar
 
-    Private Shared Function StartGateway() As Boolean
-        Gateway.Gateway.Start()
-        Return True
+    ''' <summary>The stand-in on a free port of 127.0.0.1, so a gateway already running on its usual port does not clash.</summary>
+    Private Shared Function StartGateway() As String
+        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        L.Start()
+        Dim Port As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port
+        L.Stop()
+        Gateway.Gateway.Start("http://127.0.0.1:" & Port & "/")
+        Return "http://127.0.0.1:" & Port & "/submission"
     End Function
 
     Public Sub New()
-        Assert.True(GatewayStarted)
         Directory.CreateDirectory(Fldr)
         Dim DB As String = Path.Combine(AppData, "Settings", "Database")
         Directory.CreateDirectory(DB)
