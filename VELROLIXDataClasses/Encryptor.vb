@@ -3,15 +3,16 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>
-''' Encrypts the credentials and details that are stored in the database. AES-256 in CBC mode with a
-''' key derived from the password by PBKDF2 (Rfc2898DeriveBytes); a fresh salt and IV each time, so
-''' the same text encrypts differently on every call. The result is Base64 of salt, IV and cipher
-''' text. An empty string stays empty both ways.
+''' Encrypts the credentials and details that are stored in the database: AES-256 (CBC) and an
+''' HMAC-SHA256 over the result, both keyed from the password by PBKDF2 (Rfc2898DeriveBytes) with a
+''' fresh salt each time, so the same text encrypts differently on every call. The stored text is
+''' Base64 of salt, IV, cipher text and HMAC. An empty string stays empty both ways.
 ''' </summary>
 Public Class Encryptor
 
     Private Const SaltLen As Integer = 16
     Private Const IVLen As Integer = 16
+    Private Const MacLen As Integer = 32
     Private Const Iterations As Integer = 10000
 
     Public Function EncryptString(ByVal Text As String, ByVal Password As String) As String
@@ -20,49 +21,64 @@ Public Class Encryptor
         Using R As RandomNumberGenerator = RandomNumberGenerator.Create()
             R.GetBytes(Salt)
         End Using
-        Using A As Aes = NewAes(Password, Salt)
+        Dim AesKey As Byte() = Nothing, MacKey As Byte() = Nothing
+        DeriveKeys(Password, Salt, AesKey, MacKey)
+        Using A As Aes = Aes.Create()
+            A.Key = AesKey
             A.GenerateIV()
             Using MS As New MemoryStream()
-                MS.Write(Salt, 0, Salt.Length)
-                MS.Write(A.IV, 0, A.IV.Length)
-                Using CS As New CryptoStream(MS, A.CreateEncryptor(), CryptoStreamMode.Write)
-                    Dim B As Byte() = Encoding.UTF8.GetBytes(Text)
-                    CS.Write(B, 0, B.Length)
-                    CS.FlushFinalBlock()
-                    Return Convert.ToBase64String(MS.ToArray())
+                MS.Write(Salt, 0, SaltLen)
+                MS.Write(A.IV, 0, IVLen)
+                Using E As ICryptoTransform = A.CreateEncryptor()
+                    Dim P As Byte() = Encoding.UTF8.GetBytes(Text)
+                    Dim C As Byte() = E.TransformFinalBlock(P, 0, P.Length)
+                    MS.Write(C, 0, C.Length)
                 End Using
+                Using H As New HMACSHA256(MacKey)
+                    Dim Mac As Byte() = H.ComputeHash(MS.ToArray())
+                    MS.Write(Mac, 0, MacLen)
+                End Using
+                Return Convert.ToBase64String(MS.ToArray())
             End Using
         End Using
     End Function
 
     ''' <summary>
-    ''' Text that was not made by EncryptString with the same password throws (FormatException or
-    ''' CryptographicException).
+    ''' Text that EncryptString did not make with the same password throws: FormatException when it
+    ''' is not Base64, CryptographicException otherwise.
     ''' </summary>
     Public Function DecryptString(ByVal Text As String, ByVal Password As String) As String
         If Text = "" Then Return ""
         Dim B As Byte() = Convert.FromBase64String(Text)
-        If B.Length < SaltLen + IVLen Then Throw New CryptographicException("The encrypted text is too short.")
+        Dim CLen As Integer = B.Length - SaltLen - IVLen - MacLen
+        If CLen <= 0 Then Throw New CryptographicException("The encrypted text is too short.")
         Dim Salt(SaltLen - 1) As Byte, IV(IVLen - 1) As Byte
         Array.Copy(B, 0, Salt, 0, SaltLen)
         Array.Copy(B, SaltLen, IV, 0, IVLen)
-        Using A As Aes = NewAes(Password, Salt)
+        Dim AesKey As Byte() = Nothing, MacKey As Byte() = Nothing
+        DeriveKeys(Password, Salt, AesKey, MacKey)
+        Using H As New HMACSHA256(MacKey)
+            Dim Mac As Byte() = H.ComputeHash(B, 0, B.Length - MacLen)
+            Dim Diff As Integer = 0
+            For i As Integer = 0 To MacLen - 1
+                Diff = Diff Or (Mac(i) Xor B(B.Length - MacLen + i))
+            Next
+            If Diff <> 0 Then Throw New CryptographicException("Wrong password, or the encrypted text was changed.")
+        End Using
+        Using A As Aes = Aes.Create()
+            A.Key = AesKey
             A.IV = IV
             Using D As ICryptoTransform = A.CreateDecryptor()
-                Dim P As Byte() = D.TransformFinalBlock(B, SaltLen + IVLen, B.Length - SaltLen - IVLen)
-                Return Encoding.UTF8.GetString(P)
+                Return Encoding.UTF8.GetString(D.TransformFinalBlock(B, SaltLen + IVLen, CLen))
             End Using
         End Using
     End Function
 
-    Private Shared Function NewAes(ByVal Password As String, ByVal Salt As Byte()) As Aes
-        Dim A As Aes = Aes.Create()
-        A.Mode = CipherMode.CBC
-        A.Padding = PaddingMode.PKCS7
+    Private Shared Sub DeriveKeys(ByVal Password As String, ByVal Salt As Byte(), ByRef AesKey As Byte(), ByRef MacKey As Byte())
         Using K As New Rfc2898DeriveBytes(If(Password, ""), Salt, Iterations)
-            A.Key = K.GetBytes(32)
+            AesKey = K.GetBytes(32)
+            MacKey = K.GetBytes(32)
         End Using
-        Return A
-    End Function
+    End Sub
 
 End Class
