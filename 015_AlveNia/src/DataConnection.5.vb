@@ -681,14 +681,12 @@ Partial Public Class DataConnection
 
     End Sub
 
-    ' The Enc* payroll columns hold their values encrypted with Enc_PWD; an empty value stays empty.
+    ' The Enc* payroll columns hold their values encrypted with Enc_PWD.
     Private Function Encrypt(ByVal Enc As Encryptor, ByVal S As String) As String
-        If S = "" Then Return ""
         Return Enc.EncryptString(S, Enc_PWD)
     End Function
 
     Private Function Decrypt(ByVal Enc As Encryptor, ByVal S As String) As String
-        If S = "" Then Return ""
         Return Enc.DecryptString(S, Enc_PWD)
     End Function
 

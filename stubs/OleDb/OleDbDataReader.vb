@@ -48,7 +48,13 @@ Namespace Global.System.Data.OleDb
         ''' declared type, and a stored date in it comes back as a Date, as from Jet.
         ''' </summary>
         Public Function GetValue(ByVal ordinal As Integer) As Object
-            Dim V As Object = R.GetValue(ordinal)
+            Dim V As Object
+            Try
+                V = R.GetValue(ordinal)
+            Catch ex As FormatException
+                ' Text in a date column that is no date (Jet refuses to store it) reads as the text.
+                Return R.GetString(ordinal)
+            End Try
             If TypeOf V Is String AndAlso R.GetDataTypeName(ordinal) = "" Then
                 Dim D As Date
                 If JetSql.IsStoredDate(CStr(V)) AndAlso Date.TryParse(CStr(V), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, D) Then Return D
