@@ -949,10 +949,10 @@ Public Class frmSetup
                 wReq.Proxy = Nothing
             Case VELROLIXProxySet.Settings.ProxyOptions.DefaultProxy
                 wReq.Proxy = New Net.WebProxy(VELROLIXProxySet.DefaultProxys.GetProxyServerName,
-                                              Val(VELROLIXProxySet.DefaultProxys.GetProxyServerPort))
+                                              CInt(Val(VELROLIXProxySet.DefaultProxys.GetProxyServerPort)))
             Case VELROLIXProxySet.Settings.ProxyOptions.ApplicationStored
                 wReq.Proxy = New Net.WebProxy(VELROLIXProxySet.Settings.ProxyServer(Properties.UserSettingsFile),
-                                          Val(VELROLIXProxySet.Settings.ProxyPort(Properties.UserSettingsFile)))
+                                          CInt(Val(VELROLIXProxySet.Settings.ProxyPort(Properties.UserSettingsFile))))
         End Select
         If Body <> "" Then wReq.Method = "POST" : wReq.ContentType = "application/xml" Else wReq.Method = "GET"
         ' The body is written here, so the caller only has to call GetResponse.
