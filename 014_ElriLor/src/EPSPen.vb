@@ -1056,10 +1056,10 @@ Partial Public Class EPSPen
             PIAFDMonth.Focus()
         ElseIf PIAFDDate >= PIATDDate Then
             MsgBox("Please make sure that the [Period Of Inactivity From Date] is before [Period Of Inactivity To Date].", MsgBoxStyle.Exclamation, "   Invalid Values")
-        ElseIf Day(PIAFDDate) <> 6 Then
+        ElseIf DateAndTime.Day(PIAFDDate) <> 6 Then
             MsgBox("Please make sure that the [Period Of Inactivity From Date] is the 6th of  the relevant month.", MsgBoxStyle.Exclamation, "   Invalid Values")
             PIAFDMonth.Focus()
-        ElseIf Day(PIATDDate) <> 5 Then
+        ElseIf DateAndTime.Day(PIATDDate) <> 5 Then
             MsgBox("Please make sure that the [Period Of Inactivity To Date] is the 5th of  the relevant month.", MsgBoxStyle.Exclamation, "   Invalid Values")
             PIATDMonth.Focus()
         ElseIf PIATDDate.AddMonths(-12) > PIAFDDate Then

@@ -438,7 +438,7 @@ Public Class EXB
             ' Checked means ceased schemes are listed as well as live ones.
             IncLive = False
         End If
-        DataCon.PopulatePRLst(lstPayroll, , , IncLive)
+        DataCon.PopulatePRLst(lstPayroll, "", "", IncLive)
     End Sub
 
     Private Sub FindBtn_Click(sender As Object, e As EventArgs) Handles FindBtn.Click

@@ -1247,7 +1247,7 @@ Public Class EYUWizard
     ' NICPage is 1-based while the NICLetter list is 0-based, hence the −1. ChekcNIL is called
     ' first so the entry for the current page exists before it is indexed, as in
     ' LoadWizNICDetails.
-    With m_Data.NICLetter(NICPage - 1)
+    With m_Data.NIL(NICPage - 1)
       .EtNILnVNIletter = frm.NILetter
       ' SCON is kept only up to the 2016 year end. From 2017 the field is hidden, and its text is
       ' not copied into the entry.
@@ -1301,7 +1301,7 @@ Public Class EYUWizard
   Private Function ValidateWizNICDetails(frm As WizNIC) As Boolean
     SaveWizNICDetails(frm)
     Dim Res As Boolean = False
-    With m_Data.NICLetter(NICPage - 1)
+    With m_Data.NIL(NICPage - 1)
       ' A page with nothing entered passes without any checks, so an extra page opened with Next
       ' can be left empty. The duplicate-letter check below is then skipped for that page.
       If .IsBlank Then
@@ -1662,11 +1662,11 @@ Public Class EYUWizard
     Dim Res As Boolean = True
 
     For i = 0 To m_Data.NILCount - 1
-      If Coll.Contains(m_Data.NICLetter(i).EtNILnVNIletter) Then
+      If Coll.Contains(m_Data.NIL(i).EtNILnVNIletter) Then
         Res = False
         Exit For
       Else
-        Coll.Add(m_Data.NICLetter(i).EtNILnVNIletter, m_Data.NICLetter(i).EtNILnVNIletter)
+        Coll.Add(m_Data.NIL(i).EtNILnVNIletter, m_Data.NIL(i).EtNILnVNIletter)
       End If
     Next
     Coll.Clear()
@@ -1782,7 +1782,7 @@ Public Class EYUWizard
       ClNo = SetTBTops(ClNo, frm.lblEmpeeNI, frm.PEmpeeNI, frm.CEmpeeNI, frm.AEmpeeNI)
     End If
 
-    With m_Data.NICLetter(NICPage - 1)
+    With m_Data.NIL(NICPage - 1)
       frm.NILetter = .EtNILnVNIletter
       If UseTaxYearEnd <= 2016 Then frm.SCON.Text = .ETNILnVSCON
       frm.PtoLEL.Text = Converters.FormatC(.PrevEtNILnVAtLEL)

@@ -653,7 +653,7 @@ L0:
         If chkIncCeased.Checked Then
             ExclCeased = False
         End If
-        DataCon.PopulatePRLst(lstPayroll,,, ExclCeased)
+        DataCon.PopulatePRLst(lstPayroll, "", "", ExclCeased)
     End Sub
     Private Sub FindBtn_Click(sender As Object, e As EventArgs) Handles FindBtn.Click
         Dim SP As New SelectPayroll

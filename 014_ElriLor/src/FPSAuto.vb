@@ -281,7 +281,7 @@ Close_Form:
 
         If chkIncCeased.Checked Then OnlyCrnt = False
 
-        DataCon.PopulatePRLst(lstPayroll, , , OnlyCrnt, , True)
+        DataCon.PopulatePRLst(lstPayroll, "", "", OnlyCrnt, True)
 
     End Sub
 

@@ -65,7 +65,7 @@ Module Misc
 
     End Function
     'Validate IR Marks for list of files where there is no ListView used to display files - for convience - adds valid ones to submit to SubRV array
-    Public Function ValidateIRMarks1(DocTyp As String, ByVal ValidateIRMark As Boolean, ByVal Fldr As String, ByVal P() As String, IRMark() As String, ByRef SubRV() As Boolean, ByRef NoToSub As Integer, Inc As [Delegate].IncFileProg, Canceller As Canceller) As Boolean
+    Public Function ValidateIRMarks1(DocTyp As String, ByVal ValidateIRMark As Boolean, ByVal Fldr As String, ByVal P() As String, IRMark() As String, ByRef SubRV() As Boolean, ByRef NoToSub As Integer, Optional Inc As [Delegate].IncFileProg = Nothing, Optional Canceller As Canceller = Nothing) As Boolean
         Dim SubDt As String = ""
         Dim SubOutcome As String = ""
         Dim df As String

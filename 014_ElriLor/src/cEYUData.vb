@@ -876,7 +876,7 @@ Public Class cEYUData
     ''' This is the default property, so an instance can be indexed directly, as obj(i), to get a
     ''' line.
     ''' </summary>
-    Default Public ReadOnly Property NICLetter(i As Integer) As cNILtr
+    Default Public ReadOnly Property NIL(i As Integer) As cNILtr
         Get
             ' A negative or too-large index returns Nothing instead of throwing, so callers must
             ' test the result. With no lines at all, every index returns Nothing.
