@@ -39,7 +39,7 @@ Public Module LicenceServer
                 Using R As New StreamReader(C.Request.InputStream)
                     Body = R.ReadToEnd()
                 End Using
-                Ans = Answer(Path, Web.HttpUtility.ParseQueryString(Body))
+                If Body.TrimStart().StartsWith("<") Then Ans = AnswerXml(Body) Else Ans = Answer(Path, Web.HttpUtility.ParseQueryString(Body))
             End If
             Dim B() As Byte = Text.Encoding.UTF8.GetBytes(Ans)
             C.Response.StatusCode = Status
@@ -64,6 +64,34 @@ Public Module LicenceServer
         Dim Msg As String = "Licence " & F("LicNo") & " (serial " & F("SerNo") & ", " & F("AppRef") & ") is not registered with this server"
         If Action = "Revoke" Then Msg &= "; there is nothing to revoke"
         Return Refuse(101, Msg)
+    End Function
+
+    ''' <summary>
+    ''' The settings window's licence request (Root/App with Option REQLIC), refused in the form it
+    ''' reads: Root/App/Error.
+    ''' </summary>
+    Private Function AnswerXml(ByVal Body As String) As String
+        Dim Msg As String
+        Try
+            Dim App As Xml.XmlNode
+            Dim Doc As New Xml.XmlDocument
+            Doc.LoadXml(Body)
+            App = Doc.SelectSingleNode("Root/App")
+            If App Is Nothing OrElse App.SelectSingleNode("Option")?.InnerText <> "REQLIC" Then
+                Msg = "Unknown request"
+            ElseIf App.SelectSingleNode("Serial")?.InnerText & "" = "" OrElse App.SelectSingleNode("Licence")?.InnerText & "" = "" Then
+                Msg = "No licence was sent"
+            Else
+                Msg = "Licence " & App.SelectSingleNode("Licence").InnerText & " (serial " & App.SelectSingleNode("Serial").InnerText &
+                      ", " & App.SelectSingleNode("Ref")?.InnerText & ") is not registered with this server; no licence can be issued"
+            End If
+        Catch Ex As Xml.XmlException
+            Msg = "The request is not well-formed XML"
+        End Try
+        Console.WriteLine(Now.ToString("s") & " refused: " & Msg)
+        Dim R As New Xml.XmlDocument
+        R.AppendChild(R.CreateElement("Root")).AppendChild(R.CreateElement("App")).AppendChild(R.CreateElement("Error")).InnerText = Msg
+        Return R.OuterXml
     End Function
 
     Private Function Refuse(ByVal No As Integer, ByVal Msg As String) As String
