@@ -8,33 +8,33 @@ Imports Microsoft.Office.Interop
 Public Module ColMatching
 
     ''' <summary>
-    ''' A field: its heading (Nm), another heading it is also known by (AltNm), its kind, and the
-    ''' sheet column paired with it (SrcCol, an index into the importer's SCols, -1 when none).
+    ''' A field: its heading (Nm), all the headings it is known by (Nms, Nm first), its kind, and
+    ''' the sheet column paired with it (SrcCol, an index into the importer's SCols, -1 when none).
     ''' </summary>
     Public Structure Frmts
         Public Nm As String
-        Public AltNm As String
+        Public Nms() As String
         Public Typ As String
         Public SrcCol As Integer
         Public SrcName As String
     End Structure
 
-    Public Sub AddFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, Nm As String, Optional AltNm As String = "")
-        AddField(DCols, DC, Keys, Fld, Nm, AltNm, "")
+    Public Sub AddFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, ParamArray Nms() As String)
+        AddField(DCols, DC, Keys, Fld, Nms, "")
     End Sub
 
-    Public Sub AddDFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, Nm As String, Optional AltNm As String = "")
-        AddField(DCols, DC, Keys, Fld, Nm, AltNm, "D")
+    Public Sub AddDFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, ParamArray Nms() As String)
+        AddField(DCols, DC, Keys, Fld, Nms, "D")
     End Sub
 
-    Public Sub AddCFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, Nm As String, Optional AltNm As String = "")
-        AddField(DCols, DC, Keys, Fld, Nm, AltNm, "C")
+    Public Sub AddCFrmt(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, ParamArray Nms() As String)
+        AddField(DCols, DC, Keys, Fld, Nms, "C")
     End Sub
 
-    Private Sub AddField(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, Nm As String, AltNm As String, Typ As String)
+    Private Sub AddField(ByRef DCols() As Frmts, ByRef DC As Integer, ByRef Keys As Collection, Fld As String, Nms() As String, Typ As String)
         ReDim Preserve DCols(DC)
-        DCols(DC).Nm = Nm
-        DCols(DC).AltNm = AltNm
+        DCols(DC).Nm = Nms(0)
+        DCols(DC).Nms = Nms
         DCols(DC).Typ = Typ
         DCols(DC).SrcCol = -1
         DCols(DC).SrcName = ""
@@ -43,14 +43,14 @@ Public Module ColMatching
     End Sub
 
     ''' <summary>
-    ''' The index in DCols of the field whose heading or other heading is N, ignoring case and
-    ''' spaces; -1 when there is none.
+    ''' The index in DCols of the field known by the heading N, ignoring case and spaces; -1 when
+    ''' there is none.
     ''' </summary>
     Public Function GetColID(DCols() As Frmts, N As String) As Integer
         Dim H As String = Flat(N)
         If DCols IsNot Nothing Then
             For I As Integer = 0 To UBound(DCols)
-                If Flat(DCols(I).Nm) = H OrElse (DCols(I).AltNm <> "" AndAlso Flat(DCols(I).AltNm) = H) Then Return I
+                If Array.Exists(DCols(I).Nms, Function(F) Flat(F) = H) Then Return I
             Next
         End If
         Return -1
