@@ -112,6 +112,7 @@ Namespace Global.System.Data.OleDb
         End Property
     End Class
 
+    ''' <summary>Stands in for System.Data.OleDb.OleDbSchemaGuid: the index schema only.</summary>
     Public NotInheritable Class OleDbSchemaGuid
         Public Shared ReadOnly Indexes As New Guid("c8b5221e-5cf3-11ce-ade5-00aa0044773d")
     End Class
