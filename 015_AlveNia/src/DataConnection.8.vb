@@ -124,7 +124,7 @@ Partial Public Class DataConnection
                 End If
             End If
         Catch ex As Exception
-            ' dbReader is still Nothing if the failure came before get_FullEmployeesList returned,
+            ' dbReader is still Nothing if the failure came before FullEmployeesList returned,
             ' so it is tested before IsClosed is read.
             If Not (dbReader Is Nothing OrElse dbReader.IsClosed) Then
                 dbReader.Close()
@@ -331,7 +331,7 @@ Partial Public Class DataConnection
                 End If
             End If
         Catch ex As Exception
-            ' dbReader is still Nothing if get_ToBeSubmitedEmployeesList failed, so it is tested
+            ' dbReader is still Nothing if ToBeSubmitedEmployeesList failed, so it is tested
             ' before IsClosed is read.
             If Not (dbReader Is Nothing OrElse dbReader.IsClosed) Then
                 dbReader.Close()
