@@ -33,6 +33,7 @@ Public MustInherit Class frmDPSBase
         Controls.Add(lvNotices)
         Controls.Add(clbTypes)
         Controls.Add(cbPayroll)
+        Controls.Add(New Label With {.Text = "Payroll:", .Dock = DockStyle.Top, .Height = 18})
         Controls.Add(pnlButtons)
     End Sub
 
