@@ -2377,6 +2377,21 @@ Public Class EYUWizard
     If UseTaxYearEnd >= 2020 Then m_Data.HasPostGrad = frm.PGL
   End Sub
 
+  Private Sub LoadWizStarterDetails(frm As WizStarter)
+    frm(IsPensionData) = m_Data.StarterTyp
+    frm.StartDateTxt = m_Data.EtStrStartDate
+    frm.StarterDec = m_Data.EtStrStartDec
+    frm.EEACommCit = m_Data.EtStrSecondedEEACommCit
+    frm.EPM6 = m_Data.EtStrSecondedEPM6
+    frm.Sec183DayOrMore = m_Data.EtStrSecondedStayOver6Months
+    frm.Sec183DayLess = m_Data.EtStrSecondedStayLessThan6Months
+    frm.SecInOut = m_Data.EtStrSecondedInOutUK
+    frm.OccPenAmt = m_Data.EtStrOccPensionAmount
+    frm.IsBereaved = m_Data.EtStrOccPensionBereaved
+    frm.SL = m_Data.EtStrStudentLoan
+    If UseTaxYearEnd >= 2020 Then frm.PGL = m_Data.HasPostGrad
+  End Sub
+
   Private Function ValidateWizStarterDetails(frm As WizStarter) As Boolean
     SaveWizStarterDetails(frm)
     Dim Res As Boolean = False
