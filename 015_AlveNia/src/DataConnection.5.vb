@@ -681,13 +681,15 @@ Partial Public Class DataConnection
 
     End Sub
 
-    ' The Enc* payroll columns hold their values encrypted with Enc_PWD.
+    ' The Enc* payroll columns, with the key the Converter's step to version 15 encrypts them with.
+    Const PayrollPWD As String = "ENCRYPTION_KEY_PLACEHOLDER"
+
     Private Function Encrypt(ByVal Enc As Encryptor, ByVal S As String) As String
-        Return Enc.EncryptString(S, Enc_PWD)
+        Return Enc.EncryptString(S, PayrollPWD)
     End Function
 
     Private Function Decrypt(ByVal Enc As Encryptor, ByVal S As String) As String
-        Return Enc.DecryptString(S, Enc_PWD)
+        Return Enc.DecryptString(S, PayrollPWD)
     End Function
 
 End Class

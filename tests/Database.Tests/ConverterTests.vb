@@ -4,8 +4,19 @@ Imports Xunit
 Public Class ConverterTests
 
     <Fact>
-    Public Sub TakesBlankDatabaseToVersion16()
-        Using C As New SqliteConnection("Data Source=" & PayrollDb.Upgraded())
+    Public Sub TakesBlankDatabaseWithAPayrollToVersion16()
+        Dim D As String = PayrollDb.NewDataFiles()
+        ' A payroll kept before version 15, with its details in plain columns.
+        Using C As New SqliteConnection("Data Source=" & IO.Path.Combine(D, "Settings", "Database", "Blank Payrolls.mdb"))
+            C.Open()
+            Scalar(C, "INSERT INTO payrolls(payrollName, TaxRef, empName) VALUES('Acme', '123PA00045678', 'Acme Ltd')")
+        End Using
+        Dim Db As String = PayrollDb.Upgrade(D)
+        Dim PR As VELROLIXDataClasses.Payroll = Nothing
+        PayrollDb.Within(Sub() PR = New AlveNia.DataConnection(Db, "secret").GetPayroll(1))
+        Assert.Equal("123PA00045678", PR.TaxRef)
+        Assert.Equal("Acme Ltd", PR.empName)
+        Using C As New SqliteConnection("Data Source=" & Db)
             C.Open()
             Assert.Equal(16L, Scalar(C, "SELECT MAX(Number) FROM Version"))
             ' 14 to 15 moved the payroll details into Enc columns and dropped the plain ones.

@@ -26,7 +26,10 @@ Friend Module PayrollDb
 
     ''' <summary>The upgraded Payrolls.mdb of a new data folder.</summary>
     Function Upgraded() As String
-        Dim D As String = NewDataFiles()
+        Return Upgrade(NewDataFiles())
+    End Function
+
+    Function Upgrade(ByVal D As String) As String
         Dim OK As Boolean
         Within(Sub() OK = New LantaLio.Converter(D, False, "secret").BeginDBOnly())
         Assert.True(OK)
