@@ -35,10 +35,11 @@ Namespace Global.System.Data.OleDb
             S = Regex.Replace(S, "\bDELETE\s+(\w+\.)?\*\s*FROM\b", "DELETE FROM", RxOpt)
             ' [t]![c] and t!c
             S = Regex.Replace(S, "(?<=[\]\w])!(?=[\[\w])", ".")
-            ' & joins strings in Jet (no statement here means a bitwise AND), and Jet compares the
-            ' joined text without regard to case.
+            ' & joins strings in Jet (no statement here means a bitwise AND), taking Null as "", and
+            ' Jet compares the joined text without regard to case.
             Const Opd As String = "(?:\[[^\]]*\]|@?\w+|\x01\d+\x01)(?:\.(?:\[[^\]]*\]|\w+))?"
-            S = Regex.Replace(S, Opd & "(?:\s*&\s*" & Opd & ")+", Function(M As Match) M.Value.Replace("&", "||") & " COLLATE NOCASE")
+            S = Regex.Replace(S, Opd & "(?:\s*&\s*" & Opd & ")+",
+                Function(M As Match) String.Join(" || ", M.Value.Split("&"c).Select(Function(O) "IFNULL(" & O.Trim() & ", '')")) & " COLLATE NOCASE")
             S = Regex.Replace(S, "(?<=(=|<>|<|>)\s*)\b(TRUE|YES)\b", "1", RxOpt)
             S = Regex.Replace(S, "(?<=(=|<>|<|>)\s*)\b(FALSE|NO)\b", "0", RxOpt)
             S = IsNullCalls(S)
