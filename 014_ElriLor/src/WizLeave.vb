@@ -147,14 +147,22 @@ Public Class WizLeave
       TCP3.Text = ""
     End If
   End Sub
-  Private Sub FDText_KeyPress( ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs ) Handles FDTaxable.KeyPress, FDNonTaxable.KeyPress
-    WizardValidation.ValidateAmountTB(CType(sender, TextBox), e)
+  Private Sub FDText_KeyPress( ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs ) Handles FDTaxable.KeyPress, FDNonTaxable.KeyPress, lblFDTaxable.KeyPress, lblFDNonTaxable.KeyPress
+    WizardValidation.ValidateAmountTB(FDBox(sender), e)
   End Sub
+  ''' <summary>
+  ''' The drawdown box an event is for: the box itself, or the box its label names.
+  ''' </summary>
+  Private Function FDBox( ByVal sender As Object ) As TextBox
+    If sender Is lblFDTaxable Then Return FDTaxable
+    If sender Is lblFDNonTaxable Then Return FDNonTaxable
+    Return CType(sender, TextBox)
+  End Function
   ''' <summary>
   ''' Shared by both drawdown boxes; the box is taken from sender.
   ''' </summary>
-  Private Sub FDText_Validating( ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs ) Handles FDTaxable.Validating, FDNonTaxable.Validating
-    Dim oTB As TextBox = CType(sender, TextBox)
+  Private Sub FDText_Validating( ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs ) Handles FDTaxable.Validating, FDNonTaxable.Validating, lblFDTaxable.Validating, lblFDNonTaxable.Validating
+    Dim oTB As TextBox = FDBox(sender)
     If oTB.Text = "" Then Return
     If WizardValidation.IsNumber(oTB.Text, True) Then
       oTB.Text = Converters.CFSDec(oTB.Text)
