@@ -10,7 +10,7 @@ Imports VELROLIXDataClasses
 
 Public Class cNestImport
     Inherits _IImport
-    Private Const NestPWD As String = "NEST_ENCRYPTION_KEY"
+    Private Const NestPWD As String = "ENCRYPTION_KEY_PLACEHOLDER"
     Public AdvSettings As VELROLIXAdvancedSettings.AdvSettings
     Public DataCon As DataConnection
     Public xmlPath As String
@@ -291,7 +291,7 @@ Public Class cNestImport
 
             ' Passing Not IncHdrs sets the row offset so the first record is reported as row 2
             ' when a header row comes before it, otherwise as row 1.
-            Validation(R, RC, E, EC, Not IncHdrs, DataCon.PopulatePRList())
+            Validation(R, RC, E, EC, Not IncHdrs, DataCon.PopulateNestIDList())
 
             ' Either show exceptions or import data
             If EC > 0 Then
