@@ -67,13 +67,13 @@ Public Module Locking
 
     End Function
 
-    Public Function LockFolder(ByVal Folder As String) As Boolean
+    Public Function LockFolder(ByVal Folder As String, Optional ByVal Nm As String = "") As Boolean
 
         'does what it says on the tin
 
         Dim LockFile As String = Folder
         If Not LockFile.EndsWith("\") Then LockFile += "\"
-        LockFile += "_LOCK.velrolix"
+        LockFile += Nm & "_LOCK.velrolix"
 
         Dim FS As System.IO.FileStream = Nothing
         LockFolder = False
@@ -103,13 +103,13 @@ Public Module Locking
 
     End Function
 
-    Public Sub UnlockFolder(ByVal Folder As String)
+    Public Sub UnlockFolder(ByVal Folder As String, Optional ByVal Nm As String = "")
 
         'does what it says on the tin
 
         Dim LockFile As String = Folder
         If Not LockFile.EndsWith("\") Then LockFile += "\"
-        LockFile += "_LOCK.velrolix"
+        LockFile += Nm & "_LOCK.velrolix"
 
         Dim FS As System.IO.FileStream = Nothing
 
@@ -136,6 +136,36 @@ Public Module Locking
 
 
     End Sub
+
+    ''' <summary>
+    ''' Locks one job (PAYROLL, DPS, NESTEMPLOYERS ...) on the payroll file, with a lock file of that
+    ''' name beside it, so two users sharing the payroll file do not run it at once.
+    ''' </summary>
+    Public Function LockPRFile(ByVal Typ As String) As Boolean
+        LockPRFile = LockFolder(PRFileFolder, Typ)
+        If LockPRFile AndAlso Not HeldLocks.Contains(Typ) Then HeldLocks.Add(Typ)
+    End Function
+
+    Public Sub UnlockPRFile(ByVal Typ As String)
+        UnlockFolder(PRFileFolder, Typ)
+        HeldLocks.Remove(Typ)
+    End Sub
+
+    ''' <summary>
+    ''' Releases every payroll file lock this program still holds.
+    ''' </summary>
+    Public Sub ClearLock()
+        For Each Typ As String In HeldLocks.ToArray
+            UnlockPRFile(Typ)
+        Next
+    End Sub
+
+    Private ReadOnly HeldLocks As New List(Of String)
+
+    Private Function PRFileFolder() As String
+        Dim P As String = PayrollsFile
+        Return Left(P, Math.Max(InStrRev(P, "\"), InStrRev(P, "/")))
+    End Function
 
     Public Class [lock]
         Public Property UserName As String

@@ -181,6 +181,22 @@ Public Module MoveXSL
         MoveFile("EPS 20-21", F)
     End Sub
 
+    Public Sub MoveEXB()
+        Dim F As String = Folder("EXB")
+        MoveFile("HMRCReceipt", F)
+    End Sub
+
+    ''' <summary>
+    ''' The payroll edition's FPS and EPS folders take the same support files as the others.
+    ''' </summary>
+    Public Sub MoveDFPS()
+        MoveFPS()
+    End Sub
+
+    Public Sub MoveDEPS()
+        MoveEPS()
+    End Sub
+
     Public Sub MoveNESTAE()
         Dim F As String = NESTAEFolder
     End Sub

@@ -53,6 +53,11 @@ Module PropertyFunctions
     Public Const QUIT_VALIDATION = AUTO_XPATH & "Quit/Validation"
     Public Const QUIT_SUBMISSION = AUTO_XPATH & "Quit/Submission"
     Public Const PAYROLL_FLDR = "Payroll"
+    Public Const RootPath_AutoFolder_Settings = AUTO_XPATH
+    Public Const RootPath_AutoFolder_Settings__Folder = AUTO_XPATH & "Folder/"
+    Public Const RootPath_AutoFolder_Settings__Merge = AUTO_XPATH & "Merge/"
+    Public Const RootPath_AutoFolder_Settings__Email = AUTO_XPATH & "Email/"
+    Public Const RootPath_AutoFolder_Settings__Quit = AUTO_XPATH & "Quit/"
 
     Public CurrentTaxYearStartDate As Date
 
@@ -168,7 +173,7 @@ Module PropertyFunctions
         End Set
     End Property
 
-    Public Property String_Setting(nm As String, IsDir As Boolean) As String
+    Public Property String_Setting(nm As String, Optional IsDir As Boolean = False) As String
         Get
             Dim res = UserSettings(m_UserSettingsFile, nm)
             ' For folders, one trailing backslash is dropped only when the value is longer than 3

@@ -7,7 +7,7 @@ Module SubStats
         Dim res = False
         ' The type sent is Typ alone when SurFix is empty, otherwise Typ-SurFix: "FPS" with "2"
         ' gives "FPS-2".
-        Dim subStats_h = JalriLix.SubmitStats.BuildXML(PropertyFunctions.PRODNM, PropertyFunctions.PRODVER, Typ & GlobalProcs.IIf(SurFix <> "", "-" & SurFix, ""), PropertyFunctions.AppRef, PropertyFunctions.LicNo, PropertyFunctions.SerNo, Stats.TON, Stats.TOR, Stats.RC, Stats.W1C, Stats.W2C, Stats.W4C, Stats.M1C, Stats.M6C, Stats.M3C, Stats.MAC, Stats.IOC, Stats.IRC, TESTINLIVE, SERVSTAT, Success, Status, CorrID, PinNo, Stats.ErrMsg)
+        Dim subStats_h = JalriLix.SubmitStats.BuildXML(PropertyFunctions.PRODNM, PropertyFunctions.PRODVER, Typ & GlobalProcs.IIf(SurFix <> "", "-" & SurFix, ""), PropertyFunctions.AppRef, PropertyFunctions.LicNo, PropertyFunctions.SerNo, Stats.TON, Stats.TOR, Stats.RC, Stats.W1C, Stats.W2C, Stats.W4C, Stats.M1C, Stats.M6C, Stats.M3C, Stats.MAC, Stats.IOC, Stats.IRC, GlobalProcs.SToB(TESTINLIVE), SERVSTAT, Success, Status, CorrID, PinNo, Stats.ErrMsg)
         ' The correlation ID is marked as sent only when SubmitXML succeeds. A failed send returns
         ' False and leaves it unmarked.
         If JalriLix.SubmitStats.SubmitXML(XMLPath, subStats_h, Use_Old_PRocedure, False, PropertyFunctions.UserSettingsFile) Then DataAcc.SetSubToServer(CorrID) : res = True
@@ -28,7 +28,7 @@ Module SubStats
     ''' </summary>
     Public Sub SubmitStatistics(ByRef Typ As String, Count As Long, TOR As String, TON As String, ErrMsg As String)
         Dim subStats_h = JalriLix.SubmitStats.BuildXML(PropertyFunctions.PRODNM, PropertyFunctions.PRODVER, Typ, AppRef, LicNo, SerNo, TON,
-                                                     TOR, CStr(Count), "", "", "", "", "", "", "", "", "", TESTINLIVE, SERVSTAT, True, "", "", PinNo, ErrMsg)
+                                                     TOR, CStr(Count), "", "", "", "", "", "", "", "", "", GlobalProcs.SToB(TESTINLIVE), SERVSTAT, True, "", "", PinNo, ErrMsg)
         JalriLix.SubmitStats.SubmitXML(XMLPath, subStats_h, Use_Old_PRocedure, False, PropertyFunctions.UserSettingsFile)
     End Sub
 End Module
