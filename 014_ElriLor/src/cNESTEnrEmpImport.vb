@@ -297,7 +297,7 @@ Public Class cNESTEnrEmpImport
             ' On the first employer the result is still Nothing, so k starts at 0.
             If GenerateXML2013 IsNot Nothing Then k = UBound(GenerateXML2013) + 1
             ReDim Preserve GenerateXML2013(k)
-            GenerateXML2013(k) = ""
+            GenerateXML2013.SetValue("", k)
             ReDim Preserve FN(k)
             FN(k) = ""
             ReDim Preserve FullPaths(k)
