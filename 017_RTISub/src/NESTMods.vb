@@ -269,7 +269,7 @@ Module NESTMods
 
         ' The delegate type of the submitter's parameter decides which ProcessExceptions overload
         ' AddressOf binds to.
-        HSDSubmitter.cNESTSubmit.fSubmitRequest(NESTSERVER, NESTUReqSetUpDets, ER, UserIDs, PWs,
+        VELROLIXSubmitter.cNESTSubmit.fSubmitRequest(NESTSERVER, NESTUReqSetUpDets, ER, UserIDs, PWs,
                                         PRODNM, PRODVER, Licensing.LicNo, Licensing.SerNo, Licensing.AppRef, SERVSTAT = "1", StatServer, xmlPath,
                                         Keys, NEST_GetSetupDetails, NESTAEFolder, AddressOf ProcessNESTFile, AddressOf ProcessExceptions, OwnerIDS, EName, Lst, UserSettingsFile)
 
