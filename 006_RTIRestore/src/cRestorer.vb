@@ -20,17 +20,20 @@ Friend Class cRestorer
     Public Const DriveRegExp As String = "^[a-zA-Z]:\\$"
     Public Const PathRegExp As String = "^[a-zA-Z]:(\\[^<>:\""/\\|\?\*]+)+\\?$"
     Public Const UNCRegExp As String = "^\\\\[^<>:\""/\\|\?\*]+\\[^<>:\""/\\|\?\*]+(\\[^<>:\""/\\|\?\*]+)*\\?$"
+    Public Const UnixPathRegExp As String = "^/([^<>:\""/\\|\?\*]+[/\\])*[^<>:\""/\\|\?\*]*$"
     ''' <summary>
-    ''' Each alternative is anchored separately. Examples that pass are "C:\", "C:\Backups\Weekly"
-    ''' and "\\server\share\dir".
+    ''' Each alternative is anchored separately. Examples that pass are "C:\", "C:\Backups\Weekly",
+    ''' "\\server\share\dir" and "/srv/backups/weekly".
     ''' </summary>
-    Public Const FullPathRegExp As String = "(" & DriveRegExp & ")|(" & PathRegExp & ")|(" & UNCRegExp & ")"
+    Public Const FullPathRegExp As String = "(" & DriveRegExp & ")|(" & PathRegExp & ")|(" & UNCRegExp & ")|(" & UnixPathRegExp & ")"
     ''' <summary>
     ''' The pause between steps is in milliseconds.
     ''' </summary>
     Public Const SleepInterval As Integer = 10
 
-    Protected Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Protected Shared Sub Sleep(ByVal dwMilliseconds As Integer)
+        Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 
 #End Region
 
@@ -86,7 +89,7 @@ Friend Class cRestorer
             Return TempRestoreLoc
         End Get
         Set(ByVal Value As String)
-            ' Anything that is not a drive root, a drive path or a UNC share path throws, so
+            ' Anything that is not a drive root, a drive path, a UNC share path or a Unix path throws, so
             ' relative paths are refused.
             If IsValidPath(Value) = False Then Throw New Exception("Invalid Restore Location")
             _RestoreLoc = Value
@@ -705,9 +708,10 @@ Friend Class cRestorer
     Protected Sub CreateFolderStruture(ByVal SFldr As String, ByVal DFldr As String)
         'Creates the subfolders
 
-        Dim strSFldr As String = SFldr
-        Dim strDFldr As String = DFldr
-        ' The trailing backslash is removed from both roots so that Replace swaps one folder
+        Dim strSFldr As String = IO.Path.GetFullPath(SFldr)
+        Dim strDFldr As String = IO.Path.GetFullPath(DFldr)
+        ' Both roots are written as full paths, as the listing below writes them (under Mono a "\"
+        ' becomes "/"), and the trailing backslash is removed so that Replace swaps one folder
         ' prefix for the other. For example, "E:\Bak\Documents\Letters" becomes the user documents
         ' folder plus "\Letters". Replace matches case-insensitively.
         If strSFldr.EndsWith("\") = True Then strSFldr = Mid(strSFldr, 1, Len(strSFldr) - 1)
@@ -727,8 +731,8 @@ Friend Class cRestorer
     Protected Sub CopyFiles(ByVal SFldr As String, ByVal DFldr As String)
         'Copies files in subfolders
 
-        Dim strSFldr As String = SFldr
-        Dim strDFldr As String = DFldr
+        Dim strSFldr As String = IO.Path.GetFullPath(SFldr)
+        Dim strDFldr As String = IO.Path.GetFullPath(DFldr)
         If strSFldr.EndsWith("\") = True Then strSFldr = Mid(strSFldr, 1, Len(strSFldr) - 1)
         If strDFldr.EndsWith("\") = True Then strDFldr = Mid(strDFldr, 1, Len(strDFldr) - 1)
         Dim strFldrLst As ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(SFldr, FileIO.SearchOption.SearchAllSubDirectories)
