@@ -58,17 +58,19 @@ Public Class FileLicense
         End Get
     End Property
 
+    ''' <summary>
+    ''' The folders of SerialRegPath with this system's separator, so that every file call sees the
+    ''' same path.
+    ''' </summary>
     Private ReadOnly Property LicFolder As String
         Get
-            Dim P As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-            If Not P.EndsWith("\") Then P &= "\"
-            Return P & m_SerialRegPath
+            Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Replace(m_SerialRegPath, "\", IO.Path.DirectorySeparatorChar))
         End Get
     End Property
 
     Private ReadOnly Property LicFile As String
         Get
-            Return LicFolder & "\Licence.xml"
+            Return IO.Path.Combine(LicFolder, "Licence.xml")
         End Get
     End Property
 
