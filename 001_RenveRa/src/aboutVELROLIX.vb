@@ -9,11 +9,10 @@ Friend Class aboutVELROLIX
     End Sub
 
     Private Sub aboutVELROLIX_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim L As New LinkLabel.Link
+        Dim L As New LinkLabel.Link(0, Me.LinkLabel1.Text.Length)
 
         L.Description = "support@vendor.example"
         L.Start = 0
-        L.Length = Me.LinkLabel1.Text.Length
         L.Name = "enquiries"
         L.LinkData = "mailto:support@vendor.example"
         L.Enabled = True
