@@ -75,7 +75,8 @@ Public Class FileLicense
     End Property
 
     ''' <summary>
-    ''' Reloads the licence file, so changes made by another program since are seen.
+    ''' Reloads the licence file, so changes made since by another program or another FileLicense
+    ''' are seen; every write reloads first and saves at once.
     ''' </summary>
     Public Sub UpdateLic()
         Doc = New Xml.XmlDocument
@@ -87,6 +88,7 @@ Public Class FileLicense
             Return Value("License", Name, DefVal)
         End Get
         Set(value As String)
+            UpdateLic()
             Me.Value("License", Name, "") = value
             Save()
         End Set
@@ -97,6 +99,7 @@ Public Class FileLicense
             Return Value(IIf(AddIn, "AddInSettings", "Settings"), Name, DefVal)
         End Get
         Set(value As String)
+            UpdateLic()
             Me.Value(IIf(AddIn, "AddInSettings", "Settings"), Name, "") = value
             Save()
         End Set
@@ -108,6 +111,7 @@ Public Class FileLicense
     ''' </summary>
     Public Sub WriteLicenseDetails(ByVal FullLicenseKey As String, ByVal LicenseKey As String, ByVal serialNo As String, ByVal usrNo As String,
                                    ByVal CurrExpDate As String, ByVal HasGotExpDate As String, ByVal HasCopied As String, ByVal PinNo As String)
+        UpdateLic()
         If FullLicenseKey <> "" Then Value("License", "FullLicenseKey", "") = FullLicenseKey
         If LicenseKey <> "" Then Value("License", "LicenseKey", "") = LicenseKey
         If serialNo <> "" Then Value("License", "serialNo", "") = serialNo
@@ -125,6 +129,7 @@ Public Class FileLicense
     ''' Removes every licence value; the settings (run and install dates) stay.
     ''' </summary>
     Public Sub ClearLicenseDetails()
+        UpdateLic()
         Dim N As Xml.XmlNode = Doc.SelectSingleNode("Licence/License")
         If N IsNot Nothing Then
             N.ParentNode.RemoveChild(N)
