@@ -12,7 +12,11 @@ Public Class LicenceTests
 
     Public Sub New()
         If Not ServerStarted Then
-            LicenceServer.LicenceServer.Start()
+            ' A stand-in already listening on the port (started by hand) serves the tests instead.
+            Try
+                LicenceServer.LicenceServer.Start()
+            Catch ex As Exception When TypeOf ex Is Net.Sockets.SocketException OrElse TypeOf ex Is Net.HttpListenerException
+            End Try
             ServerStarted = True
         End If
         Dim SF As String = New FileLicense().URL_SettingsFile(AppRef).Replace("\"c, IO.Path.DirectorySeparatorChar)
