@@ -239,7 +239,9 @@ Public Class frmSetup
         Dim OU As String = Mid(UD, 1, Len(UD) - IIf(Strings.Right(UD, 1) = "\", 1, 0))
         Dim OB As String = Mid(BLoc, 1, Len(BLoc) - IIf(Strings.Right(BLoc, 1) = "\", 1, 0))
         For Each F As String In Fldrs
-            Dim NewF As String = Replace(F, OU, OB)
+            ' The file system may list paths with "/" where the stored ones have "\", so both are
+            ' compared with "\" only.
+            Dim NewF As String = Replace(Replace(F, "/", "\"), Replace(OU, "/", "\"), OB)
             If Not My.Computer.FileSystem.DirectoryExists(NewF) Then My.Computer.FileSystem.CreateDirectory(NewF)
         Next
     End Sub
@@ -250,7 +252,7 @@ Public Class frmSetup
         Dim OB As String = Mid(BLoc, 1, Len(BLoc) - IIf(Strings.Right(BLoc, 1) = "\", 1, 0))
         For Each F As String In Files
             Dim FI As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(F)
-            Dim NewF As String = Replace(F, OU, OB)
+            Dim NewF As String = Replace(Replace(F, "/", "\"), Replace(OU, "/", "\"), OB)
             ' Files already present at the target are kept, never overwritten. A repeat run only
             ' fills gaps.
             If Not My.Computer.FileSystem.FileExists(NewF) Then
