@@ -5,7 +5,7 @@ Imports Xunit
 ' The settings forms of 002 as the Setup menus open them: each test changes options through the
 ' form, closes it, and reads them back as the program does after a restart (a new AdvSettings,
 ' the settings files, the form opened again).
-Public Class AllaTixFormsTests
+Partial Public Class AllaTixFormsTests
     Implements IDisposable
 
     Private ReadOnly AppData As String = IO.Path.Combine(IO.Path.GetTempPath(), "AllaTixTests-" & Guid.NewGuid.ToString("N"))
