@@ -10,14 +10,19 @@ Public Class ucFolder
     Private WithEvents txtFolder As New TextBox
     Private WithEvents BrowseBtn As New Button
 
+    ''' <summary>
+    ''' The box and its button sit on the control's bottom edge, under any caption the form puts above.
+    ''' </summary>
     Public Sub New()
+        Dim Row As New Panel With {.Dock = DockStyle.Bottom, .Height = 22}
         BrowseBtn.Text = "..."
         BrowseBtn.Width = 30
         BrowseBtn.Dock = DockStyle.Right
         txtFolder.ReadOnly = True
         txtFolder.Dock = DockStyle.Fill
-        Controls.Add(txtFolder)
-        Controls.Add(BrowseBtn)
+        Row.Controls.Add(txtFolder)
+        Row.Controls.Add(BrowseBtn)
+        Controls.Add(Row)
         Height = 24
     End Sub
 

@@ -119,7 +119,7 @@ Partial Class PrintingSetup
         'chkPP60ASD
         '
         Me.chkPP60ASD.AutoSize = True
-        Me.chkPP60ASD.Location = New System.Drawing.Point(15, 76)
+        Me.chkPP60ASD.Location = New System.Drawing.Point(15, 50)
         Me.chkPP60ASD.Name = "chkPP60ASD"
         Me.chkPP60ASD.TabIndex = 1
         Me.chkPP60ASD.Text = "Print P60s as a single document"
