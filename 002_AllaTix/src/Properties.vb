@@ -94,10 +94,10 @@ Module Properties
 
     Public Property TemplateFldr As String
         Get
-            Return Location("Templates")
+            Return Location("TEMPLATES")
         End Get
         Set(value As String)
-            Location("Templates") = value
+            Location("TEMPLATES") = value
         End Set
     End Property
 
