@@ -29,7 +29,9 @@ Public Class cBackUp
     Public ReadOnly Property NextLocation As String
         Get
             Dim Fldr As String = Setting("HSDRTI/Locations/Backup")
+            ' The folder Properties.BackUpFolder gives when none is set; it stores a drive root as "C:".
             If Fldr = "" Then Fldr = "C:\RTI Backup"
+            If Right(Fldr, 1) = ":" Then Fldr &= "\"
             Dim Nm As String = Path.Combine(Fldr, AppName & " " & Format(Today, "yyyyMMdd"))
             Dim Result As String = Nm
             Dim No As Integer = 0
