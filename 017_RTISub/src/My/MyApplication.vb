@@ -309,6 +309,9 @@ Namespace My
                                 ' are already set.
                                 mainMenu.InitRefs()
 
+                                ' Folder auto import: the returns waiting in its folder are processed at each start.
+                                If FldrImp.AIFEnabled Then FldrImp.PerformProcess()
+
                             End If
 
 
