@@ -283,6 +283,7 @@ Public Class frmProcess
         Dim FPS20192020File As String = ""
         Dim EPSFile As String = ""
         Dim FPS20172018File As String = ""
+        Dim FPS2021TY As Integer = 0
 
         Dim EPS As cEPSBulkImport = Nothing
         Dim FPS2019 As cFPSImport = Nothing
@@ -339,7 +340,7 @@ Public Class frmProcess
                                         ' into the FPS2021 group.
                                         MergeFPS(FPS2021, f, Wrpr)
                                         PrevFPSFldr = f.SubFolder
-                                        If FPS20172018File = "" Then FPS20172018File = f.Path
+                                        If FPS20172018File = "" Then FPS20172018File = f.Path : FPS2021TY = f.TaxYear
                                     End If
                                 Else
                                     If Not ProcessFPS(f, Wrpr) Then
@@ -386,7 +387,7 @@ Public Class frmProcess
                     If FPS2019 IsNot Nothing Then
                         ' Files are archived and listed only where f.TaxYear equals the year
                         ' passed here, so an Is1819 file joins this batch's archive and email only
-                        ' when its TaxYear is 2019. The same rule applies to 2020 and 2021 below.
+                        ' when its TaxYear is 2019. The same rule applies to 2020 below; the last group takes the year of its first file.
                         If Not SendMergedFPS(FPS2019, Wrpr, 2019, PrevFPSFldr, Files, FPS20182019File) Then
                             ErrorsFlag = True
                         End If
@@ -401,7 +402,7 @@ Public Class frmProcess
                 End If
                 If MergeFPSFlag Then
                     If FPS2021 IsNot Nothing Then
-                        If Not SendMergedFPS(FPS2021, Wrpr, 2021, PrevFPSFldr, Files, FPS20172018File) Then
+                        If Not SendMergedFPS(FPS2021, Wrpr, FPS2021TY, PrevFPSFldr, Files, FPS20172018File) Then
                             ErrorsFlag = True
                         End If
                     End If

@@ -135,6 +135,8 @@ Public Class AutoFolderTests
         DropFPS("FPS-A.xml", "AB123456C", "E001")
         DropFPS("FPS-B.xml", "CE654321A", "E002")
         DropEPS("EPS-A.xml")
+        Dim Stats = Function() StatsServer.StatsServer.Records.Where(Function(R) R.Contains("<LicNo>LIC1-0000-0001</LicNo>") AndAlso R.Contains("<TestInLive>No</TestInLive>")).Count()
+        Dim Before As Integer = Stats()
 
         AF.PerformProcess()
 
@@ -147,9 +149,22 @@ Public Class AutoFolderTests
         ' flag unset) reached the server.
         Assert.Equal(2, Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec *").Length)
         Assert.Single(Directory.GetFiles(Dir & "\UserDocs\EPS", "Rec *"))
-        SyncLock StatsServer.StatsServer.Records
-            Assert.Equal(3, StatsServer.StatsServer.Records.Where(Function(R) R.Contains("<LicNo>LIC1-0000-0001</LicNo>") AndAlso R.Contains("<TestInLive>No</TestInLive>")).Count())
-        End SyncLock
+        Assert.Equal(Before + 3, Stats())
+    End Sub
+
+    <Fact>
+    Public Sub MergedFPSFilesGoAsOneSubmission()
+        DropFPS("FPS-A.xml", "AB123456C", "E001")
+        DropFPS("FPS-B.xml", "CE654321A", "E002")
+        AF.MergeFPS = True
+
+        AF.PerformProcess()
+
+        Assert.Equal({"FPS-A.xml", "FPS-B.xml"}, Moved("Processed"))
+        Dim Rec As String = Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec *").Single()
+        Dim Sent As New XmlDocument
+        Sent.Load(Rec.Replace("Rec ", ""))
+        Assert.Equal(2, Sent.GetElementsByTagName("Employee").Count)
     End Sub
 
     <Fact>
