@@ -499,9 +499,13 @@ Partial Public Class EPS
         End If
     End Sub
 
+    ''' <summary>
+    ''' Sends the document as generated (xml), the text its IRmark was worked out on; FN names it in
+    ''' the EPS folder.
+    ''' </summary>
     Private Sub SubmitXML(ByRef xml As String, ByRef FN As String)
         Dim S As New VELROLIXSubmitter.cSubmit
-        Dim ReceiptFile As String = ""
+        Dim ReceiptFile() As String = Nothing
         S.DOCDESC = "EPS"
         S.AppPath = AppDataPath
         S.RegPath = APP_REF
@@ -518,8 +522,8 @@ Partial Public Class EPS
         S.GenOffRef = GenOffRef
         S.Stats = Stats
 
-        If S.HMRCSubmitXML(SubmitStatistics, MoveReceipt, Properties.SubServer, EPSFolder, FN, "Report Type: Employer Payment Summary", "EPS", ReceiptFile, False) Then
-            RecFile = ReceiptFile
+        If S.HMRCSubmitXMLString(SubmitStatistics, MoveReceipt, Properties.SubServer, New String() {xml}, EPSFolder, New String() {FN}, "Report Type: Employer Payment Summary", "EPS", ReceiptFile, False)(0) Then
+            RecFile = ReceiptFile(0)
             Submitted = True
         End If
     End Sub
