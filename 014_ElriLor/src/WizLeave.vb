@@ -159,7 +159,7 @@ Public Class WizLeave
     Return CType(sender, TextBox)
   End Function
   ''' <summary>
-  ''' Shared by both drawdown boxes; the box is taken from sender.
+  ''' Shared by both drawdown boxes and their labels; the box is FDBox(sender).
   ''' </summary>
   Private Sub FDText_Validating( ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs ) Handles FDTaxable.Validating, FDNonTaxable.Validating, lblFDTaxable.Validating, lblFDNonTaxable.Validating
     Dim oTB As TextBox = FDBox(sender)
