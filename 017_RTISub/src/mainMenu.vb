@@ -5,9 +5,9 @@ Imports HSDDPS
 Imports ElriLor
 Imports VELROLIXSubmitter
 Imports VELROLIXSubmitter.Misc
-Imports HSDPayrollUser
+Imports VELROLIXPayrollUser
 Imports AlveNia
-Imports HSDPayrollImport
+Imports VELROLIXPayrollImport
 Imports AllaTix
 Friend Class mainMenu
 	Inherits System.Windows.Forms.Form
@@ -22,7 +22,7 @@ Friend Class mainMenu
     Private EYURefs As New RefsCol
     Private P45Refs As New RefsCol
     Private P60Refs As New RefsCol
-    Private PRRefs As HSDPayrollImport.RefsCol
+    Private PRRefs As VELROLIXPayrollImport.RefsCol
     Private EPSRefs As New RefsCol
     Private EYU_YR As String
     Private NESTUpdCSRefs As New RefsCol
@@ -167,7 +167,7 @@ Friend Class mainMenu
                     .ImportPRBtn.Visible = True
                     ' The payrolls form calls back into ImportPayrolls here to open the payroll
                     ' import menu.
-                    .ImpPayroll = New HSDPayrollUser.Delegates.ImportPayrolls(AddressOf ImportPayrolls)
+                    .ImpPayroll = New VELROLIXPayrollUser.Delegates.ImportPayrolls(AddressOf ImportPayrolls)
 
                     .ShowDialog()
 
@@ -965,7 +965,7 @@ Friend Class mainMenu
     Private Function ImportPayrolls() As Boolean
         ' The import RefsCol is created on first use and reused afterwards, so loaded import
         ' documents persist between openings.
-        If PRRefs Is Nothing Then PRRefs = New HSDPayrollImport.RefsCol(Properties.AppSettingsPath, Properties.UserSettingsFile, My.Application.AdvSetting, Properties.PAYROLLFolder, My.Application.DataCon, Properties.xmlPath, "RTISUB")
+        If PRRefs Is Nothing Then PRRefs = New VELROLIXPayrollImport.RefsCol(Properties.AppSettingsPath, Properties.UserSettingsFile, My.Application.AdvSetting, Properties.PAYROLLFolder, My.Application.DataCon, Properties.xmlPath, "RTISUB")
         Dim frm As New PRDataMenu
         frm.Refs = PRRefs
         ' Starts False, so closing the import menu without a change reports that the payroll list
