@@ -59,9 +59,8 @@ Partial Class Payrolls
         Me.SuspendLayout()
 
         Me.Frame1 = NewGroup(" Payrolls List ", 8, 8, 300, 400)
-        Me.findPRName = NewText(Frame1, "Payroll Name", 20, 120, 50)
-        Me.findPRRef = NewText(Frame1, "PAYE Reference", 46, 120, 10)
-        Me.findPRName.Left = 90 : Me.findPRRef.Left = 90
+        Me.findPRName = NewText(Frame1, "Payroll Name", 20, 120, 50, 90)
+        Me.findPRRef = NewText(Frame1, "PAYE Ref", 46, 120, 10, 90)
         Me.Find = NewButton(Frame1, "Find", 216, 18, 76)
         Me.lvPayrolls = New ListView With {.Location = New Point(8, 74), .Size = New Size(284, 288), .View = View.Details,
             .FullRowSelect = True, .GridLines = True, .HideSelection = False, .MultiSelect = False, .Sorting = SortOrder.Ascending}
@@ -79,9 +78,9 @@ Partial Class Payrolls
         Me.TaxRef = NewText(grpPR, "Accounts Office Ref", 72, 190, 13)
         Me.SelfAssUnTaxRef = NewText(grpPR, "SA UTR", 98, 190, 10)
         Me.CorpTaxRef = NewText(grpPR, "COTAX Ref", 124, 190, 10)
-        Me.defDate = NewDate(grpPR, 150, True)
+        Me.defDate = NewDate(grpPR, 150)
         Me.lbldefDate = LabelOf(grpPR, "Default Pay Date", 150)
-        Me.currTaxYearEndDate = NewDate(grpPR, 176, False)
+        Me.currTaxYearEndDate = NewDate(grpPR, 176)
         Me.lblcurrTaxYearEndDate = LabelOf(grpPR, "Tax Year End", 176)
         Me.Ceased = New CheckBox With {.Text = "Payroll has ceased", .Location = New Point(130, 202), .AutoSize = True}
         Me.grpPR.Controls.Add(Me.Ceased)
@@ -134,21 +133,22 @@ Partial Class Payrolls
         Return New GroupBox With {.Text = T, .Location = New Point(X, Y), .Size = New Size(W, H)}
     End Function
 
-    Private Function LabelOf(G As Control, T As String, Y As Integer) As Label
-        Dim L As New Label With {.Text = T, .Location = New Point(8, Y + 3), .Size = New Size(120, 17)}
+    Private Function LabelOf(G As Control, T As String, Y As Integer, Optional X As Integer = 130) As Label
+        Dim L As New Label With {.Text = T, .Location = New Point(8, Y + 3), .Size = New Size(X - 10, 17)}
         G.Controls.Add(L)
         Return L
     End Function
 
-    Private Function NewText(G As Control, T As String, Y As Integer, W As Integer, MaxLen As Integer) As TextBox
-        If T <> "" Then LabelOf(G, T, Y)
-        Dim TB As New TextBox With {.Location = New Point(130, Y), .Size = New Size(W, 20), .MaxLength = MaxLen}
+    Private Function NewText(G As Control, T As String, Y As Integer, W As Integer, MaxLen As Integer, Optional X As Integer = 130) As TextBox
+        If T <> "" Then LabelOf(G, T, Y, X)
+        Dim TB As New TextBox With {.Location = New Point(X, Y), .Size = New Size(W, 20), .MaxLength = MaxLen}
         G.Controls.Add(TB)
         Return TB
     End Function
 
-    Private Function NewDate(G As Control, Y As Integer, CanBeBlank As Boolean) As DateTimePicker
-        Dim D As New DateTimePicker With {.Location = New Point(130, Y), .Size = New Size(130, 20), .Format = DateTimePickerFormat.Short, .ShowCheckBox = CanBeBlank}
+    ' A date box with a tick box: unticked, the date is left blank.
+    Private Function NewDate(G As Control, Y As Integer) As DateTimePicker
+        Dim D As New DateTimePicker With {.Location = New Point(130, Y), .Size = New Size(130, 20), .Format = DateTimePickerFormat.Short, .ShowCheckBox = True}
         G.Controls.Add(D)
         Return D
     End Function

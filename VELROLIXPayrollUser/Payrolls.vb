@@ -77,11 +77,11 @@ Public Class Payrolls
 
     Private Sub SetDate(ByVal D As DateTimePicker, ByVal S As String)
         If IsDate(S) Then D.Value = CDate(S)
-        If D.ShowCheckBox Then D.Checked = IsDate(S)
+        D.Checked = IsDate(S)
     End Sub
 
     Private Function GetDate(ByVal D As DateTimePicker) As String
-        If D.ShowCheckBox AndAlso Not D.Checked Then Return ""
+        If Not D.Checked Then Return ""
         Return FormatXD(D.Value)
     End Function
 
