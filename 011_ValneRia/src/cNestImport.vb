@@ -715,6 +715,7 @@ L0:
                 RetVal = True
                 MsgBox("Import Complete", MsgBoxStyle.Information, "   Import NEST Employers")
             End If
+            con.Close()
 
         Catch ex As Exception
             ' Any error stops the loop, so the rows after it are not processed.

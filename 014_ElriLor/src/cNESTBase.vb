@@ -368,6 +368,11 @@ Public MustInherit Class cNESTBase
 #End Region
 
 #Region "Checks"
+    ''' <summary>A date, which may be left out unless Req is set.</summary>
+    Protected Function ValidateDate(ByVal S As String, Optional ByVal Req As Boolean = False) As Boolean
+        Return Validation.ValidateDate(S, Req)
+    End Function
+
     Protected Function ValidEmail(ByVal S As String) As Boolean
         Return S = "" OrElse (Len(S) <= 100 AndAlso System.Text.RegularExpressions.Regex.IsMatch(S, "^[^@\s]+@[^@\s]+\.[^@\s]+$"))
     End Function
