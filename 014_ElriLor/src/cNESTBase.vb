@@ -465,7 +465,7 @@ Public MustInherit Class cNESTBase
     ''' </summary>
     Protected Function NextFileName(ByVal Fldr As String, ByVal Typ As String, ByVal Ref As String, ByRef FN As String) As String
         If Fldr = "" Then Fldr = GetDir(AppDataPath, Typ)
-        Fldr = Fldr.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar
+        Fldr = Fldr.TrimEnd("\"c, "/"c)
         Dim Full As String = Misc.NextFileName(Fldr, "xml", Typ & " " & Ref).Replace("\", IO.Path.DirectorySeparatorChar)
         FN = IO.Path.GetFileName(Full)
         Return Full

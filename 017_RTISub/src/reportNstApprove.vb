@@ -39,8 +39,10 @@ Public Class reportNstApprove
             Dim Enc As New Encryptor
             Dim UID As String = IIf(R.UserID <> "", Enc.DecryptString(R.UserID, NestPWD), "")
             Dim Pwd As String = IIf(R.UserPass <> "", Enc.DecryptString(R.UserPass, NestPWD), "")
-            If My.Application.AdvSetting.ReqSenderID Then UID = My.Application.AdvSetting.NESTSenderID
-            If My.Application.AdvSetting.ReqSenderPassword Then Pwd = My.Application.AdvSetting.NESTSenderPassword
+            If My.Application.AdvSetting.PromptForNESTDetails Then
+                If My.Application.AdvSetting.ReqSenderID Then UID = My.Application.AdvSetting.NESTSenderID
+                If My.Application.AdvSetting.ReqSenderPassword Then Pwd = My.Application.AdvSetting.NESTSenderPassword
+            End If
             Dim Fldr As String = Properties.NESTAEFolder
             If Fldr = "" Then Fldr = IO.Path.GetTempPath()
             IO.Directory.CreateDirectory(Fldr)
