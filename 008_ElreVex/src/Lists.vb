@@ -135,6 +135,18 @@ Public Module Lists
             Init(Use1516On)
         End Sub
         ''' <summary>
+        ''' With ToCurrentYear the list goes on after 2017-18 up to the current tax year.
+        ''' </summary>
+        Public Sub New(ByVal Use1516On As Boolean, ByVal ToCurrentYear As Boolean)
+            Init(Use1516On)
+            If ToCurrentYear Then
+                Dim LastYear As Integer = Today.Year - CInt(IIf(Today < New Date(Today.Year, 4, 6), 1, 0)) + 1
+                For Y As Integer = 2019 To LastYear
+                    AddRow(CStr(Y - 1) & "-" & Right(CStr(Y), 2), Y, Y)
+                Next
+            End If
+        End Sub
+        ''' <summary>
         ''' Ref and AltRef are the year the tax year ends, for example "2015-16" gives 2016. Calling
         ''' Init again appends the rows again without clearing the list.
         ''' </summary>

@@ -1024,6 +1024,68 @@ Module Properties
         Return Result
     End Function
 
+    Public Property PGL1NOTFolder() As String
+        Get
+            Return Folder("PGL1NOT")
+        End Get
+        Set(value As String)
+            Folder("PGL1NOT") = value
+        End Set
+    End Property
+
+    Public Property PGL2NOTFolder() As String
+        Get
+            Return Folder("PGL2NOT")
+        End Get
+        Set(value As String)
+            Folder("PGL2NOT") = value
+        End Set
+    End Property
+
+    Public Property TemplateFldr() As String
+        Get
+            Return Location("Templates")
+        End Get
+        Set(value As String)
+            Location("Templates") = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The default import file type: XLS, CSV or XML.
+    ''' </summary>
+    Public Property DefaultIFT() As String
+        Get
+            Return UserSettings("HSDRTI/DefaultIFT")
+        End Get
+        Set(value As String)
+            UserSettings("HSDRTI/DefaultIFT") = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The edition the program was installed as: P (PRO) or L (LITE).
+    ''' </summary>
+    Public ReadOnly Property LicAppTyp() As String
+        Get
+            Return Settings("HSDRTI/ProductDetails/LicAppTyp")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Expenses and benefits files are named like the others, in the EXB folder.
+    ''' </summary>
+    Public Function NextFileNameEXB(Typ As String, PN As String, Optional ByRef FN As String = "") As String
+        Return NextFileNameA(EXBFolder, Typ, PN, "xml", FN)
+    End Function
+
+    ''' <summary>
+    ''' A new spreadsheet name "&lt;Typ&gt;-yyyyMMdd.xls" in the folder given.
+    ''' </summary>
+    Public Function NextSSFileNameInSpecFldr(Typ As String, Fldr As String, Optional ByRef FN As String = "") As String
+        Return NextFileNameA(Fldr, Typ, "", "xls", FN)
+    End Function
+
     Public ReadOnly Property XMLComsFldr(Typ As String) As String
         Get
             Return ""

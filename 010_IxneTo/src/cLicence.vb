@@ -330,7 +330,7 @@ Imports System.Windows.Forms
                     End If
 
             End Select
-            Return OutPath + "\Settings\xml\usersettings.xml"
+            Return OutPath + "\Settings\xml\UserSettings.xml"
         End Get
     End Property
 

@@ -45,7 +45,7 @@ Public Class Converter
             ' An empty m_DataFiles gives a relative path; ConvertDBOnly rejects that case
             ' before any work.
             If Pth <> "" And Not Pth.EndsWith("\") Then Pth &= "\"
-            Pth &= "Settings\xml\usersettings.xml"
+            Pth &= "Settings\xml\UserSettings.xml"
             UserSettingsFile = Pth
         End Get
     End Property

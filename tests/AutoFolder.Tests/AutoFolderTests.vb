@@ -55,11 +55,7 @@ Public Class AutoFolderTests
                 Cmd.ExecuteNonQuery()
             End Using
         End Using
-        ' The Converter names the user settings file in lower case, which only a Windows file system
-        ' takes as the same file; it reads no more from it than the program's other files hold.
-        File.Copy(Xml & "UserSettings.xml", Xml & "usersettings.xml")
         Assert.True(New LantaLio.Converter(Dir, False, "DATABASE_PASSWORD").BeginDBOnly())
-        File.Delete(Xml & "usersettings.xml")
         Dim DC As New AlveNia.DataConnection(Dir & "\Settings\Database\Payrolls.mdb", "DATABASE_PASSWORD")
         Dim PR As New VELROLIXDataClasses.Payroll
         PR.InitNew(False)

@@ -35,10 +35,9 @@ Public Class BackupRestoreTests
         If Directory.Exists(BackUpFolder) Then Directory.Delete(BackUpFolder, True)
     End Sub
 
-    ' The name the Converter reads the settings under.
     Private ReadOnly Property UserSettings As String
         Get
-            Return Path.Combine(AppDataPath, "Settings", "xml", "usersettings.xml")
+            Return Path.Combine(AppDataPath, "Settings", "xml", "UserSettings.xml")
         End Get
     End Property
 

@@ -12,7 +12,7 @@ Friend Module PayrollDb
         Dim D As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(Path.Combine(D, "Settings", "xml"))
         Directory.CreateDirectory(Path.Combine(D, "Settings", "Database"))
-        File.WriteAllText(Path.Combine(D, "Settings", "xml", "usersettings.xml"), "<HSDRTI/>")
+        File.WriteAllText(Path.Combine(D, "Settings", "xml", "UserSettings.xml"), "<HSDRTI/>")
         Dim P As New ProcessStartInfo("sqlite3", """" & Path.Combine(D, "Settings", "Database", "Blank Payrolls.mdb") & """") With {
             .RedirectStandardInput = True, .UseShellExecute = False}
         Using S As Process = Process.Start(P)

@@ -14,7 +14,7 @@ Public Class NestImportTests
     Implements IDisposable
 
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "ImportTests" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Db As String = Path.Combine(Dir, "Payrolls.mdb")
+    Private ReadOnly Db As String = Path.Combine(Dir, "Settings", "Database", "Payrolls.mdb")
     Private ReadOnly Hdrs As String() = {"NEST Employer Reference Number", "Organisation Name", "NEST Username", "NEST Password", "PAYE Ref"}
     Private ReadOnly Data As String()() = {
         New String() {"EMP123456789", "Acme Widgets Ltd", "acme.user", "Secret1", "123/AB456"},
@@ -26,13 +26,18 @@ Public Class NestImportTests
         Do Until File.Exists(Path.Combine(Root.FullName, "data", "BlankPayrolls.sql"))
             Root = Root.Parent
         Loop
-        Using C As New SqliteConnection("Data Source=" & Db)
+        Directory.CreateDirectory(Path.Combine(Dir, "Settings", "Database"))
+        Directory.CreateDirectory(Path.Combine(Dir, "Settings", "xml"))
+        File.WriteAllText(Path.Combine(Dir, "Settings", "xml", "UserSettings.xml"), "<HSDRTI/>")
+        Using C As New SqliteConnection("Data Source=" & Path.Combine(Dir, "Settings", "Database", "Blank Payrolls.mdb"))
             C.Open()
             Using Cmd As SqliteCommand = C.CreateCommand()
                 Cmd.CommandText = File.ReadAllText(Path.Combine(Root.FullName, "data", "BlankPayrolls.sql"))
                 Cmd.ExecuteNonQuery()
             End Using
         End Using
+        ' The program upgrades the blank database at its start.
+        Assert.True(New LantaLio.Converter(Dir, False, "").BeginDBOnly())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

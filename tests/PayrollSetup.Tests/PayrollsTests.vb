@@ -11,7 +11,7 @@ Public Class PayrollsTests
 
     Private ReadOnly Dir As String = Setup.DataFiles()
     Private ReadOnly DC As New AlveNia.DataConnection(Path.Combine(Dir, "Settings", "Database", "Payrolls.mdb"), "secret")
-    Private ReadOnly Adv As New VELROLIXAdvancedSettings.AdvSettings("RTISUB", Path.Combine(Dir, "Settings", "xml", "usersettings.xml"), "", False)
+    Private ReadOnly Adv As New VELROLIXAdvancedSettings.AdvSettings("RTISUB", Path.Combine(Dir, "Settings", "xml", "UserSettings.xml"), "", False)
     Private ReadOnly Fm As New Payrolls
     Private ReadOnly Msgs As New List(Of String)
 
