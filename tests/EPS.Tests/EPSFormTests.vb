@@ -30,7 +30,10 @@ Public Class EPSFormTests
                 Cmd.ExecuteNonQuery()
             End Using
         End Using
-        Assert.True(New LantaLio.Converter(Dir, False, "secret").BeginDBOnly())
+        ' On an error the Converter shows a message box and would wait there.
+        Dim Upgraded As Boolean
+        Assert.True(Threading.Tasks.Task.Run(Sub() Upgraded = New LantaLio.Converter(Dir, False, "secret").BeginDBOnly()).Wait(TimeSpan.FromMinutes(2)), "the Converter showed a message box")
+        Assert.True(Upgraded)
         DC = New AlveNia.DataConnection(Path.Combine(Dir, "Settings", "Database", "Payrolls.mdb"), "secret")
         Dim PR As New VELROLIXDataClasses.Payroll
         PR.InitNew(False)
