@@ -20,7 +20,11 @@ Module Licensing
     Public APP_REF As String = "SOFTWARE\Valvatec Software\RTISub"
 
 
-    Public Sub SetDetails(ByVal T As String)
+    ''' <summary>
+    ''' ElreVex (008) calls this without T: the expenses and benefits product, EXPBEN, whose licence
+    ''' is kept under its own key.
+    ''' </summary>
+    Public Sub SetDetails(Optional ByVal T As String = "EXPBEN")
         Select Case UCase(T)
             Case "P", "PRO", "RTIPRO"
                 ProductName = "RTI Submission"
@@ -37,6 +41,12 @@ Module Licensing
                 AppRef = "RTISUB"
                 AppName = "RTI Submission"
                 AppTypeRef = ""
+            Case "EXPBEN"
+                ProductName = "Expenses and Benefits Submissions"
+                AppRef = "EXPBEN"
+                AppName = "Expenses and Benefits Submissions"
+                AppTypeRef = ""
+                APP_REF = "SOFTWARE\Valvatec Software\ElreVex"
             Case Else
                 Throw New Exception("Invalid Application")
         End Select
@@ -105,9 +115,9 @@ Module Licensing
         Dim L As New IxneTo.cLicence
         L.SerialRegPath = APP_REF
         L.AppPath = Application.StartupPath
-        L.PinName = "RTI Submission"
-        L.AppRef = "RTISUB"
-        L.AppName = "RTI Submission"
+        L.PinName = ProductName
+        L.AppRef = If(AppRef = "EXPBEN", AppRef, "RTISUB")
+        L.AppName = ProductName
         L.Version = "1"
         L.FullVersion = GetVersionNumber()
         L.IsUserNoReq = False
@@ -153,7 +163,7 @@ Module Licensing
 
         If Not Path.EndsWith("\") Then Path &= "\"
 
-        Path &= "RTISub.exe"
+        Path &= If(AppRef = "EXPBEN", "ElreVex.exe", "RTISub.exe")
 
 
         If My.Computer.FileSystem.FileExists(Path) Then

@@ -9,7 +9,7 @@ Module Main
             AppDataPath = GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
             If Not AppDataPath.EndsWith("\") Then AppDataPath &= "\"
             AppDataPath &= My.Application.Info.CompanyName
-            AppDataPath &= "\RTI Submission"
+            AppDataPath &= "\" & ProductName
         End Get
 
     End Property

@@ -80,8 +80,8 @@ Friend Class mainMenu
         FM.AdvSetting = My.Application.AdvSetting
         FM.AppRef = Licensing.AppRef
         FM.AppDataPath = Properties.AppDataPath
-        FM.opt2223.Visible = False
-        FM.opt2324.Visible = False
+        FM.opt2425.Visible = False
+        FM.opt2526.Visible = False
         FM.ShowDialog()
         If ps <> Properties.PayrollsFile Then
             ' The connection is closed before its path is changed, then the new file is upgraded
@@ -227,7 +227,7 @@ Friend Class mainMenu
     End Sub
 
     Private Sub AboutToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles AboutToolStripMenuItem.Click
-        aboutVELROLIX.ShowDialog()
+        Call New aboutVELROLIX().ShowDialog()
     End Sub
 
     Private Sub HMRWebsiteRTIGuidanceToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles HMRWebsiteRTIGuidanceToolStripMenuItem.Click

@@ -30,6 +30,8 @@ Partial Friend Class MyApplication
 
             If Licensing.IsLicensed Then
                 Licensing.SetDetails()
+                ' 012's Locking, MoveXSL and SubStats read the paths this sets (as RTISub's start does).
+                Dim AF As New BraroLix.cAutoFolder(My.Settings.UserSettingsFile, My.Settings.SettingsFile, My.Settings.xmlPath, Licensing.SerNo, Licensing.LicNo, Licensing.APP_REF, My.Settings.AppSettingsPath, My.Settings.AppDataPath, Licensing.PinNo)
                 ' If the upgrade fails, startup is cancelled, so nothing later opens an
                 ' unconverted database.
                 If Not UpgradeDB(True) Then
