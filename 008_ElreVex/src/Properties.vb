@@ -1339,6 +1339,15 @@ Module Properties
         End Set
     End Property
 
+    Public Property P60sAsSingleDoc() As Boolean
+        Get
+            Return RTI.SToB(UserSettings("HSDRTI/PrintSettings/P60sAsSingleDoc"))
+        End Get
+        Set(value As Boolean)
+            UserSettings("HSDRTI/PrintSettings/P60sAsSingleDoc") = GlobalProcs.IIf(value, "1", "")
+        End Set
+    End Property
+
     Public Property FullP60Print() As Boolean
         Get
             Dim S As String = UserSettings("HSDRTI/PrintSettings/FullP60Print")

@@ -18,7 +18,7 @@ Friend Class P45
   End Sub
   '----------------------------------------------------------------------
   Private Sub P45_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-    CAPI.PopulatePRCB(cboPayroll)
+    My.Application.DataCon.PopulatePRCB(cboPayroll)
   End Sub
   Private Sub OkBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OkBtn.Click
     Dim oldCursor As System.Windows.Forms.Cursor

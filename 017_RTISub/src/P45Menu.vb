@@ -36,9 +36,9 @@ Public Class P45Menu
     mainMenu.P45CDGOpen.AddExtension = True
     mainMenu.P45CDGOpen.CheckFileExists = True
     mainMenu.P45CDGOpen.Multiselect = False
-    mainMenu.P45CDGOpen.DefaultExt = DefExt
-    mainMenu.P45CDGOpen.Filter = Filtertext(True)
-    mainMenu.P45CDGOpen.FilterIndex = FilterIndex(True)
+    mainMenu.P45CDGOpen.DefaultExt = My.Application.DefExt
+    mainMenu.P45CDGOpen.Filter = My.Application.FilterText(True)
+    mainMenu.P45CDGOpen.FilterIndex = My.Application.FilterIndex(True)
 
     If mainMenu.P45CDGOpen.ShowDialog() = Windows.Forms.DialogResult.OK Then
       sFilename = mainMenu.P45CDGOpen.FileName

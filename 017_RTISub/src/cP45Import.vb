@@ -531,7 +531,7 @@ ErrHand:
         R.LeavingDate = GetCellDataDt(Flds, "LeavingDate", CSV)
         R.P45Date = GetCellDataDt(Flds, "P45Date", CSV)
         ' A blank P45 date falls back to the current date.
-        If R.P45Date = "" Then R.P45Date = Converters.FormatXD(Now)
+        If R.P45Date = "" Then R.P45Date = VELROLIXDataClasses.GlobalProcs.FormatXD(Now)
         ' These fields have no source column and always print blank. PTNI therefore always reaches
         ' the printer as SToB("").
         R.PTNI = ""

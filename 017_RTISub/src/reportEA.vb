@@ -145,7 +145,7 @@ Public Class reportEA
             Dim SB As New Text.StringBuilder
 
             '" Name, PRID, Submission date, period, genMet, genMet2, area, Y/N "
-            SB.AppendFormat("{0},{1},{2},{3},{4},{5},{6},{7}", lvRpt.CheckedItems(P).Text, lvRpt.CheckedItems(P).Tag, Converters.FormatXD(ODt), TaxMonth(ODt), "", "", "", "Yes")
+            SB.AppendFormat("{0},{1},{2},{3},{4},{5},{6},{7}", lvRpt.CheckedItems(P).Text, lvRpt.CheckedItems(P).Tag, VELROLIXDataClasses.GlobalProcs.FormatXD(ODt), TaxMonth(ODt), "", "", "", "Yes")
             D(P) = SB.ToString
             ' R runs parallel to D, so index P refers to the same scheme in both arrays.
             R(P) = lvRpt.CheckedItems(P).SubItems(1).Text

@@ -136,7 +136,7 @@ Public Class reportPOI
             Dim sLine As New System.Text.StringBuilder
             ' Fields in order are the reference text, the Tag, the tax year end, the tax month,
             ' "yes", the period start and the period end.
-            sLine.AppendFormat("{0},{1},{2},{3},{4},{5},{6}", lvRpt.CheckedItems.Item(i).Text, lvRpt.CheckedItems.Item(i).Tag, Converters.FormatXD(TYeardate), TaxMonth(EndDate), "yes", Converters.FormatXD(StartDate), Converters.FormatXD(EndDate))
+            sLine.AppendFormat("{0},{1},{2},{3},{4},{5},{6}", lvRpt.CheckedItems.Item(i).Text, lvRpt.CheckedItems.Item(i).Tag, VELROLIXDataClasses.GlobalProcs.FormatXD(TYeardate), TaxMonth(EndDate), "yes", VELROLIXDataClasses.GlobalProcs.FormatXD(StartDate), VELROLIXDataClasses.GlobalProcs.FormatXD(EndDate))
             bulkData(i) = sLine.ToString
             bulkSub(i) = lvRpt.CheckedItems.Item(i).SubItems(1).Text
         Next
