@@ -1,6 +1,10 @@
 Imports System.IO
 Imports Xunit
 
+' The 014 importers and forms keep their settings in one shared module, and message boxes are
+' found among all open forms: the jobs run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A data folder as the program lays it (settings pointing at the gateway stand-in, started here on
 ''' 127.0.0.1; the payroll database upgraded by the Converter, with two payrolls), the callbacks 017
@@ -31,6 +35,8 @@ Public Class Returns
     End Function
 
     Public Sub New()
+        ' The program reads and writes dates as a UK machine does.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
         Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
         Dim Xml As String = Path.Combine(Dir, "Settings", "xml")
         For Each F As String In {"RegExps.xml", "TaxRates.xml"}
