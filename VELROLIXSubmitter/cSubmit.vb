@@ -34,7 +34,11 @@ Public Class cSubmit
                                   ByVal FN() As String, ByVal Desc As String, ByVal Typ As String, ByRef RecFiles() As String, ByVal CloseScreen As Boolean) As Boolean()
         Dim Xml(UBound(FN)) As String
         For i As Integer = 0 To UBound(FN)
-            Xml(i) = IO.File.ReadAllText(JoinPath(Fldr, FN(i)))
+            ' A saved document is laid out with indents, which the IRmark was not made over: the
+            ' document goes as the builder made it, without them.
+            Dim Doc As New XmlDocument
+            Doc.Load(JoinPath(Fldr, FN(i)))
+            Xml(i) = Doc.OuterXml
         Next
         Return HMRCSubmitXMLString(SubmitStatistics, MoveReceipt, URL, Xml, Fldr, FN, Desc, Typ, RecFiles, CloseScreen)
     End Function

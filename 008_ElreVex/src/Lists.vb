@@ -140,7 +140,7 @@ Public Module Lists
         Public Sub New(ByVal Use1516On As Boolean, ByVal ToCurrentYear As Boolean)
             Init(Use1516On)
             If ToCurrentYear Then
-                Dim LastYear As Integer = Today.Year - CInt(IIf(Today < New Date(Today.Year, 4, 6), 1, 0)) + 1
+                Dim LastYear As Integer = Today.Year + If(Today < New Date(Today.Year, 4, 6), 0, 1)
                 For Y As Integer = 2019 To LastYear
                     AddRow(CStr(Y - 1) & "-" & Right(CStr(Y), 2), Y, Y)
                 Next

@@ -59,7 +59,7 @@ Module RTI
         Dim SN As String = "", SP As String = "", E As String = ""
         PayrollsData.LoadPRData(PRID, SN, SP, E, E, E, E, E, E, E, E, E, E, E, E, E, E, E, E, E, E)
         If SN = "" OrElse SP = "" Then
-            MsgBox("The payroll has no " & GlobalProcs.IIf(SN = "", "sender ID", "sender password") & ". Enter it in Payroll Details.", MsgBoxStyle.Exclamation, "Sender Details")
+            MsgBox("The payroll has no " & If(SN = "", "sender ID", "sender password") & ". Enter it in Payroll Details.", MsgBoxStyle.Exclamation, "Sender Details")
             Return False
         End If
         Return True

@@ -37,10 +37,10 @@ Partial Class reportEA
         Me.optEACYes = New System.Windows.Forms.RadioButton()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.lvRptF = New RTISub.SortedLV()
+        Me.lvRptF = New ElriLor.SortedLV()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
-        Me.lvRpt = New RTISub.SortedLV()
+        Me.lvRpt = New ElriLor.SortedLV()
         Me.colPR = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colN = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Panel1.SuspendLayout()
@@ -297,7 +297,7 @@ Partial Class reportEA
 
     End Sub
     Friend WithEvents listBtn As System.Windows.Forms.Button
-    Friend WithEvents lvRpt As RTISub.SortedLV
+    Friend WithEvents lvRpt As ElriLor.SortedLV
     Friend WithEvents colPR As System.Windows.Forms.ColumnHeader
     Friend WithEvents colN As System.Windows.Forms.ColumnHeader
     Friend WithEvents expBtn As System.Windows.Forms.Button
@@ -305,7 +305,7 @@ Partial Class reportEA
     Friend WithEvents ShowBtn As System.Windows.Forms.Button
     Friend WithEvents UnchkAllBtn As System.Windows.Forms.Button
     Friend WithEvents CheckAllBtn As System.Windows.Forms.Button
-    Friend WithEvents lvRptF As RTISub.SortedLV
+    Friend WithEvents lvRptF As ElriLor.SortedLV
     Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
     Friend WithEvents Label1 As System.Windows.Forms.Label

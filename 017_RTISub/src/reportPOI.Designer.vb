@@ -30,10 +30,10 @@ Partial Class reportPOI
         Me.ShowBtn = New System.Windows.Forms.Button
         Me.UnchkAllBtn = New System.Windows.Forms.Button
         Me.CheckAllBtn = New System.Windows.Forms.Button
-        Me.lvRptF = New RTISub.SortedLV
+        Me.lvRptF = New ElriLor.SortedLV
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader, System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader, System.Windows.Forms.ColumnHeader)
-        Me.lvRpt = New RTISub.SortedLV
+        Me.lvRpt = New ElriLor.SortedLV
         Me.colPR = CType(New System.Windows.Forms.ColumnHeader, System.Windows.Forms.ColumnHeader)
         Me.colN = CType(New System.Windows.Forms.ColumnHeader, System.Windows.Forms.ColumnHeader)
         Me.SuspendLayout()
@@ -210,7 +210,7 @@ Partial Class reportPOI
     Friend WithEvents endMonth As System.Windows.Forms.TextBox
     Friend WithEvents listBtn As System.Windows.Forms.Button
     Friend WithEvents endYear As System.Windows.Forms.TextBox
-    Friend WithEvents lvRpt As RTISub.SortedLV
+    Friend WithEvents lvRpt As ElriLor.SortedLV
     Friend WithEvents colPR As System.Windows.Forms.ColumnHeader
     Friend WithEvents colN As System.Windows.Forms.ColumnHeader
     Friend WithEvents expBtn As System.Windows.Forms.Button
@@ -218,7 +218,7 @@ Partial Class reportPOI
     Friend WithEvents ShowBtn As System.Windows.Forms.Button
     Friend WithEvents UnchkAllBtn As System.Windows.Forms.Button
     Friend WithEvents CheckAllBtn As System.Windows.Forms.Button
-    Friend WithEvents lvRptF As RTISub.SortedLV
+    Friend WithEvents lvRptF As ElriLor.SortedLV
     Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
 End Class
