@@ -184,19 +184,20 @@ Public Class TemplatePrinter
     Private Sub Doc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Doc.PrintPage
         Dim D As Dictionary(Of String, String) = Docs(PageNo \ Pages.Count)
         Dim G As Graphics = e.Graphics
-        G.PageUnit = GraphicsUnit.Millimeter
-        G.TranslateTransform(OffX, OffY)
-        Using FT As New Font("Arial", 12, FontStyle.Bold), FV As New Font("Arial", 9), FC As New Font("Arial", 6), Ln As New Pen(Color.Black, 0.2F)
-            G.DrawString(Pages(PageNo Mod Pages.Count), FT, Brushes.Black, 10, 8)
+        ' Positions in mm, as device pixels.
+        G.PageUnit = GraphicsUnit.Pixel
+        Dim KX As Single = G.DpiX / 25.4F, KY As Single = G.DpiY / 25.4F
+        Using FT As New Font("Arial", 12, FontStyle.Bold), FV As New Font("Arial", 9), FC As New Font("Arial", 6), Ln As New Pen(Color.Black, 0.25F * KX)
+            G.DrawString(Pages(PageNo Mod Pages.Count), FT, Brushes.Black, (10 + OffX) * KX, (8 + OffY) * KY)
             For Each F As XElement In Fields
-                Dim R As New RectangleF(CSng(Val(F.@X)), CSng(Val(F.@Y)), CSng(Val(F.@W)), CSng(Val(F.@H)))
+                Dim R As New RectangleF((CSng(Val(F.@X)) + OffX) * KX, (CSng(Val(F.@Y)) + OffY) * KY, CSng(Val(F.@W)) * KX, CSng(Val(F.@H)) * KY)
                 If F.Attribute("Caption") IsNot Nothing Then
                     G.DrawRectangle(Ln, R.X, R.Y, R.Width, R.Height)
-                    G.DrawString(F.@Caption, FC, Brushes.Black, R.X, R.Y - 3)
+                    G.DrawString(F.@Caption, FC, Brushes.Black, R.X, R.Y - 3 * KY)
                 End If
                 Dim V As String = ""
                 If D.TryGetValue(F.@Name, V) AndAlso V <> "" Then
-                    G.DrawString(V.Replace(vbCrLf, vbLf), FV, Brushes.Black, New RectangleF(R.X + 0.8F, R.Y + 1, R.Width - 1.6F, R.Height - 1))
+                    G.DrawString(V.Replace(vbCrLf, vbLf), FV, Brushes.Black, New RectangleF(R.X + KX, R.Y + KY, R.Width - 2 * KX, R.Height - KY))
                 End If
             Next
         End Using

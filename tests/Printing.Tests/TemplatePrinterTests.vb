@@ -1,0 +1,87 @@
+Imports System.IO
+Imports HSDRTIPrinting
+Imports Xunit
+
+''' <summary>
+''' TemplatePrinter as cP45Import and cP60Import drive it, on the print templates the program
+''' ships; with no printer installed here the pages are PNG files in "Printed Forms".
+''' </summary>
+Public Class TemplatePrinterTests
+    Implements IDisposable
+
+    Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "PrintingTests" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Dim T As String = Path.Combine(Dir, "Settings", "PrintTemplates")
+        Directory.CreateDirectory(T)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PrintTemplates"))
+            File.Copy(F, Path.Combine(T, Path.GetFileName(F)))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Dir, True)
+    End Sub
+
+    Private Function NewPrinter() As TemplatePrinter
+        Return New TemplatePrinter With {.CurrentTaxYearStartDate = New Date(2025, 4, 6), .AppDataPathString = Dir}
+    End Function
+
+    Private Function Pages() As String()
+        Dim P() As String = Directory.GetFiles(Path.Combine(Dir, "Printed Forms"), "*.png")
+        Array.Sort(P)
+        Return P
+    End Function
+
+    ''' <summary>Whether anything is printed in the box at X, Y (mm) W wide and H high of a 150 dpi page.</summary>
+    Private Shared Function Inked(ByVal Page As String, ByVal X As Integer, ByVal Y As Integer, ByVal W As Integer, ByVal H As Integer) As Boolean
+        Using B As New Bitmap(Page)
+            For PX As Integer = CInt((X + 1) * 150 / 25.4) To CInt((X + W - 1) * 150 / 25.4)
+                For PY As Integer = CInt((Y + 1) * 150 / 25.4) To CInt((Y + H - 1) * 150 / 25.4)
+                    If B.GetPixel(PX, PY).GetBrightness() < 0.5 Then Return True
+                Next
+            Next
+        End Using
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub P45ForALeaverIsPrintedOnEachPartOfThePreprintedForm()
+        Dim P As TemplatePrinter = NewPrinter()
+        Assert.True(P.PrepPrinter(False, 1, True))
+        Assert.True(P.LoadTemplate("P45", 0, 0))
+        P.PrintP45("123", "AB45678", "E001", "AB123456C", "MR", "Leaver", "John", "", False, "31", "12", "2025",
+                   "", "1257L", "", "", "9", "30000.00", "3500.00", "30000.00", "3500.00", "E001", "X", "", "01", "02", "1980",
+                   "1 High Street" & vbCrLf & "Town", "AB1 2CD", "Acme Ltd" & vbCrLf & "2 Mill Lane", "XY9 8ZW", "31", "12", "2025", "")
+        P.ResetProg()
+        Dim Pg() As String = Pages()
+        Assert.Equal(3, Pg.Length)
+        For Each F As String In Pg
+            Assert.True(Inked(F, 100, 26, 50, 8), "NINO on " & F)
+            Assert.True(Inked(F, 35, 43, 70, 8), "surname on " & F)
+            ' Nothing is printed where the form is left blank (week number).
+            Assert.False(Inked(F, 10, 94, 15, 8), "week number on " & F)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub P60sForTwoEmployeesAsOneDocumentGiveAPageEach()
+        Dim P As TemplatePrinter = NewPrinter()
+        Assert.True(P.PrepPrinter(True, 2, True))
+        Assert.True(P.LoadTemplate("P60FULL", 0, 0))
+        Assert.True(P.SingleDoc)
+        P.SingleDocPrintP60Init(2, "Acme Ltd")
+        For I As Integer = 0 To 1
+            P.SingleDocPrintP60(I, "123", "AB45678", "E00" & I, "AB12345" & I & "C", "Worker" & I, "Ann", "", "", "20000.00", "2000.00",
+                                "20000.00", "2000.00", "1257L", "A", "6396.00", "6174.00", "7430.00", "594.40", "", "", "", "", "",
+                                "", "", "Acme Ltd", "XY9 8ZW")
+        Next
+        P.SingleDocPrintP60End()
+        P.ResetProg()
+        Dim Pg() As String = Pages()
+        Assert.Equal(2, Pg.Length)
+        Assert.All(Pg, Sub(F) Assert.StartsWith("P60FULL Acme Ltd ", Path.GetFileName(F)))
+        Assert.All(Pg, Sub(F) Assert.True(Inked(F, 10, 43, 50, 8), "NINO on " & F))
+    End Sub
+
+End Class
