@@ -125,11 +125,11 @@ Partial Public Class cEYUImport
 
                 ' The value and range checks run only after the format check passes, so malformed
                 ' date text gives one error, not three.
-                If Not ValidateDateString(R.Payts(X).EtStrStartDate) Then
+                If Not ValidateDateString(R.Payts(X).EtStrStartDate, False) Then
                     Call AddExc(E, EC, GetID(SF, R, Ri), "[Start Date] is not in correct date format")
                     Validate2013 = False
                 Else
-                    If Not ValidateDate(R.Payts(X).EtStrStartDate) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invaild [Start Date] field.") : Validate2013 = False
+                    If Not ValidateDate(R.Payts(X).EtStrStartDate, False) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invaild [Start Date] field.") : Validate2013 = False
                     If Not ValidSLDate(R.Payts(X).EtStrStartDate) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The value of the [Start Date] field cannot be more than 30 days in the future.") : Validate2013 = False
                 End If
 
@@ -170,11 +170,11 @@ Partial Public Class cEYUImport
                 If Not ValidString(R.Payts(X).EtPayId, 0, 35, "G", "^[^ ].*$") Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invalid [Pay ID] field.") : Validate2013 = False
                 If Not validYesNo(R.Payts(X).EtPaymentToANonIndividual) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Payment to a Non Individual] field must be yes, no, or blank.") : Validate2013 = False
 
-                If Not ValidateDateString(R.Payts(X).EtLeavingDate) Then
+                If Not ValidateDateString(R.Payts(X).EtLeavingDate, False) Then
                     Call AddExc(E, EC, GetID(SF, R, Ri), "[Leaving Date] is not in correct date format")
                     Validate2013 = False
                 Else
-                    If Not ValidateDate(R.Payts(X).EtLeavingDate) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invalid [Leaving Date] value.") : Validate2013 = False
+                    If Not ValidateDate(R.Payts(X).EtLeavingDate, False) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invalid [Leaving Date] value.") : Validate2013 = False
                     ' The 6-tax-year window is measured from UseTaxYearEnd, not from today's date.
                     ' The 30-day future limit on the next line is a separate check.
                     If Not ValidSLDateV2(R.Payts(X).EtLeavingDate, UseTaxYearEnd) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Leaving Date] field must be within the previous 6 tax years.") : Validate2013 = False

@@ -47,7 +47,7 @@ Public Class Returns
         SD.SelectSingleNode("HSDRTI/Servers/Main").InnerText = URL
         SD.SelectSingleNode("HSDRTI/Servers/Test").InnerText = URL
         SD.DocumentElement.InnerXml &= "<NamesSpaces><EPS StartDate=""2025-04-06"">" & NS("EmployerPaymentSummary", 2026) & "</EPS>" &
-            "<EYU StartDate=""2020-04-06"">" & NS("EarlierYearUpdate", 2021) & "</EYU>" &
+            "<EYU StartDate=""2020-04-06"">" & NS("EarlierYearUpdate", 2020) & "</EYU>" &
             "<NVR>http://www.govtalk.gov.uk/taxation/PAYE/RTI/NINOverificationRequest/13-14/1</NVR></NamesSpaces>"
         SD.Save(Path.Combine(Xml, "Settings.xml"))
         For Each T As String In {"EPS", "EYU", "NVR"}
