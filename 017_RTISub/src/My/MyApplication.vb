@@ -167,160 +167,7 @@ Namespace My
                 SetDetails(AppTyp)
 
                 If IsLicensed() Then
-                    If ValidFormatting() = True Then
-                        FldrImp = New BraroLix.cAutoFolder(My.Settings.UserSettingsFile, My.Settings.SettingsFile, My.Settings.xmlPath, SerNo, LicNo, APP_REF, My.Settings.AppSettingsPath, My.Settings.AppDataPath, PinNo)
-
-                        AppTyp = My.Settings.LicAppTyp
-                        If Not AppTyp = "" Then
-                            SetDetails(AppTyp)
-
-                            If Not UpgradeDB(True) Then
-                                ' Setting e.Cancel ends the application without showing the main
-                                ' form. Every failure branch below does the same.
-                                e.Cancel = True
-                            Else
-
-                                'Archive Submission Records
-                                VELROLIXSubmissions.SubmissionRecs.ArchiveSubmissions(APP_REF, My.Settings.AppDataPath)
-
-                                CurrentTaxYearStartDate = GetCurrentTaxYearStartDate()
-
-                                ' These LITE overrides are applied on every launch, so a user's
-                                ' changes to them last only until the next restart.
-                                If AppTypeRef = "LITE" Then
-                                    My.Settings.TESTINLIVE = 0
-                                    My.Settings.GenBacsString = 0
-                                    My.Settings.UsePAYERefFromSS = False
-                                    If My.Settings.DefaultIFT = "CSV" Then My.Settings.DefaultIFT = ""
-                                    If Not TestMode Then
-                                        My.Settings.SERVSTAT = "0"
-                                    Else
-                                        My.Settings.SERVSTAT = "1"
-                                    End If
-                                Else
-                                    If TestMode Then My.Settings.SERVSTAT = "1"
-                                End If
-
-                                ' AdvSetting must exist before SetDefaults, which writes to its
-                                ' properties.
-                                AdvSetting = New VELROLIXAdvancedSettings.AdvSettings(AppRef, My.Settings.UserSettingsFile, My.Settings.PayrollsFile, TestMode)
-                                SetDefaults()
-
-                                DataCon = New AlveNia.DataConnection(My.Settings.PayrollsFile, "DATABASE-KEY-PLACEHOLDER")
-                                DataCon.TestMode = TestMode
-
-                                DataCon.Open()
-
-                                Dim Tmp As String = ""
-
-                                ' On first run every path is derived from AppDataPath. Example:
-                                ' "C:\Data" becomes "C:\Data\UserDocs\FPS". PRO-only folders stay
-                                ' empty in LITE.
-                                If My.Settings.DOCSFolder = "" Then
-                                    Dim Fld As String = My.Settings.AppDataPath
-                                    If Not Fld.EndsWith("\") Then Fld &= "\"
-                                    Tmp = Fld & "UserDocs"
-                                    My.Settings.DOCSFolder = Tmp
-                                    My.Settings.FPSFolder = Tmp & "\FPS"
-                                    If AppTypeRef = "PRO" Then My.Settings.EASFolder = Tmp & "\EAS"
-                                    My.Settings.EPSFolder = Tmp & "\EPS"
-                                    If AppTypeRef = "PRO" Then My.Settings.NVRFolder = Tmp & "\NVR"
-                                    If AppTypeRef = "PRO" Then My.Settings.EYUFolder = Tmp & "\EYU"
-                                    If AppTypeRef = "PRO" Then My.Settings.RTINOTFolder = Tmp & "\RTINOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.P6NOTFolder = Tmp & "\P6NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.P9NOTFolder = Tmp & "\P9NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.SL1NOTFolder = Tmp & "\SL1NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.SL2NOTFolder = Tmp & "\SL2NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.PGL1NOTFolder = Tmp & "\PGL1NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.PGL2NOTFolder = Tmp & "\PGL2NOT"
-                                    If AppTypeRef = "PRO" Then My.Settings.P45Folder = Tmp & "\P45"
-                                    If AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "\P60"
-                                    My.Settings.NESTAEFolder = Tmp & "\NESTAE"
-                                    My.Settings.PAYROLLFolder = Tmp & "\PAYROLL"
-                                End If
-                                Tmp = My.Settings.DOCSFolder
-                                ' A trailing backslash is ensured so that the defaults below can
-                                ' append bare names, such as Tmp & "FPS".
-                                Tmp &= VELROLIXDataClasses.GlobalProcs.IIf(Tmp.EndsWith("\"), "", "\")
-
-                                If My.Settings.FPSFolder = "" Then My.Settings.FPSFolder = Tmp & "FPS"
-                                CreateFolder(My.Settings.FPSFolder)
-
-                                If My.Settings.EASFolder = "" And AppTypeRef = "PRO" Then My.Settings.EASFolder = Tmp & "EAS"
-                                ' The folder is created only when the edition matches, so in LITE
-                                ' the unset PRO folders are never passed to MkDir.
-                                CreateFolder(My.Settings.EASFolder, "PRO")
-
-                                If My.Settings.EPSFolder = "" Then My.Settings.EPSFolder = Tmp & "EPS"
-                                CreateFolder(My.Settings.EPSFolder)
-
-                                If My.Settings.NVRFolder = "" And AppTypeRef = "PRO" Then My.Settings.NVRFolder = Tmp & "NVR"
-                                CreateFolder(My.Settings.NVRFolder, "PRO")
-
-                                If My.Settings.EYUFolder = "" And AppTypeRef = "PRO" Then My.Settings.EYUFolder = Tmp & "EYU"
-                                CreateFolder(My.Settings.EYUFolder, "PRO")
-
-                                If My.Settings.RTINOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.RTINOTFolder = Tmp & "RTINOT"
-                                CreateFolder(My.Settings.RTINOTFolder, "PRO")
-
-                                If My.Settings.P6NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.P6NOTFolder = Tmp & "P6NOT"
-                                CreateFolder(My.Settings.P6NOTFolder, "PRO")
-
-                                If My.Settings.P9NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.P9NOTFolder = Tmp & "P9NOT"
-                                CreateFolder(My.Settings.P9NOTFolder, "PRO")
-
-                                If My.Settings.SL1NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.SL1NOTFolder = Tmp & "SL1NOT"
-                                CreateFolder(My.Settings.SL1NOTFolder, "PRO")
-
-                                If My.Settings.SL2NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.SL2NOTFolder = Tmp & "SL2NOT"
-                                CreateFolder(My.Settings.SL2NOTFolder, "PRO")
-
-
-                                If My.Settings.PGL1NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.PGL1NOTFolder = Tmp & "PGL1NOT"
-                                CreateFolder(My.Settings.PGL1NOTFolder, "PRO")
-
-                                If My.Settings.PGL2NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.PGL2NOTFolder = Tmp & "PGL2NOT"
-                                CreateFolder(My.Settings.PGL2NOTFolder, "PRO")
-
-                                If My.Settings.P45Folder = "" And AppTypeRef = "PRO" Then My.Settings.P45Folder = Tmp & "P45"
-                                CreateFolder(My.Settings.P45Folder, "PRO")
-
-                                If My.Settings.P60Folder = "" And AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "P60"
-                                CreateFolder(My.Settings.P60Folder, "PRO")
-
-                                If My.Settings.PAYROLLFolder = "" Then My.Settings.PAYROLLFolder = Tmp & "PAYROLL"
-                                CreateFolder(My.Settings.PAYROLLFolder)
-
-                                If My.Settings.NESTAEFolder = "" Then My.Settings.NESTAEFolder = Tmp & "NESTAE"
-                                CreateFolder(My.Settings.NESTAEFolder)
-
-                                Select Case AppTypeRef
-                                    Case "PRO"
-                                        SetProScreenLayout()
-                                    Case "LITE"
-                                        SetLiteScreenLayout()
-                                End Select
-
-                                ' The default template folder is the docs folder with its trailing
-                                ' backslash.
-                                If My.Settings.TemplateFldr = "" Then My.Settings.TemplateFldr = Tmp
-
-                                ' Called after the layout method, so AllowXML and menu visibility
-                                ' are already set.
-                                mainMenu.InitRefs()
-
-                                ' Folder auto import: the returns waiting in its folder are processed at each start.
-                                If FldrImp.AIFEnabled Then FldrImp.PerformProcess()
-
-                            End If
-
-
-                        Else
-                            e.Cancel = True
-                        End If
-                    Else
-                        e.Cancel = True
-                    End If
+                    StartLicensed(e.Cancel)
                 Else
                     e.Cancel = True
                 End If
@@ -331,6 +178,169 @@ Namespace My
             ' Runs on every path because all exceptions are caught above.
             frmSlash.Close()
 
+        End Sub
+
+        ''' <summary>
+        ''' The start behind the licence check: the currency format, the auto folder, the database
+        ''' upgrade, the archive, the advanced settings and defaults, the connection, the document
+        ''' folders and the screen layout. Cancel is set when the start can't go on.
+        ''' </summary>
+        Friend Sub StartLicensed(ByRef Cancel As Boolean)
+            Dim AppTyp As String
+            If ValidFormatting() = True Then
+                FldrImp = New BraroLix.cAutoFolder(My.Settings.UserSettingsFile, My.Settings.SettingsFile, My.Settings.xmlPath, SerNo, LicNo, APP_REF, My.Settings.AppSettingsPath, My.Settings.AppDataPath, PinNo)
+
+                AppTyp = My.Settings.LicAppTyp
+                If Not AppTyp = "" Then
+                    SetDetails(AppTyp)
+
+                    If Not UpgradeDB(True) Then
+                        ' Setting e.Cancel ends the application without showing the main
+                        ' form. Every failure branch below does the same.
+                        Cancel = True
+                    Else
+
+                        'Archive Submission Records
+                        VELROLIXSubmissions.SubmissionRecs.ArchiveSubmissions(APP_REF, My.Settings.AppDataPath)
+
+                        CurrentTaxYearStartDate = GetCurrentTaxYearStartDate()
+
+                        ' These LITE overrides are applied on every launch, so a user's
+                        ' changes to them last only until the next restart.
+                        If AppTypeRef = "LITE" Then
+                            My.Settings.TESTINLIVE = 0
+                            My.Settings.GenBacsString = 0
+                            My.Settings.UsePAYERefFromSS = False
+                            If My.Settings.DefaultIFT = "CSV" Then My.Settings.DefaultIFT = ""
+                            If Not TestMode Then
+                                My.Settings.SERVSTAT = "0"
+                            Else
+                                My.Settings.SERVSTAT = "1"
+                            End If
+                        Else
+                            If TestMode Then My.Settings.SERVSTAT = "1"
+                        End If
+
+                        ' AdvSetting must exist before SetDefaults, which writes to its
+                        ' properties.
+                        AdvSetting = New VELROLIXAdvancedSettings.AdvSettings(AppRef, My.Settings.UserSettingsFile, My.Settings.PayrollsFile, TestMode)
+                        SetDefaults()
+
+                        DataCon = New AlveNia.DataConnection(My.Settings.PayrollsFile, "DATABASE-KEY-PLACEHOLDER")
+                        DataCon.TestMode = TestMode
+
+                        DataCon.Open()
+
+                        Dim Tmp As String = ""
+
+                        ' On first run every path is derived from AppDataPath. Example:
+                        ' "C:\Data" becomes "C:\Data\UserDocs\FPS". PRO-only folders stay
+                        ' empty in LITE.
+                        If My.Settings.DOCSFolder = "" Then
+                            Dim Fld As String = My.Settings.AppDataPath
+                            If Not Fld.EndsWith("\") Then Fld &= "\"
+                            Tmp = Fld & "UserDocs"
+                            My.Settings.DOCSFolder = Tmp
+                            My.Settings.FPSFolder = Tmp & "\FPS"
+                            If AppTypeRef = "PRO" Then My.Settings.EASFolder = Tmp & "\EAS"
+                            My.Settings.EPSFolder = Tmp & "\EPS"
+                            If AppTypeRef = "PRO" Then My.Settings.NVRFolder = Tmp & "\NVR"
+                            If AppTypeRef = "PRO" Then My.Settings.EYUFolder = Tmp & "\EYU"
+                            If AppTypeRef = "PRO" Then My.Settings.RTINOTFolder = Tmp & "\RTINOT"
+                            If AppTypeRef = "PRO" Then My.Settings.P6NOTFolder = Tmp & "\P6NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.P9NOTFolder = Tmp & "\P9NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.SL1NOTFolder = Tmp & "\SL1NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.SL2NOTFolder = Tmp & "\SL2NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.PGL1NOTFolder = Tmp & "\PGL1NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.PGL2NOTFolder = Tmp & "\PGL2NOT"
+                            If AppTypeRef = "PRO" Then My.Settings.P45Folder = Tmp & "\P45"
+                            If AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "\P60"
+                            My.Settings.NESTAEFolder = Tmp & "\NESTAE"
+                            My.Settings.PAYROLLFolder = Tmp & "\PAYROLL"
+                        End If
+                        Tmp = My.Settings.DOCSFolder
+                        ' A trailing backslash is ensured so that the defaults below can
+                        ' append bare names, such as Tmp & "FPS".
+                        Tmp &= VELROLIXDataClasses.GlobalProcs.IIf(Tmp.EndsWith("\"), "", "\")
+
+                        If My.Settings.FPSFolder = "" Then My.Settings.FPSFolder = Tmp & "FPS"
+                        CreateFolder(My.Settings.FPSFolder)
+
+                        If My.Settings.EASFolder = "" And AppTypeRef = "PRO" Then My.Settings.EASFolder = Tmp & "EAS"
+                        ' The folder is created only when the edition matches, so in LITE
+                        ' the unset PRO folders are never passed to MkDir.
+                        CreateFolder(My.Settings.EASFolder, "PRO")
+
+                        If My.Settings.EPSFolder = "" Then My.Settings.EPSFolder = Tmp & "EPS"
+                        CreateFolder(My.Settings.EPSFolder)
+
+                        If My.Settings.NVRFolder = "" And AppTypeRef = "PRO" Then My.Settings.NVRFolder = Tmp & "NVR"
+                        CreateFolder(My.Settings.NVRFolder, "PRO")
+
+                        If My.Settings.EYUFolder = "" And AppTypeRef = "PRO" Then My.Settings.EYUFolder = Tmp & "EYU"
+                        CreateFolder(My.Settings.EYUFolder, "PRO")
+
+                        If My.Settings.RTINOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.RTINOTFolder = Tmp & "RTINOT"
+                        CreateFolder(My.Settings.RTINOTFolder, "PRO")
+
+                        If My.Settings.P6NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.P6NOTFolder = Tmp & "P6NOT"
+                        CreateFolder(My.Settings.P6NOTFolder, "PRO")
+
+                        If My.Settings.P9NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.P9NOTFolder = Tmp & "P9NOT"
+                        CreateFolder(My.Settings.P9NOTFolder, "PRO")
+
+                        If My.Settings.SL1NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.SL1NOTFolder = Tmp & "SL1NOT"
+                        CreateFolder(My.Settings.SL1NOTFolder, "PRO")
+
+                        If My.Settings.SL2NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.SL2NOTFolder = Tmp & "SL2NOT"
+                        CreateFolder(My.Settings.SL2NOTFolder, "PRO")
+
+
+                        If My.Settings.PGL1NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.PGL1NOTFolder = Tmp & "PGL1NOT"
+                        CreateFolder(My.Settings.PGL1NOTFolder, "PRO")
+
+                        If My.Settings.PGL2NOTFolder = "" And AppTypeRef = "PRO" Then My.Settings.PGL2NOTFolder = Tmp & "PGL2NOT"
+                        CreateFolder(My.Settings.PGL2NOTFolder, "PRO")
+
+                        If My.Settings.P45Folder = "" And AppTypeRef = "PRO" Then My.Settings.P45Folder = Tmp & "P45"
+                        CreateFolder(My.Settings.P45Folder, "PRO")
+
+                        If My.Settings.P60Folder = "" And AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "P60"
+                        CreateFolder(My.Settings.P60Folder, "PRO")
+
+                        If My.Settings.PAYROLLFolder = "" Then My.Settings.PAYROLLFolder = Tmp & "PAYROLL"
+                        CreateFolder(My.Settings.PAYROLLFolder)
+
+                        If My.Settings.NESTAEFolder = "" Then My.Settings.NESTAEFolder = Tmp & "NESTAE"
+                        CreateFolder(My.Settings.NESTAEFolder)
+
+                        Select Case AppTypeRef
+                            Case "PRO"
+                                SetProScreenLayout()
+                            Case "LITE"
+                                SetLiteScreenLayout()
+                        End Select
+
+                        ' The default template folder is the docs folder with its trailing
+                        ' backslash.
+                        If My.Settings.TemplateFldr = "" Then My.Settings.TemplateFldr = Tmp
+
+                        ' Called after the layout method, so AllowXML and menu visibility
+                        ' are already set.
+                        mainMenu.InitRefs()
+
+                        ' Folder auto import: the returns waiting in its folder are processed at each start.
+                        If FldrImp.AIFEnabled Then FldrImp.PerformProcess()
+
+                    End If
+
+
+                Else
+                    Cancel = True
+                End If
+            Else
+                Cancel = True
+            End If
         End Sub
 
         ''' <summary>
