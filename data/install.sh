@@ -10,4 +10,5 @@ for f in Settings.xml UserSettings.xml RegExps.xml TaxRates.xml; do
   [ -f "$dest/xml/$f" ] || cp "$here/$f" "$dest/xml/"
 done
 [ -d "$dest/PrintTemplates" ] || cp -r "$here/PrintTemplates" "$dest/"
+[ -d "$dest/Excel Templates" ] || cp -r "$here/Excel Templates" "$dest/"
 [ -f "$dest/Database/Blank Payrolls.mdb" ] || sqlite3 "$dest/Database/Blank Payrolls.mdb" < "$here/BlankPayrolls.sql"
