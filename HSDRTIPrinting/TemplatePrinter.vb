@@ -176,7 +176,9 @@ Public Class TemplatePrinter
                     More = E.HasMorePages
                 End Using
                 N += 1
-                B.Save(Path.Combine(Fldr, FName & " " & N & ".png"), ImageFormat.Png)
+                Using S As FileStream = File.Create(Path.Combine(Fldr, FName & " " & N & ".png"))
+                    B.Save(S, ImageFormat.Png)
+                End Using
             End Using
         Loop
     End Sub
