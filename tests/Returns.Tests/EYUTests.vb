@@ -71,4 +71,67 @@ Public Class EYUTests
         Assert.Equal("HMRC-PAYE-RTI-EYU", Rec.GetElementsByTagName("Class")(0).InnerText)
     End Sub
 
+    Private Shared Sub SetText(ByVal F As Form, ByVal ParamArray NameValue() As String)
+        For i As Integer = 0 To NameValue.Length - 1 Step 2
+            F.Controls.Find(NameValue(i), True)(0).Text = NameValue(i + 1)
+        Next
+    End Sub
+
+    Private Shared Sub Press(ByVal F As Form, ByVal Name As String)
+        CType(F.Controls.Find(Name, True)(0), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub AnEarlierYearKeyedThroughTheWizardIsSubmitted()
+        ' EYUMenu.DataEntryBtn_Click
+        Dim Wiz As New ElriLor.EYUWizard(W.Dir & "\")
+        Wiz.MoveEYU = AddressOf W.Nothing0
+        Wiz.NextFileName = AddressOf W.NextFileName
+        Wiz.LoadPRData = AddressOf W.LoadPRData
+        Wiz.UseTaxYearEnd = TYEnd
+        Wiz.DCon = W.DC
+        Wiz.ValidateFolder = AddressOf W.ValidateFolder
+        Wiz.ValidSenderDetails = AddressOf W.ValidSenderDetails
+        Wiz.fAppDataPath = W.Dir : Wiz.fAPP_REF = "RTISUB" : Wiz.fSubTyp = "" : Wiz.fEYUFolder = W.Folder("EYU")
+        Wiz.fPRODNM = "RTI" : Wiz.fPRODVER = "1.0" : Wiz.fSetYearFlag = False : Wiz.fCurrentTaxYearStartDate = #4/6/2025#
+
+        Dim Steps As New List(Of String)
+        Dim Sent As String = ""
+        Dim Res As Boolean
+        W.Run(Sub() Res = Wiz.StartWizard(),
+              Sub(F As Form)
+                  Steps.Add(F.Name)
+                  Select Case F.Name
+                      Case "WizEmpDets"
+                          SetText(F, "Ttl", "Mrs", "Fore1", "Ann", "Surname", "Brown", "DOB", "02/03/1985", "NINO", "ab123456c",
+                                  "Add1", "2 Low Rd", "Add2", "Town", "PostCode", "AB1 2CD")
+                          ' Gender left empty: Next is refused with a message and the step stays.
+                          Press(F, "NextBtn")
+                          Assert.True(F.Visible)
+                          CType(F, ElriLor.WizEmpDets).Gender = "F"
+                      Case "WizPayAndDeds"
+                          SetText(F, "taxCode", "1250L", "PTaxPay", "1000.00", "CTaxPay", "1200.00", "ATaxPay", "200.00",
+                                  "PTaxDed", "100.00", "CTaxDed", "140.00", "ATaxDed", "40.00")
+                          CType(F, ElriLor.WizPayAndDeds).W1M1 = "No"
+                      Case "EYU"
+                          CType(F, ElriLor.EYU).lstPayroll.SelectedIndex = 0
+                          Press(F, "GFileBtn")
+                          Sent = File.ReadAllText(Directory.GetFiles(W.Folder("EYU"), "EYU *.xml").Single())
+                          Press(F, "SubFileBtn")
+                          Return
+                  End Select
+                  Press(F, "NextBtn")
+              End Sub)
+
+        Assert.Equal({"WizEmpDets", "WizPayAndDeds", "WizNIC", "WizStat", "WizLeave", "WizStarter", "EYU"}, Steps.ToArray())
+        Assert.Equal({"   Invalid Value", "Generate File"}, W.Shown.ToArray())
+        ' What was keyed went into the update.
+        Assert.Contains("<NINO>AB123456C</NINO>", Sent)
+        Assert.Contains("<Sur>Brown</Sur>", Sent)
+        Assert.Contains("<Gender>F</Gender>", Sent)
+        Assert.Contains("<TaxablePay>200.00</TaxablePay>", Sent)
+        Assert.True(Res)
+        Assert.Equal("response", Returns.Receipt(Wiz.RecFile).GetElementsByTagName("Qualifier")(0).InnerText)
+    End Sub
+
 End Class

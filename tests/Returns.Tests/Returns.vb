@@ -112,7 +112,9 @@ Public Class Returns
                                        O.Close()
                                    ElseIf OnDialog IsNot Nothing AndAlso O.Modal AndAlso O.Visible AndAlso O.Tag Is Nothing Then
                                        O.Tag = "seen"
-                                       OnDialog(O)
+                                       ' Handled from the dialog's own message loop, so the boxes it shows are closed here meanwhile.
+                                       Dim D As Form = O
+                                       O.BeginInvoke(Sub() OnDialog(D))
                                    End If
                                Next
                            End Sub
