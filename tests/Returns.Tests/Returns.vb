@@ -30,10 +30,6 @@ Public Class Returns
         Return "http://127.0.0.1:" & Port & "/submission"
     End Function
 
-    Public Shared Function NS(ByVal Doc As String, ByVal TYEnd As Integer) As String
-        Return "http://www.govtalk.gov.uk/taxation/PAYE/RTI/" & Doc & "/" & Format(TYEnd - 2001, "00") & "-" & Format(TYEnd - 2000, "00") & "/1"
-    End Function
-
     Public Sub New()
         ' The program reads and writes dates as a UK machine does.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
@@ -46,9 +42,6 @@ Public Class Returns
         SD.Load(Path.Combine(Bin, "Settings.xml"))
         SD.SelectSingleNode("HSDRTI/Servers/Main").InnerText = URL
         SD.SelectSingleNode("HSDRTI/Servers/Test").InnerText = URL
-        SD.DocumentElement.InnerXml &= "<NamesSpaces><EPS StartDate=""2025-04-06"">" & NS("EmployerPaymentSummary", 2026) & "</EPS>" &
-            "<EYU StartDate=""2020-04-06"">" & NS("EarlierYearUpdate", 2020) & "</EYU>" &
-            "<NVR>http://www.govtalk.gov.uk/taxation/PAYE/RTI/NINOverificationRequest/13-14/1</NVR></NamesSpaces>"
         SD.Save(Path.Combine(Xml, "Settings.xml"))
         For Each T As String In {"EPS", "EYU", "NVR"}
             Directory.CreateDirectory(Path.Combine(Dir, T))
