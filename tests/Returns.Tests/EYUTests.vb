@@ -10,7 +10,8 @@ Public Class EYUTests
     Implements IDisposable
 
     Private ReadOnly W As New Returns
-    Private Const TYEnd As Integer = 2020
+    ''' <summary>The last year EYUMenu's tax-year list offers (2017-18).</summary>
+    Private Const TYEnd As Integer = 2018
 
     Public Sub Dispose() Implements IDisposable.Dispose
         W.Dispose()
@@ -61,7 +62,7 @@ Public Class EYUTests
         W.Click(E, "GFileBtn")
         Assert.Equal({"Generate File"}, W.Shown.ToArray())
         Dim Sent As String = File.ReadAllText(Directory.GetFiles(W.Folder("EYU"), "EYU *.xml").Single())
-        Assert.Contains("<RelatedTaxYear>19-20</RelatedTaxYear>", Sent)
+        Assert.Contains("<RelatedTaxYear>17-18</RelatedTaxYear>", Sent)
         Assert.Contains("<TaxablePay>100.00</TaxablePay>", Sent)
         W.Click(E, "SubFileBtn")
 
