@@ -17,9 +17,28 @@ Public Class EYUTests
         W.Dispose()
     End Sub
 
+    ''' <summary>The rows written to a workbook's first sheet under the template's headings, as the user keys them.</summary>
     Private Function Import(ByVal ParamArray Rows() As String) As ElriLor.cEYUImport
-        Dim F As String = Path.Combine(W.Dir, "EYU import.csv")
-        File.WriteAllLines(F, {"NINO,Title,Forename 1,Surname,Address 1,Address 2,Postcode,Birthdate,Gender,PayID,Tax Code,Taxable Pay,Tax"}.Concat(Rows))
+        Dim F As String = Path.Combine(W.Dir, "EYU import.xlsx")
+        Dim XL As New Microsoft.Office.Interop.Excel.Application
+        Dim WB As Microsoft.Office.Interop.Excel.Workbook = XL.Workbooks.Add()
+        Dim WS As Microsoft.Office.Interop.Excel.Worksheet = WB.Worksheets(1)
+        Dim Lines = {"NINO,Title,Forename 1,Surname,Address 1,Address 2,Postcode,Birthdate,Gender,PayID,Tax Code,Taxable Pay,Tax"}.Concat(Rows).ToArray()
+        For R As Integer = 0 To Lines.Length - 1
+            Dim Cells() As String = Lines(R).Split(","c)
+            For C As Integer = 0 To Cells.Length - 1
+                ' A date keyed into a cell is held as a date: its day number, shown in a date format.
+                If Cells(C) Like "##/##/####" Then
+                    WS.Cells(R + 1, C + 1).Value = CDate(Cells(C)).ToOADate()
+                    WS.Cells(R + 1, C + 1).NumberFormat = "dd/mm/yyyy"
+                Else
+                    WS.Cells(R + 1, C + 1).Value = Cells(C)
+                End If
+            Next
+        Next
+        WB.SaveAs(F)
+        WB.Close(False)
+        XL.Quit()
         ' RefsCol.SetImporter(cEYUImport) and the "EYU" branch of RefsCol.Validate.
         Dim I As New ElriLor.cEYUImport
         I.MoveEYU = AddressOf W.Nothing0
@@ -28,10 +47,10 @@ Public Class EYUTests
         I.AppDataPath = W.Dir : I.APP_REF = "RTISUB" : I.SubTyp = "" : I.EYUFolder = W.Folder("EYU")
         I.PRODNM = "RTI" : I.PRODVER = "1.0" : I.SetYearFlag = False : I.CurrentTaxYearStartDate = #4/6/2025#
         I.UseTaxYearEnd = TYEnd
-        I.CSV_Delimeter = "," : I.CSV_IncHdrs = True : I.CSV_DateForm = "dd/MM/yyyy" : I.CSV_DataEnc = True
+        I.Sheet = 1
         I.PB = New ProgressBar : I.Lbl = New Label
         Dim OK As Boolean
-        W.Run(Sub() OK = I.ProcessSheet2013(F, False, True))
+        W.Run(Sub() OK = I.ProcessSheet2013(F, False, False))
         Return If(OK, I, Nothing)
     End Function
 
