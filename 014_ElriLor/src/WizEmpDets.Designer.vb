@@ -319,6 +319,7 @@ Partial Class WizEmpDets
         Me.optMale.AutoSize = True
         Me.optMale.Location = New System.Drawing.Point(100, 127)
         Me.optMale.Name = "optMale"
+        Me.optMale.Size = New System.Drawing.Size(48, 17)
         Me.optMale.TabIndex = 27
         Me.optMale.TabStop = True
         Me.optMale.Text = "Male"
@@ -329,6 +330,7 @@ Partial Class WizEmpDets
         Me.optFemale.AutoSize = True
         Me.optFemale.Location = New System.Drawing.Point(170, 127)
         Me.optFemale.Name = "optFemale"
+        Me.optFemale.Size = New System.Drawing.Size(59, 17)
         Me.optFemale.TabIndex = 28
         Me.optFemale.TabStop = True
         Me.optFemale.Text = "Female"
@@ -339,6 +341,7 @@ Partial Class WizEmpDets
         Me.chkPTNI.AutoSize = True
         Me.chkPTNI.Location = New System.Drawing.Point(276, 154)
         Me.chkPTNI.Name = "chkPTNI"
+        Me.chkPTNI.Size = New System.Drawing.Size(160, 17)
         Me.chkPTNI.TabIndex = 29
         Me.chkPTNI.Text = "Payment to a non-individual"
         Me.chkPTNI.UseVisualStyleBackColor = True
