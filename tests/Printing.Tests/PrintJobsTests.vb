@@ -13,21 +13,26 @@ Public Class PrintJobsTests
 
     Private ReadOnly Data As String = PayrollDb.NewDataFiles()
     Private ReadOnly AppData As String
+    Private ReadOnly DBFile As String
     Private ReadOnly DC As AlveNia.DataConnection
     Private ReadOnly PRID As Integer
 
     Public Sub New()
-        DC = New AlveNia.DataConnection(PayrollDb.Upgrade(Data), "secret")
+        DBFile = PayrollDb.Upgrade(Data)
+        DC = New AlveNia.DataConnection(DBFile, "secret")
         Dim PR As New VELROLIXDataClasses.Payroll
         PR.InitNew(False)
         PR.payrollName = "Acme Ltd" : PR.HMRCOfficeNo = "123" : PR.HMRCOfficeRef = "AB45678"
         PR.empName = "Acme Ltd" : PR.empAddress1 = "2 Mill Lane" : PR.empPostcode = "XY9 8ZW"
         DC.SavePayroll(PR)
         PRID = PR.ID
-        Type.GetType("RenveRa.Licensing, RenveRa", True).GetField("ProductName").SetValue(Nothing, "RTI Submission Tests " & Guid.NewGuid().ToString("N"))
+        ' No licence: the refused start leaves its licence number empty.
+        Dim Lic As Type = Type.GetType("RenveRa.Licensing, RenveRa", True)
+        Lic.GetField("ProductName").SetValue(Nothing, "RTI Submission Tests " & Guid.NewGuid().ToString("N"))
+        Lic.GetField("LicNo").SetValue(Nothing, "")
         AppData = CStr(Friendly("RTISub.Properties").GetProperty("AppDataPath").GetValue(Nothing)).Replace("\", "/")
         Directory.CreateDirectory(Path.Combine(AppData, "Settings", "xml"))
-        File.WriteAllText(Path.Combine(AppData, "Settings", "xml", "UserSettings.xml"), "<HSDRTI/>")
+        File.WriteAllText(Path.Combine(AppData, "Settings", "xml", "UserSettings.xml"), "<HSDRTI><Folders><EPS>" & Path.Combine(AppData, "EPS") & "</EPS></Folders></HSDRTI>")
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.xml"), Path.Combine(AppData, "Settings", "xml", "Settings.xml"))
         ' As the start hands the settings files to 012's modules (the statistics read them).
         Dim X As String = Path.Combine(AppData, "Settings", "xml") & "/"
@@ -52,6 +57,7 @@ Public Class PrintJobsTests
         PayrollDb.Within(Sub()
                              Dim App As Object = Friendly("RTISub.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
                              App.GetType().GetField("DataCon").SetValue(App, DC)
+                             App.GetType().GetField("AdvSetting").SetValue(App, New VELROLIXAdvancedSettings.AdvSettings("RTIPRO1", Path.Combine(AppData, "Settings", "xml", "UserSettings.xml"), DBFile, False))
                              Job()
                          End Sub)
     End Sub
@@ -111,6 +117,65 @@ Public Class PrintJobsTests
         Assert.StartsWith("P60 Hand Bob ", Printed()(0))
         Assert.StartsWith("P60 Worker Ann ", Printed()(1))
         Assert.Equal({"4: No National Insurance number for Cy Newstart: the P60 was not printed"}, Reported.ToArray())
+    End Sub
+
+    Private Shared Function Ctl(ByVal F As Form, ByVal Name As String) As Control
+        Return F.Controls.Find(Name, True)(0)
+    End Function
+
+    <Fact>
+    Public Sub InactivityReportListsThePayrollsWithAGapAndTakesThemToTheirEPS()
+        Dim PR As New VELROLIXDataClasses.Payroll
+        PR.InitNew(False)
+        PR.payrollName = "Bravo Ltd" : PR.HMRCOfficeNo = "456" : PR.HMRCOfficeRef = "CD12345"
+        DC.SavePayroll(PR)
+        Dim Listed As New List(Of String), InEPS As New List(Of String), Shown As New List(Of String), XML As New List(Of String)
+        AsProgram(Sub()
+                      Dim T As New Timer With {.Interval = 200}
+                      AddHandler T.Tick, Sub()
+                                             For Each Frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                                 If Frm.GetType().Name = "MessageBoxForm" Then
+                                                     Shown.Add(Frm.Text & ": " & CStr(Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Frm)))
+                                                     Frm.Close()
+                                                 ElseIf TypeOf Frm Is ElriLor.MEPS AndAlso InEPS.Count = 0 Then
+                                                     For Each I As ListViewItem In CType(Ctl(Frm, "lvAll"), ListView).Items
+                                                         InEPS.Add(I.Text & " " & I.SubItems(1).Text)
+                                                     Next
+                                                     For Each I As ListViewItem In CType(Ctl(Frm, "lvFiltered"), ListView).Items
+                                                         I.Checked = True
+                                                     Next
+                                                     ' Clicked once this tick is over, so the next ones close its message boxes.
+                                                     Dim M As Form = Frm
+                                                     M.BeginInvoke(Sub()
+                                                                       CType(Ctl(M, "GFileBtn"), Button).PerformClick()
+                                                                       For Each I As ListViewItem In CType(Ctl(M, "lvAll"), ListView).Items
+                                                                           XML.Add(I.SubItems(4).Text)
+                                                                       Next
+                                                                       M.Close()
+                                                                   End Sub)
+                                                 End If
+                                             Next
+                                         End Sub
+                      T.Start()
+                      Dim F As New RTISub.reportPOI
+                      F.Show()
+                      Ctl(F, "endDay").Text = "05" : Ctl(F, "endMonth").Text = "05" : Ctl(F, "endYear").Text = "2025"
+                      CType(Ctl(F, "listBtn"), Button).PerformClick()
+                      For Each I As ListViewItem In CType(Ctl(F, "lvRptF"), ListView).Items
+                          Listed.Add(I.Text & " " & I.SubItems(1).Text)
+                          I.Checked = True
+                      Next
+                      CType(Ctl(F, "genBtn"), Button).PerformClick()
+                      T.Stop()
+                      F.Close()
+                  End Sub)
+        Listed.Sort() : InEPS.Sort()
+        Assert.Equal({"123/AB45678 Acme Ltd", "456/CD12345 Bravo Ltd"}, Listed.ToArray())
+        Assert.Equal({"123/AB45678 Acme Ltd", "456/CD12345 Bravo Ltd"}, InEPS.ToArray())
+        Assert.Equal({"Generate File: The EPS files were successfully generated and are now ready to view or submit."}, Shown.ToArray())
+        ' Each EPS says the scheme paid nobody from the start to the end of the tax month.
+        Assert.Equal(2, XML.Count)
+        Assert.All(XML, Sub(X) Assert.Contains("<NoPaymentForPeriod>yes</NoPaymentForPeriod><NoPaymentDates><From>2025-04-06</From><To>2025-05-05</To></NoPaymentDates><RelatedTaxYear>25-26</RelatedTaxYear>", X))
     End Sub
 
 End Class
