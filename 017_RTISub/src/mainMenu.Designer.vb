@@ -87,6 +87,7 @@ Partial Class mainMenu
 	Friend WithEvents mnuEPSImport As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ReportsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PeriodOfInactivityToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EmploymentAllowanceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AutoEnrolementToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents NESTToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents NESTAECDGOpen As System.Windows.Forms.OpenFileDialog
@@ -152,6 +153,7 @@ Partial Class mainMenu
 		Me.ContributionSchedulesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
 		Me.ReportsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
 		Me.PeriodOfInactivityToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+		Me.EmploymentAllowanceToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
 		Me.SetupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
 		Me.mnuPR = New System.Windows.Forms.ToolStripMenuItem()
 		Me.mnuSet = New System.Windows.Forms.ToolStripMenuItem()
@@ -417,7 +419,7 @@ Partial Class mainMenu
 		'
 		'ReportsToolStripMenuItem
 		'
-		Me.ReportsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PeriodOfInactivityToolStripMenuItem})
+		Me.ReportsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PeriodOfInactivityToolStripMenuItem, Me.EmploymentAllowanceToolStripMenuItem})
 		Me.ReportsToolStripMenuItem.Name = "ReportsToolStripMenuItem"
 		Me.ReportsToolStripMenuItem.Size = New System.Drawing.Size(59, 20)
 		Me.ReportsToolStripMenuItem.Text = "R&eports"
@@ -427,6 +429,12 @@ Partial Class mainMenu
 		Me.PeriodOfInactivityToolStripMenuItem.Name = "PeriodOfInactivityToolStripMenuItem"
 		Me.PeriodOfInactivityToolStripMenuItem.Size = New System.Drawing.Size(173, 22)
 		Me.PeriodOfInactivityToolStripMenuItem.Text = "&Period of Inactivity"
+		'
+		'EmploymentAllowanceToolStripMenuItem
+		'
+		Me.EmploymentAllowanceToolStripMenuItem.Name = "EmploymentAllowanceToolStripMenuItem"
+		Me.EmploymentAllowanceToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
+		Me.EmploymentAllowanceToolStripMenuItem.Text = "&Annual NICs Employment Allowance"
 		'
 		'SetupToolStripMenuItem
 		'

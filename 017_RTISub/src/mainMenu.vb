@@ -670,6 +670,7 @@ Friend Class mainMenu
         mnuEPSImport.Enabled = fg
         ReportsToolStripMenuItem.Enabled = fg
         PeriodOfInactivityToolStripMenuItem.Enabled = fg
+        EmploymentAllowanceToolStripMenuItem.Enabled = fg
 
     End Sub
 
@@ -991,6 +992,11 @@ Friend Class mainMenu
     Private Sub PeriodOfInactivityToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PeriodOfInactivityToolStripMenuItem.Click
         Dim rpnenr As New reportPOI
         rpnenr.ShowDialog()
+    End Sub
+
+    Private Sub EmploymentAllowanceToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles EmploymentAllowanceToolStripMenuItem.Click
+        Dim rptea As New reportEA
+        rptea.ShowDialog()
     End Sub
 
     Private Sub NESTToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles NESTToolStripMenuItem.Click
