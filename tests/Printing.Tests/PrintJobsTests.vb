@@ -178,4 +178,30 @@ Public Class PrintJobsTests
         Assert.All(XML, Sub(X) Assert.Contains("<NoPaymentForPeriod>yes</NoPaymentForPeriod><NoPaymentDates><From>2025-04-06</From><To>2025-05-05</To></NoPaymentDates><RelatedTaxYear>25-26</RelatedTaxYear>", X))
     End Sub
 
+    <Fact>
+    Public Sub ReportsMenuOpensTheEmploymentAllowanceReportOfSchemesNotYetClaimed()
+        Dim PR As VELROLIXDataClasses.Payroll = DC.GetPayroll(PRID)
+        PR.EAApplicable = "Y" : PR.EAClaimed = "N"
+        DC.SavePayroll(PR)
+        Dim Listed As New List(Of String)
+        AsProgram(Sub()
+                      Dim T As New Timer With {.Interval = 200}
+                      AddHandler T.Tick, Sub()
+                                             For Each Frm As RTISub.reportEA In Application.OpenForms.OfType(Of RTISub.reportEA).ToList()
+                                                 CType(Ctl(Frm, "listBtn"), Button).PerformClick()
+                                                 For Each I As ListViewItem In CType(Ctl(Frm, "lvRptF"), ListView).Items
+                                                     Listed.Add(I.Text & " " & I.SubItems(1).Text)
+                                                 Next
+                                                 Frm.Close()
+                                             Next
+                                         End Sub
+                      T.Start()
+                      Dim Main As Form = Activator.CreateInstance(Friendly("RTISub.mainMenu"), True)
+                      Dim Reports As ToolStripMenuItem = CType(Ctl(Main, "MainMenu1"), MenuStrip).Items("ReportsToolStripMenuItem")
+                      Reports.DropDownItems("EmploymentAllowanceToolStripMenuItem").PerformClick()
+                      T.Stop()
+                  End Sub)
+        Assert.Equal({"123/AB45678 Acme Ltd"}, Listed.ToArray())
+    End Sub
+
 End Class
