@@ -87,6 +87,13 @@ Public Class PrintJobsTests
         ' Three parts of one P45: 1A, 2 and 3.
         Assert.Equal(3, Printed().Length)
         Assert.All(Printed(), Sub(N) Assert.StartsWith("P45FULL Leaver John ", N))
+        For Each N As String In Printed()
+            Dim Pg As String = Path.Combine(AppData, "Printed Forms", N)
+            Assert.True(TemplatePrinterTests.Inked(Pg, 100, 26, 50, 8), "NINO on " & N)
+            Assert.True(TemplatePrinterTests.Inked(Pg, 35, 43, 70, 8), "surname on " & N)
+            ' Nothing is printed in a box the row leaves blank (week number).
+            Assert.False(TemplatePrinterTests.Inked(Pg, 10, 94, 15, 8), "week number on " & N)
+        Next
     End Sub
 
     <Fact>

@@ -3,8 +3,9 @@ Imports HSDRTIPrinting
 Imports Xunit
 
 ''' <summary>
-''' TemplatePrinter as cP45Import and cP60Import drive it, on the print templates the program
-''' ships; with no printer installed here the pages are PNG files in "Printed Forms".
+''' TemplatePrinter as cP60Import drives it with the option to print P60s as one document, on the
+''' print templates the program ships; with no printer installed here the pages are PNG files in
+''' "Printed Forms".
 ''' </summary>
 Public Class TemplatePrinterTests
     Implements IDisposable
@@ -34,7 +35,7 @@ Public Class TemplatePrinterTests
     End Function
 
     ''' <summary>Whether anything is printed in the box at X, Y (mm) W wide and H high of a 150 dpi page.</summary>
-    Private Shared Function Inked(ByVal Page As String, ByVal X As Integer, ByVal Y As Integer, ByVal W As Integer, ByVal H As Integer) As Boolean
+    Friend Shared Function Inked(ByVal Page As String, ByVal X As Integer, ByVal Y As Integer, ByVal W As Integer, ByVal H As Integer) As Boolean
         Using B As New Bitmap(Page)
             For PX As Integer = CInt((X + 1) * 150 / 25.4) To CInt((X + W - 1) * 150 / 25.4)
                 For PY As Integer = CInt((Y + 1) * 150 / 25.4) To CInt((Y + H - 1) * 150 / 25.4)
@@ -44,25 +45,6 @@ Public Class TemplatePrinterTests
         End Using
         Return False
     End Function
-
-    <Fact>
-    Public Sub P45ForALeaverIsPrintedOnEachPartOfThePreprintedForm()
-        Dim P As TemplatePrinter = NewPrinter()
-        Assert.True(P.PrepPrinter(False, 1, True))
-        Assert.True(P.LoadTemplate("P45", 0, 0))
-        P.PrintP45("123", "AB45678", "E001", "AB123456C", "MR", "Leaver", "John", "", False, "31", "12", "2025",
-                   "", "1257L", "", "", "9", "30000.00", "3500.00", "30000.00", "3500.00", "E001", "X", "", "01", "02", "1980",
-                   "1 High Street" & vbCrLf & "Town", "AB1 2CD", "Acme Ltd" & vbCrLf & "2 Mill Lane", "XY9 8ZW", "31", "12", "2025", "")
-        P.ResetProg()
-        Dim Pg() As String = Pages()
-        Assert.Equal(3, Pg.Length)
-        For Each F As String In Pg
-            Assert.True(Inked(F, 100, 26, 50, 8), "NINO on " & F)
-            Assert.True(Inked(F, 35, 43, 70, 8), "surname on " & F)
-            ' Nothing is printed where the form is left blank (week number).
-            Assert.False(Inked(F, 10, 94, 15, 8), "week number on " & F)
-        Next
-    End Sub
 
     <Fact>
     Public Sub P60sForTwoEmployeesAsOneDocumentGiveAPageEach()
