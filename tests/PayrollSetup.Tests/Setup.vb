@@ -1,6 +1,10 @@
 Imports System.IO
 Imports Mono.Data.Sqlite
 
+' Dialogs are answered among all open forms, and a modal one disables every other form (a button
+' on it then does nothing when pressed): the jobs run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A data folder as the start lays it: the blank payroll database from data/BlankPayrolls.sql and
 ''' an empty user settings file, upgraded by the Converter as the program does at start.
