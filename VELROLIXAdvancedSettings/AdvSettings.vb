@@ -138,12 +138,13 @@ Public Class AdvSettings
         End Set
     End Property
 
+    ''' <summary>Kept where the importers and the program's Properties read it: HSDRTI/SplitFiles.</summary>
     Public Property UsePAYERefFromSS() As Boolean
         Get
-            Return Flag("UsePAYERefFromSS")
+            Return Flag("../SplitFiles/UsePAYERefFromSS")
         End Get
         Set(ByVal Value As Boolean)
-            Flag("UsePAYERefFromSS") = Value
+            Flag("../SplitFiles/UsePAYERefFromSS") = Value
         End Set
     End Property
 

@@ -69,6 +69,12 @@ Public Class cSubmit
             RecFiles(i) = ""
             Try
                 Scr.Log("Sending " & FN(i) & " to " & URL)
+                ' A document the caller holds only as its saved file ("" here) goes as HMRCSubmitXML sends it.
+                If Xml(i) = "" Then
+                    Dim Doc As New XmlDocument
+                    Doc.Load(File)
+                    Xml(i) = Doc.OuterXml
+                End If
                 Dim A As XMLData.Answer = Post(URL, Xml(i))
                 CorrID(i) = A.CorrID
                 If A.Qualifier = "acknowledgement" Then Status = VELROLIXSubmissions.cDataAccess.AWAITING

@@ -138,7 +138,11 @@ Namespace Microsoft.Office.Interop.Excel
                 Saved = True
             End If
             m_Shown = True
-            Process.Start(New ProcessStartInfo(m_Path) With {.UseShellExecute = True})
+            ' A desktop without a program for the file type leaves the workbook open unseen.
+            Try
+                Process.Start(New ProcessStartInfo(m_Path) With {.UseShellExecute = True})
+            Catch ex As ComponentModel.Win32Exception
+            End Try
         End Sub
     End Class
 
