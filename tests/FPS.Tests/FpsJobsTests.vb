@@ -48,4 +48,77 @@ Public Class FpsJobsTests
         Assert.NotNull(Viewed)
     End Sub
 
+    <Fact>
+    Public Sub TemplatesAreCopiedIntoTheFpsFolderWithTheImportersHeadings()
+        ' NewFPSDoc and NewSimpleFPSDoc: the template is copied to a new workbook in the FPS folder.
+        A.Run(Sub() A.Refs.NewDoc())
+        A.Run(Sub() A.Refs.NewSimpleDoc())
+        Assert.Empty(A.Shown)
+        Dim Files = A.Docs().Select(Function(D) D.File).ToArray()
+        Assert.Equal(2, Files.Distinct().Count())
+        For Each F As String In Files
+            ' The template folder is the documents folder (TemplateFldr).
+            Assert.StartsWith(FpsApp.Data & "/UserDocs/FPS-", F.Replace("\", "/"))
+            Dim WB = NPOI.SS.UserModel.WorkbookFactory.Create(F)
+            Dim H = WB.GetSheetAt(0).GetRow(0)
+            Assert.Equal({"NINO", "Surname", "Taxable Pay", "Payment Date"}.Length, {"NINO", "Surname", "Taxable Pay", "Payment Date"}.Count(Function(N) H.Cells.Any(Function(C) C.StringCellValue = N)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CsvWithItsOptionsIsValidatedAndSubmitted()
+        A.Run(Sub() A.Refs.OpenCSVDoc(A.Csv("Three", FpsApp.Three)),
+              Sub(F)
+                  ' CSVProps: comma separated, with headings.
+                  CType(F.Controls.Find("chkDataIncHdrs", True)(0), CheckBox).Checked = True
+                  CType(F.Controls.Find("chkComma", True)(0), CheckBox).Checked = True
+                  FpsApp.Click(F, "NextBtn")
+              End Sub)
+        Dim D As RTISub.RefsCol.Ref = A.Docs().Single()
+        Assert.True(D.IsCSV)
+        A.Run(Sub() A.Refs.Validate(A.PB, A.Lbl))
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Validated, D.Status)
+        Assert.Equal(3, CInt(D.FPSImporter.RC))
+        SubmitOnePayroll()
+        Assert.True(D.Status = RTISub.RefsCol.Ref.DocStatus.Submitted, String.Join("; ", A.Shown) & vbLf & A.SubmitLog())
+    End Sub
+
+    <Fact>
+    Public Sub MissingNinoAndBadDateAreBothReportedAndNothingIsSubmitted()
+        Dim Rows = FpsApp.Three.ToArray()
+        ' Without a NINO the employee must be known by an address: this one has none.
+        Rows(1) = FpsApp.Emp("", "Amir", "Khan", "E002", "2000.00", "200.00")
+        Rows(1)(4) = "" : Rows(1)(5) = ""
+        Rows(2) = FpsApp.Emp("JK112233D", "Lucy", "Brown", "E003", "2500.00", "300.00", "31/02/1980")
+        A.Refs.OpenDoc(A.Sheet("Bad", Rows))
+        A.Run(Sub() A.Refs.Validate(A.PB, A.Lbl))
+        Dim D As RTISub.RefsCol.Ref = A.Docs().Single()
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Errored, D.Status)
+        Assert.Contains("3: At least 2 address lines are required if [NI Number] is not supplied.", A.Shown)
+        Assert.Contains("4: [Birth Date] is not in correct date format", A.Shown)
+        A.Shown.Clear()
+        A.Run(Sub() A.Refs.SubmitData(A.PB, A.Lbl, Nothing, True))
+        Assert.Equal({"Submit Data"}, A.Shown.ToArray())
+        Assert.Empty(Directory.GetFiles(FpsApp.Data & "/UserDocs/FPS", "*.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub TwoPayrollsFromTheSheetGoThroughMPFPS13()
+        A.App.AdvSetting.UsePAYERefFromSS = True
+        A.Refs.OpenDoc(A.Sheet("Two payrolls", FpsApp.Three, "PAYE Ref", {"123/AB45678", "456/CD12345", "123/AB45678"}))
+        A.Run(Sub() A.Refs.Validate(A.PB, A.Lbl))
+        Dim D As RTISub.RefsCol.Ref = A.Docs().Single()
+        Assert.True(D.Status = RTISub.RefsCol.Ref.DocStatus.Validated, String.Join("; ", A.Shown))
+        Dim Listed As Integer = 0
+        A.Run(Sub() A.Refs.SubmitData(A.PB, A.Lbl, Nothing, True),
+              Sub(F)
+                  If F.Name <> "MPFPS13" Then Return
+                  Listed = CType(F.Controls.Find("lvFiltered", True)(0), ListView).Items.Count
+                  FpsApp.Click(F, "SABtn", "GFileBtn", "SubFileBtn")
+              End Sub)
+        Assert.Equal(2, Listed)
+        Assert.True(D.Status = RTISub.RefsCol.Ref.DocStatus.Submitted, String.Join("; ", A.Shown) & vbLf & A.SubmitLog())
+        Assert.Equal(2, D.RecFile.Count(Function(R) R <> ""))
+    End Sub
+
 End Class
