@@ -153,7 +153,7 @@ Public Class FpsApp
         AddHandler T.Tick, Sub()
                                For Each O As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If O.GetType().Name = "MessageBoxForm" Then
-                                       Shown.Add(O.Text.Trim()) : Console.WriteLine("MSGBOX " & O.Text & ": " & O.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(O)) : O.Close()
+                                       Shown.Add(O.Text.Trim()) : O.Close()
                                    ElseIf O.Name = "frmExc" AndAlso O.Visible Then
                                        For Each I As ListViewItem In CType(O.Controls.Find("lvExcs", True)(0), ListView).Items
                                            Shown.Add(I.Text & ": " & I.SubItems(1).Text)

@@ -121,4 +121,36 @@ Public Class FpsJobsTests
         Assert.Equal(2, D.RecFile.Count(Function(R) R <> ""))
     End Sub
 
+    <Fact>
+    Public Sub AutomaticRouteValidatesGeneratesAndSubmits()
+        ' PRO with AutoProcess: mainMenu's Import File runs AutoExistFPSDoc (validate with the FPSAuto
+        ' details, generate, AutoSub).
+        FpsApp.App.AdvSetting.AutoProcess = True
+        Dim F As String = A.Sheet("Auto", FpsApp.Three)
+        Dim MM As Form = CType(GetType(RTISub.RefsCol).Assembly.GetType("RTISub.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing).mainMenu, Form)
+        MM.Show()
+        A.Run(Sub() CType(MM.Controls.Find("FPSExsDocBtn", True)(0), Button).PerformClick(),
+              Sub(D)
+                  If D.Name = "FPSAuto" Then
+                      CType(D.Controls.Find("lstPayroll", True)(0), ComboBox).SelectedIndex = 0
+                      FpsApp.Click(D, "GFileBtn")
+                  Else
+                      ' The open file dialog: the file's name typed in, then Open.
+                      Dim All = Inside(D).ToArray()
+                      All.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = F
+                      Dim Open As Button = All.OfType(Of Button).First(Function(B) B.Text = "Open")
+                      D.BeginInvoke(Sub() Open.PerformClick())
+                  End If
+              End Sub)
+        Dim Refs = CType(MM.GetType().GetField("Refs", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(MM), RTISub.RefsCol)
+        Dim Doc = CType(GetType(RTISub.RefsCol).GetField("Refs", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Refs), Dictionary(Of String, RTISub.RefsCol.Ref)).Values.SingleOrDefault()
+        Assert.True(Doc IsNot Nothing, String.Join("; ", A.Shown))
+        Assert.True(Doc.Status = RTISub.RefsCol.Ref.DocStatus.Submitted, String.Join("; ", A.Shown) & vbLf & A.SubmitLog())
+        Assert.Contains("<Qualifier>response</Qualifier>", File.ReadAllText(Doc.RecFile(0)))
+    End Sub
+
+    Private Shared Function Inside(C As Control) As IEnumerable(Of Control)
+        Return C.Controls.Cast(Of Control).SelectMany(Function(X) {X}.Concat(Inside(X)))
+    End Function
+
 End Class
