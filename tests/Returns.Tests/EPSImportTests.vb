@@ -2,8 +2,10 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' EPSMenu's import route: the sheet validated by cEPSBulkImport as RefsCol.Validate sets it up,
-''' then MEPS as RefsCol.SubEPS opens it: generate one EPS per payroll and submit them to the gateway.
+''' mainMenu's EPS import (mnuEPSImport opens EPSMenu on its RefsCol): the sheet taken in as a CSV
+''' file (RefsCol.OpenCSVDoc and its options dialog, as the menu's Import File does for a .csv),
+''' Validate (RefsCol.Validate with cEPSBulkImport) and Submit behind its licence check
+''' (RefsCol.SubmitData, SubEPS's form): one EPS per payroll, each sent to the gateway.
 ''' </summary>
 Public Class EPSImportTests
     Implements IDisposable
@@ -14,30 +16,6 @@ Public Class EPSImportTests
         W.Dispose()
     End Sub
 
-    Private Function Import(ByVal ParamArray Rows() As String) As cEPSBulkImportRun
-        Dim F As String = Path.Combine(W.Dir, "EPS import.csv")
-        File.WriteAllLines(F, {"PayeRef,TaxYearEndDate,TaxMonth,SMPRecoveredYTD,NICCompensationOnSMPYTD,CISDeductionsSufferedYTD"}.Concat(Rows))
-        ' RefsCol.SetImporter(cEPSBulkImport) and the "EPS" branch of RefsCol.Validate.
-        Dim I As New ElriLor.cEPSBulkImport(W.DC)
-        I.MoveEPS = AddressOf W.Nothing0
-        I.NextFileName = AddressOf W.NextFileName
-        I.LoadPRData = AddressOf W.LoadPRData
-        I.AppDataPath = W.Dir : I.APP_REF = "RTISUB" : I.SubTyp = "" : I.EPSFolder = W.Folder("EPS")
-        I.PRODNM = "RTI" : I.PRODVER = "1.0" : I.SetYearFlag = False : I.CurrentTaxYearStartDate = #4/6/2025#
-        I.PayrollIDLookup = W.DC.PopulatePRList(Nothing)
-        I.CSV_Delimeter = "," : I.CSV_IncHdrs = True : I.CSV_DateForm = "dd/MM/yyyy" : I.CSV_DataEnc = True
-        I.PB = New ProgressBar : I.Lbl = New Label
-        I.EPS_YEAR = ""
-        Dim OK As Boolean
-        W.Run(Sub() OK = I.ProcessSheet2013(F, False, True, False))
-        Return New cEPSBulkImportRun With {.Importer = I, .OK = OK}
-    End Function
-
-    Private Class cEPSBulkImportRun
-        Public Importer As ElriLor.cEPSBulkImport
-        Public OK As Boolean
-    End Class
-
     ''' <summary>The tax month today falls in, and its tax year's end, so the month may be reported now.</summary>
     Private Shared Function ThisMonth(ByRef YearEnd As String) As String
         Dim D As Date = Today.AddDays(-5)
@@ -45,50 +23,60 @@ Public Class EPSImportTests
         Return CStr((D.Month + 8) Mod 12 + 1)
     End Function
 
+    ''' <summary>The files generated.</summary>
+    Private Sent() As String
+
+    ''' <summary>Runs the EPS menu on the rows; Submit is pressed when the rows were validated. Returns the document.</summary>
+    Private Function Run(ByVal ParamArray Rows() As String) As RTISub.RefsCol.Ref
+        Dim F As String = W.Write("EPS import.csv", String.Join(vbCrLf, {"PayeRef,TaxYearEndDate,TaxMonth,SMPRecoveredYTD,NICCompensationOnSMPYTD,CISDeductionsSufferedYTD"}.Concat(Rows)))
+        Dim Main As Form = Activator.CreateInstance(Returns.Friendly("RTISub.mainMenu"), True)
+        Dim R As RTISub.RefsCol.Ref = Nothing
+        W.Run(Sub() CType(Main.GetType().GetProperty("mnuEPSImport", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Main), ToolStripMenuItem).PerformClick(),
+              Sub(D As Form)
+                  Select Case D.Name
+                      Case "EPSMenu"
+                          Dim Refs As RTISub.RefsCol = D.GetType().GetField("Refs").GetValue(D)
+                          Refs.Typ = "EPS"
+                          R = Refs.OpenCSVDoc(F)
+                          Returns.Press(D, "EPSValidateBtn")
+                          If R.Status = RTISub.RefsCol.Ref.DocStatus.Validated Then Refs.SubmitData(New ProgressBar, Nothing, Nothing, True)
+                          D.Close()
+                      Case "CSVProps"
+                          Returns.Press(D, "NextBtn")
+                      Case Else
+                          Returns.Press(D, "SABtn")
+                          Returns.Press(D, "GFileBtn")
+                          Sent = W.Made("EPS")
+                          Returns.Press(D, "SubFileBtn")
+                          D.Close()
+                  End Select
+              End Sub)
+        Return R
+    End Function
+
     <Fact>
     Public Sub TwoPayrollsMonthsAreGeneratedAndSubmitted()
         Dim YE As String = ""
         Dim TM As String = ThisMonth(YE)
-        Dim R = Import("123/AB45678," & YE & "," & TM & ",1500.00,45.00,", "456/CD12345," & YE & "," & TM & ",,,250.00")
-        Assert.True(R.OK, String.Join("; ", W.Shown))
+        Dim R = Run("123/AB45678," & YE & "," & TM & ",1500.00,45.00,", "456/CD12345," & YE & "," & TM & ",,,250.00")
 
-        ' RefsCol.SubEPS
-        Dim M As New ElriLor.MEPS
-        M.ExtImporter = R.Importer
-        M.ValidateIRMark = True
-        M.ValidateFolder = AddressOf W.ValidateFolder
-        M.DataCon = W.DC
-        M.ValidSenderDetails = AddressOf W.ValidSenderDetails
-        M.MoveEPS = AddressOf W.Nothing0
-        M.NextFileName = AddressOf W.NextFileName
-        M.LoadPRData = AddressOf W.LoadPRData
-        M.AppDataPath = W.Dir : M.APP_REF = "RTISUB" : M.SubTyp = "" : M.EPSFolder = W.Folder("EPS")
-        M.PRODNM = "RTI" : M.PRODVER = "1.0" : M.SetYearFlag = False : M.CurrentTaxYearStartDate = #4/6/2025#
-        M.Show()
-        Application.DoEvents()
-        W.Click(M, "SABtn")
-        W.Click(M, "GFileBtn")
-        Assert.Equal({"Generate File"}, W.Shown.ToArray())
+        Assert.Equal({"Validate Data", "Generate File"}, W.Shown.ToArray())
         ' Each payroll's figures went into its own EPS.
-        Dim Sent = Directory.GetFiles(W.Folder("EPS"), "EPS *.xml").Select(Function(F) File.ReadAllText(F)).ToArray()
         Assert.Single(Sent.Where(Function(X) X.Contains("<PayeRef>AB45678</PayeRef>") AndAlso X.Contains("<SMPRecovered>1500.00</SMPRecovered>") AndAlso X.Contains("<TaxMonth>" & TM & "</TaxMonth>")))
         Assert.Single(Sent.Where(Function(X) X.Contains("<PayeRef>CD12345</PayeRef>") AndAlso X.Contains("<CISDeductionsSuffered>250.00</CISDeductionsSuffered>")))
-        W.Click(M, "SubFileBtn")
-        M.Close()
-
-        Assert.True(M.Submitted, String.Join("; ", W.Shown))
-        Assert.Equal(2, M.RecFile.Length)
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Submitted, R.Status)
+        Assert.Equal(2, R.RecFile.Length)
         ' Each receipt is an accepted response carrying the mark of one of the generated files.
-        Dim Marks = M.RecFile.Select(Function(RF) Returns.Receipt(RF)).Select(Function(Rec) If(Rec.GetElementsByTagName("Qualifier")(0).InnerText = "response", Rec.GetElementsByTagName("IRmarkReceipt")(0).InnerText, "")).ToArray()
-        Assert.All(R.Importer.GenIRMark, Sub(G) Assert.Single(Marks.Where(Function(T) T.EndsWith(G))))
+        Dim Marks = R.RecFile.Select(Function(RF) Returns.Receipt(RF)).Select(Function(Rec) If(Rec.GetElementsByTagName("Qualifier")(0).InnerText = "response", Rec.GetElementsByTagName("IRmarkReceipt")(0).InnerText, "")).ToArray()
+        Assert.All(R.EPSImporter.GenIRMark, Sub(G) Assert.Single(Marks.Where(Function(T) T.EndsWith(G))))
     End Sub
 
     <Fact>
     Public Sub ABadTaxMonthIsReported()
         Dim YE As String = ""
         ThisMonth(YE)
-        Dim R = Import("123/AB45678," & YE & ",13,1500.00,45.00,")
-        Assert.False(R.OK)
+        Dim R = Run("123/AB45678," & YE & ",13,1500.00,45.00,")
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Errored, R.Status)
         Assert.Contains(W.Shown, Function(S) S.Contains("Tax Month"))
     End Sub
 

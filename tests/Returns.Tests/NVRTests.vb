@@ -2,13 +2,15 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' mainMenu's NVR: the file validated by cNVRImport as RefsCol.Validate sets it up, then the NVR
-''' form as RefsCol.SubNVR opens it: generate for the payroll and submit to the gateway.
+''' mainMenu's NVR menu: the file taken in by its RefsCol (OpenXMLDoc, as Import File does for an
+''' XML file), Validate Data (RefsCol.Validate with cNVRImport) and Submit Data behind its licence
+''' check (RefsCol.SubmitData, SubNVR's form): generated for the payroll and submitted to the gateway.
 ''' </summary>
 Public Class NVRTests
     Implements IDisposable
 
     Private ReadOnly W As New Returns
+    Private Refs As RTISub.RefsCol
 
     Public Sub Dispose() Implements IDisposable.Dispose
         W.Dispose()
@@ -20,57 +22,51 @@ Public Class NVRTests
             "<Employment><PayId>" & PayId & "</PayId></Employment></Employee>"
     End Function
 
-    Private Function Import(ByVal ParamArray Emps() As String) As ElriLor.cNVRImport
-        Dim F As String = Path.Combine(W.Dir, "NVR import.xml")
-        File.WriteAllText(F, "<NINOverificationRequest>" & String.Join("", Emps) & "</NINOverificationRequest>")
-        ' RefsCol.SetImporter(cNVRImport) and the "NVR" branch of RefsCol.Validate.
-        Dim I As New ElriLor.cNVRImport
-        I.MoveNVR = AddressOf W.Nothing0
-        I.NextFileName = AddressOf W.NextFileName
-        I.LoadPRData = AddressOf W.LoadPRData
-        I.AppDataPath = W.Dir : I.APP_REF = "RTISUB" : I.SubTyp = "" : I.NVRFolder = W.Folder("NVR")
-        I.PRODNM = "RTI" : I.PRODVER = "1.0" : I.SetYearFlag = False : I.CurrentTaxYearStartDate = #4/6/2025#
-        I.PB = New ProgressBar : I.Lbl = New Label
-        Dim OK As Boolean
-        W.Run(Sub() OK = I.ProcessSheet2013(F, True))
-        Return If(OK, I, Nothing)
+    ''' <summary>Imports and validates the file through mainMenu's NVR menu; returns the document.</summary>
+    Private Function Validated(ByVal Main As Form, ByVal ParamArray Emps() As String) As RTISub.RefsCol.Ref
+        Refs = Main.GetType().GetField("NVRRefs", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Main)
+        Refs.Typ = "NVR"
+        Dim R = Refs.OpenXMLDoc(W.Write("NVR import.xml", "<NINOverificationRequest>" & String.Join("", Emps) & "</NINOverificationRequest>"))
+        W.Run(Sub() Item(Main, "ValidateDataToolStripMenuItem").PerformClick())
+        Return R
+    End Function
+
+    Private Shared Function Item(ByVal Main As Form, ByVal Name As String) As ToolStripMenuItem
+        Return Main.GetType().GetProperty(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Main)
     End Function
 
     <Fact>
     Public Sub TwoEmployeesAreVerifiedThroughTheGateway()
-        Dim I = Import(Emp("AB123456C", "John", "Smith", "E001"), Emp("CE654321A", "Tom", "Jones", "E002"))
-        Assert.NotNull(I)
+        Dim Main As Form = Activator.CreateInstance(Returns.Friendly("RTISub.mainMenu"), True)
+        Dim R = Validated(Main, Emp("AB123456C", "John", "Smith", "E001"), Emp("CE654321A", "Tom", "Jones", "E002"))
+        Assert.Equal({"Validate Data"}, W.Shown.ToArray())
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Validated, R.Status)
 
-        ' RefsCol.SubNVR
-        Dim N As New ElriLor.NVR
-        N.ExtImporter = I
-        N.ValidateFolder = AddressOf W.ValidateFolder
-        N.DataCon = W.DC
-        N.ValidSenderDetails = AddressOf W.ValidSenderDetails
-        N.MoveNVR = AddressOf W.Nothing0
-        N.NextFileName = AddressOf W.NextFileName
-        N.LoadPRData = AddressOf W.LoadPRData
-        N.AppDataPath = W.Dir : N.APP_REF = "RTISUB" : N.SubTyp = "" : N.NVRFolder = W.Folder("NVR")
-        N.PRODNM = "RTI" : N.PRODVER = "1.0" : N.SetYearFlag = False : N.CurrentTaxYearStartDate = #4/6/2025#
-        N.Show()
-        Application.DoEvents()
-        N.lstPayroll.SelectedIndex = 0
-        W.Click(N, "GFileBtn")
-        Assert.Equal({"Generate File"}, W.Shown.ToArray())
-        Dim Sent As String = File.ReadAllText(Directory.GetFiles(W.Folder("NVR"), "NVR *.xml").Single())
+        Dim Sent As String = ""
+        ' Submit Data (SubmitNVR) behind its licence check, which refuses here.
+        W.Run(Sub() Refs.SubmitData(New ProgressBar, Nothing, Nothing, True),
+              Sub(F As Form)
+                  CType(F.Controls.Find("lstPayroll", True)(0), ListControl).SelectedIndex = 0
+                  Returns.Press(F, "GFileBtn")
+                  Sent = W.Made("NVR").Single()
+                  Returns.Press(F, "SubFileBtn")
+                  F.Close()
+              End Sub)
+
+        Assert.Equal({"Validate Data", "Generate File"}, W.Shown.ToArray())
         Assert.Contains("<NINO>AB123456C</NINO>", Sent)
         Assert.Contains("<NINO>CE654321A</NINO>", Sent)
-        W.Click(N, "SubFileBtn")
-
-        Assert.True(N.Submitted, String.Join("; ", W.Shown))
-        Dim Rec As XmlDocument = Returns.Receipt(N.RecFile.Single())
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Submitted, R.Status)
+        Dim Rec As XmlDocument = Returns.Receipt(R.RecFile.Single())
         Assert.Equal("response", Rec.GetElementsByTagName("Qualifier")(0).InnerText)
         Assert.Equal("HMRC-PAYE-RTI-NVR", Rec.GetElementsByTagName("Class")(0).InnerText)
     End Sub
 
     <Fact>
     Public Sub AnEmployeeWithoutASurnameIsReported()
-        Assert.Null(Import(Emp("AB123456C", "John", "", "E001")))
+        Dim Main As Form = Activator.CreateInstance(Returns.Friendly("RTISub.mainMenu"), True)
+        Dim R = Validated(Main, Emp("AB123456C", "John", "", "E001"))
+        Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Errored, R.Status)
         Assert.Contains(W.Shown, Function(S) S.StartsWith("1") AndAlso S.Contains("Surname"))
     End Sub
 

@@ -1,23 +1,26 @@
 Imports System.IO
+Imports System.Reflection
+Imports Mono.Data.Sqlite
 Imports Xunit
 
-' The 014 importers and forms keep their settings in one shared module, and message boxes are
-' found among all open forms: the jobs run one at a time.
+' 017's settings, connection and licence details are shared, and message boxes are found among
+' all open forms: the jobs run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' A data folder as the program lays it (settings pointing at the gateway stand-in, started here on
-''' 127.0.0.1; the payroll database upgraded by the Converter, with two payrolls), the callbacks 017
-''' hands the 014 importers and forms, and the clicking of a form's buttons with its message boxes
-''' and dialogs noted and closed.
+''' RTISub as its start leaves it behind the licence check, on a data folder of its own (a product
+''' name made for the test, laid by data/install.sh, the database upgraded by 017's UpgradeDB, the
+''' connection and advanced settings in My.Application, the document folders set); Settings.xml
+''' points at the gateway stand-in, started here on 127.0.0.1. Message boxes are noted and closed,
+''' other dialogs handed to the test, as a person would answer them.
 ''' </summary>
 Public Class Returns
     Implements IDisposable
 
     Private Shared ReadOnly URL As String = StartGateway()
-    Public ReadOnly Dir As String = PayrollDb.NewDataFiles()
+    Public ReadOnly AppData As String
+    Public ReadOnly App As Object
     Public ReadOnly DC As AlveNia.DataConnection
-    Public ReadOnly PRIDs As New List(Of Integer)
     ''' <summary>The captions of the message boxes shown, and the rows of any exceptions list, in order.</summary>
     Public ReadOnly Shown As New List(Of String)
 
@@ -30,70 +33,91 @@ Public Class Returns
         Return "http://127.0.0.1:" & Port & "/submission"
     End Function
 
+    Public Shared Function Friendly(ByVal Name As String) As Type
+        Return GetType(RTISub.RefsCol).Assembly.GetType(Name, True)
+    End Function
+
+    Public Shared Function Prop(ByVal Name As String) As Object
+        Return Friendly("RTISub.Properties").GetProperty(Name).GetValue(Nothing)
+    End Function
+
     Public Sub New()
         ' The program reads and writes dates as a UK machine does.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim Xml As String = Path.Combine(Dir, "Settings", "xml")
-        For Each F As String In {"RegExps.xml", "TaxRates.xml"}
-            File.Copy(Path.Combine(Bin, F), Path.Combine(Xml, F))
-        Next
+        ' A PRO start with no licence number (not a test licence).
+        Dim Lic As Type = Type.GetType("RenveRa.Licensing, RenveRa", True)
+        Lic.GetMethod("SetDetails").Invoke(Nothing, {"P"})
+        Dim Product As String = "RTI Submission Tests " & Guid.NewGuid().ToString("N")
+        Lic.GetField("ProductName").SetValue(Nothing, Product)
+        Lic.GetField("LicNo").SetValue(Nothing, "")
+        AppData = CStr(Prop("AppDataPath")).Replace("\", "/")
+        Dim Root As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(Root.FullName, "data", "install.sh"))
+            Root = Root.Parent
+        Loop
+        Using P As Process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(Root.FullName, "data", "install.sh") & """ """ & Product & """") With {.UseShellExecute = False})
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+        Dim SF As String = Path.Combine(AppData, "Settings", "xml", "Settings.xml")
         Dim SD As New XmlDocument
-        SD.Load(Path.Combine(Bin, "Settings.xml"))
+        SD.Load(SF)
         SD.SelectSingleNode("HSDRTI/Servers/Main").InnerText = URL
         SD.SelectSingleNode("HSDRTI/Servers/Test").InnerText = URL
-        SD.Save(Path.Combine(Xml, "Settings.xml"))
-        For Each T As String In {"EPS", "EYU", "NVR"}
-            Directory.CreateDirectory(Path.Combine(Dir, T))
+        SD.Save(SF)
+
+        ' StartLicensed's steps, on this product's folder.
+        App = Friendly("RTISub.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        Dim Up As Boolean
+        PayrollDb.Within(Sub() Up = App.UpgradeDB(True))
+        Assert.True(Up)
+        Dim X As String = CStr(Prop("xmlPath"))
+        Dim Start As New BraroLix.cAutoFolder(X & "UserSettings.xml", X & "Settings.xml", X, "", "", "RTISUB", CStr(Prop("AppSettingsPath")), CStr(Prop("AppDataPath")), "")
+        Dim RTI As Type = Friendly("RTISub.RTI")
+        RTI.GetField("CurrentTaxYearStartDate").SetValue(Nothing, RTI.GetMethod("GetCurrentTaxYearStartDate").Invoke(Nothing, Nothing))
+        App.AdvSetting = New VELROLIXAdvancedSettings.AdvSettings("RTIPRO1", CStr(Prop("UserSettingsFile")), CStr(Prop("PayrollsFile")), False)
+        App.GetType().GetMethod("SetDefaults", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(App, Nothing)
+        DC = New AlveNia.DataConnection(CStr(Prop("PayrollsFile")), "DATABASE-KEY-PLACEHOLDER")
+        DC.Open()
+        App.DataCon = DC
+        For Each T As String In {"EPS", "EYU", "NVR", "EXB"}
+            Friendly("RTISub.Properties").GetProperty(T & "Folder").SetValue(Nothing, AppData & "/UserDocs/" & T)
         Next
-        DC = New AlveNia.DataConnection(PayrollDb.Upgrade(Dir), "secret")
         For Each P In {({"Acme Ltd", "123", "AB45678"}), ({"Bravo Ltd", "456", "CD12345"})}
             Dim PR As New VELROLIXDataClasses.Payroll
             PR.InitNew(False)
             PR.payrollName = P(0) : PR.HMRCOfficeNo = P(1) : PR.HMRCOfficeRef = P(2) : PR.TaxRef = P(1) & "PA00045678" : PR.CorpTaxRef = "1234567890"
+            ' The sender details, as Payroll Details keeps them.
+            PR.senderType = "Employer" : PR.SenderID = App.AdvSetting.StringEnc("ISV123") : PR.SenderPassword = App.AdvSetting.StringEnc("testing1")
             DC.SavePayroll(PR)
-            PRIDs.Add(PR.ID)
         Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         DC.Close()
-        Directory.Delete(Dir, True)
+        SqliteConnection.ClearAllPools()
+        Directory.Delete(AppData, True)
     End Sub
 
-    ''' <summary>What 017's RefsCol.SetImporter and Sub* hand the importers and forms, as small working stand-ins.</summary>
-    Public Function Folder(ByVal Typ As String) As String
-        Return Path.Combine(Dir, Typ) & "\"
+    ''' <summary>A file of the job written into the data folder.</summary>
+    Public Function Write(ByVal Name As String, ByVal Text As String) As String
+        Dim F As String = Path.Combine(AppData, Name)
+        File.WriteAllText(F, Text)
+        Return F
     End Function
 
-    Public Function NextFileName(ByVal Typ As String, ByVal PN As String, ByRef FN As String) As String
-        FN = Typ & " " & PN & " " & Directory.GetFiles(Path.Combine(Dir, Typ)).Length & ".xml"
-        Return Folder(Typ) & FN
+    ''' <summary>The files the job left in the folder of a return type.</summary>
+    Public Function Made(ByVal Typ As String) As String()
+        Return Directory.GetFiles(Path.Combine(AppData, "UserDocs", Typ), Typ & "*.xml").Select(Function(F) File.ReadAllText(F)).ToArray()
     End Function
-
-    Public Sub LoadPRData(ByRef i As Integer, ByRef SN As String, ByRef SP As String, ByRef HOR As String, ByRef HON As String, ByRef PN As String, ByRef tr As String, ByRef A1 As String, ByRef A2 As String, ByRef A3 As String, ByRef A4 As String, ByRef PC As String, ByRef CT As String, ByRef CF1 As String, ByRef CF2 As String, ByRef CS As String, ByRef CTN As String, ByRef ST As String, ByRef ECON As String, ByRef SAUTR As String, ByRef COTAXRef As String)
-        Dim PR As VELROLIXDataClasses.Payroll = DC.GetPayroll(i)
-        SN = "ISV123" : SP = "testing1" : HOR = PR.HMRCOfficeRef : HON = PR.HMRCOfficeNo : PN = PR.payrollName : tr = PR.TaxRef
-        CF1 = "Jane" : CS = "Payne" : CTN = "01234567890" : ST = "Employer"
-    End Sub
-
-    Public Function ValidateFolder(ByVal Typ As String, ByVal Caption As String) As Boolean
-        Return Directory.Exists(Path.Combine(Dir, Typ))
-    End Function
-
-    Public Function ValidSenderDetails(ByVal PRID As Integer) As Boolean
-        Return True
-    End Function
-
-    Public Sub Nothing0()
-    End Sub
 
     ''' <summary>
-    ''' Runs a job of a form; each message box it shows is noted (caption) and closed, an exceptions
-    ''' list is noted row by row and closed, any other dialog is handed to OnDialog.
+    ''' Runs a job; each message box it shows is noted (caption) and closed, an exceptions list is
+    ''' noted row by row and closed, any other dialog is handed to OnDialog once.
     ''' </summary>
     Public Sub Run(ByVal Job As Action, Optional ByVal OnDialog As Action(Of Form) = Nothing)
         Dim T As New Timer With {.Interval = 100}
+        Dim Seen As New List(Of Form)
         AddHandler T.Tick, Sub()
                                For Each O As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If O.GetType().Name = "MessageBoxForm" Then
@@ -103,11 +127,17 @@ Public Class Returns
                                            Shown.Add(I.Text & ": " & I.SubItems(1).Text)
                                        Next
                                        O.Close()
-                                   ElseIf OnDialog IsNot Nothing AndAlso O.Modal AndAlso O.Visible AndAlso O.Tag Is Nothing Then
-                                       O.Tag = "seen"
+                                   ElseIf OnDialog IsNot Nothing AndAlso O.Modal AndAlso O.Visible AndAlso Not Seen.Contains(O) Then
+                                       Seen.Add(O)
                                        ' Handled from the dialog's own message loop, so the boxes it shows are closed here meanwhile.
                                        Dim D As Form = O
-                                       O.BeginInvoke(Sub() OnDialog(D))
+                                       O.BeginInvoke(Sub()
+                                                         Try
+                                                             OnDialog(D)
+                                                         Catch Ex As Exception
+                                                             Shown.Add(Ex.ToString()) : D.Close()
+                                                         End Try
+                                                     End Sub)
                                    End If
                                Next
                            End Sub
@@ -119,9 +149,18 @@ Public Class Returns
         End Try
     End Sub
 
-    Public Sub Click(ByVal F As Form, ByVal Name As String)
-        Run(Sub() CType(F.Controls.Find(Name, True)(0), Button).PerformClick())
+    Public Shared Sub Press(ByVal F As Form, ByVal Name As String)
+        CType(F.Controls.Find(Name, True)(0), Button).PerformClick()
     End Sub
+
+    ''' <summary>A menu form of 017 as mainMenu opens it, with its RefsCol.</summary>
+    Public Function Menu(ByVal Name As String, ByVal Refs As RTISub.RefsCol) As Form
+        Dim M As Form = Activator.CreateInstance(Friendly("RTISub." & Name), True)
+        M.GetType().GetField("Refs").SetValue(M, Refs)
+        M.Show()
+        Application.DoEvents()
+        Return M
+    End Function
 
     ''' <summary>The receipt the gateway sent back, read from the file the form kept.</summary>
     Public Shared Function Receipt(ByVal RecFile As String) As XmlDocument
