@@ -82,6 +82,7 @@ Public Class Returns
         App.DataCon = DC
         For Each T As String In {"EPS", "EYU", "NVR", "EXB"}
             Friendly("RTISub.Properties").GetProperty(T & "Folder").SetValue(Nothing, AppData & "/UserDocs/" & T)
+            Directory.CreateDirectory(AppData & "/UserDocs/" & T)
         Next
         For Each P In {({"Acme Ltd", "123", "AB45678"}), ({"Bravo Ltd", "456", "CD12345"})}
             Dim PR As New VELROLIXDataClasses.Payroll
