@@ -17,8 +17,8 @@ Public Class EXBTests
     End Sub
 
     ''' <summary>An EXB return as another program leaves it: a GovTalk message sent under its own sender.</summary>
-    Private Function EXBFile(Optional ByVal PeriodEnd As String = "<PeriodEnd>2025-04-05</PeriodEnd>") As String
-        Return W.Write("P11D.xml", "<GovTalkMessage xmlns=""http://www.govtalk.gov.uk/CM/envelope""><EnvelopeVersion>2.0</EnvelopeVersion>" &
+    Friend Shared Function EXBFile(ByVal W As Returns, Optional ByVal PeriodEnd As String = "<PeriodEnd>2025-04-05</PeriodEnd>", Optional ByVal Name As String = "P11D.xml") As String
+        Return W.Write(Name, "<GovTalkMessage xmlns=""http://www.govtalk.gov.uk/CM/envelope""><EnvelopeVersion>2.0</EnvelopeVersion>" &
             "<Header><SenderDetails><IDAuthentication><SenderID>OTHER</SenderID></IDAuthentication></SenderDetails></Header><Body>" &
             "<IRenvelope xmlns=""http://www.govtalk.gov.uk/taxation/EXB/24-25/1""><IRheader><Keys><Key Type=""TaxOfficeNumber"">123</Key>" &
             "<Key Type=""TaxOfficeReference"">AB45678</Key></Keys>" & PeriodEnd & "<IRmark Type=""generic"">old=</IRmark><Sender>Employer</Sender></IRheader>" &
@@ -46,7 +46,7 @@ Public Class EXBTests
     Public Sub AnEXBFileGoesOutUnderThePayrollsSenderAndItsReceiptIsKept()
         Dim Sent As String = ""
         Dim Chosen As String = ""
-        Dim R = Send(EXBFile(), Sub(F As Form)
+        Dim R = Send(EXBFile(W), Sub(F As Form)
                                     Chosen = F.Controls.Find("lstPayroll", True)(0).Text
                                     Returns.Press(F, "GFileBtn")
                                     Sent = W.Made("EXB").Single()
@@ -70,7 +70,7 @@ Public Class EXBTests
 
     <Fact>
     Public Sub AFileWithNoPeriodEndIsRefused()
-        Dim R = Send(EXBFile(""), Sub(F As Form) F.Close())
+        Dim R = Send(EXBFile(W, ""), Sub(F As Form) F.Close())
         Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Errored, R.Status)
     End Sub
 

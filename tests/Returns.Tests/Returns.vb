@@ -8,11 +8,11 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' RTISub as its start leaves it behind the licence check, on a data folder of its own (a product
-''' name made for the test, laid by data/install.sh, the database upgraded by 017's UpgradeDB, the
-''' connection and advanced settings in My.Application, the document folders set); Settings.xml
-''' points at the gateway stand-in, started here on 127.0.0.1. Message boxes are noted and closed,
-''' other dialogs handed to the test, as a person would answer them.
+''' RTISub (or 008's ElreVex) as its start leaves it behind the licence check, on a data folder of
+''' its own (a product name made for the test, laid by data/install.sh, the database upgraded by the
+''' program's UpgradeDB, the connection and advanced settings in My.Application, the document
+''' folders set); Settings.xml points at the gateway stand-in, started here on 127.0.0.1. Message
+''' boxes are noted and closed, other dialogs handed to the test, as a person would answer them.
 ''' </summary>
 Public Class Returns
     Implements IDisposable
@@ -23,6 +23,9 @@ Public Class Returns
     Public ReadOnly DC As AlveNia.DataConnection
     ''' <summary>The captions of the message boxes shown, and the rows of any exceptions list, in order.</summary>
     Public ReadOnly Shown As New List(Of String)
+    ''' <summary>The program whose start this is: RTISub (017), or ElreVex (008).</summary>
+    Public ReadOnly Program As String
+    Private ReadOnly APP_REF As Object
 
     Private Shared Function StartGateway() As String
         Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -33,20 +36,23 @@ Public Class Returns
         Return "http://127.0.0.1:" & Port & "/submission"
     End Function
 
+    ''' <summary>A type of a program, found in the assembly its namespace names.</summary>
     Public Shared Function Friendly(ByVal Name As String) As Type
-        Return GetType(RTISub.RefsCol).Assembly.GetType(Name, True)
+        Return Type.GetType(Name & ", " & Name.Split("."c)(0), True)
     End Function
 
-    Public Shared Function Prop(ByVal Name As String) As Object
-        Return Friendly("RTISub.Properties").GetProperty(Name).GetValue(Nothing)
+    Public Function Prop(ByVal Name As String) As Object
+        Return Friendly(Program & ".Properties").GetProperty(Name).GetValue(Nothing)
     End Function
 
-    Public Sub New()
+    Public Sub New(Optional ByVal Program As String = "RTISub")
+        Me.Program = Program
         ' The program reads and writes dates as a UK machine does.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        ' A PRO start with no licence number (not a test licence).
+        ' A PRO start (008's own product, as its start names it) with no licence number (not a test licence).
         Dim Lic As Type = Type.GetType("RenveRa.Licensing, RenveRa", True)
-        Lic.GetMethod("SetDetails").Invoke(Nothing, {"P"})
+        APP_REF = Lic.GetField("APP_REF").GetValue(Nothing)
+        Lic.GetMethod("SetDetails").Invoke(Nothing, {If(Program = "ElreVex", "EXPBEN", "P")})
         Dim Product As String = "RTI Submission Tests " & Guid.NewGuid().ToString("N")
         Lic.GetField("ProductName").SetValue(Nothing, Product)
         Lic.GetField("LicNo").SetValue(Nothing, "")
@@ -67,21 +73,21 @@ Public Class Returns
         SD.Save(SF)
 
         ' StartLicensed's steps, on this product's folder.
-        App = Friendly("RTISub.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        App = Friendly(Program & ".My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
         Dim Up As Boolean
         PayrollDb.Within(Sub() Up = App.UpgradeDB(True))
         Assert.True(Up)
         Dim X As String = CStr(Prop("xmlPath"))
-        Dim Start As New BraroLix.cAutoFolder(X & "UserSettings.xml", X & "Settings.xml", X, "", "", "RTISUB", CStr(Prop("AppSettingsPath")), CStr(Prop("AppDataPath")), "")
-        Dim RTI As Type = Friendly("RTISub.RTI")
+        Dim Start As New BraroLix.cAutoFolder(X & "UserSettings.xml", X & "Settings.xml", X, "", "", Lic.GetField("APP_REF").GetValue(Nothing), CStr(Prop("AppSettingsPath")), CStr(Prop("AppDataPath")), "")
+        Dim RTI As Type = Friendly(Program & ".RTI")
         RTI.GetField("CurrentTaxYearStartDate").SetValue(Nothing, RTI.GetMethod("GetCurrentTaxYearStartDate").Invoke(Nothing, Nothing))
-        App.AdvSetting = New VELROLIXAdvancedSettings.AdvSettings("RTIPRO1", CStr(Prop("UserSettingsFile")), CStr(Prop("PayrollsFile")), False)
+        App.AdvSetting = New VELROLIXAdvancedSettings.AdvSettings(Lic.GetField("AppRef").GetValue(Nothing), CStr(Prop("UserSettingsFile")), CStr(Prop("PayrollsFile")), False)
         App.GetType().GetMethod("SetDefaults", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(App, Nothing)
         DC = New AlveNia.DataConnection(CStr(Prop("PayrollsFile")), "DATABASE-KEY-PLACEHOLDER")
         DC.Open()
         App.DataCon = DC
         For Each T As String In {"EPS", "EYU", "NVR", "EXB"}
-            Friendly("RTISub.Properties").GetProperty(T & "Folder").SetValue(Nothing, AppData & "/UserDocs/" & T)
+            Friendly(Program & ".Properties").GetProperty(T & "Folder").SetValue(Nothing, AppData & "/UserDocs/" & T)
             Directory.CreateDirectory(AppData & "/UserDocs/" & T)
         Next
         For Each P In {({"Acme Ltd", "123", "AB45678"}), ({"Bravo Ltd", "456", "CD12345"})}
@@ -98,6 +104,7 @@ Public Class Returns
         DC.Close()
         SqliteConnection.ClearAllPools()
         Directory.Delete(AppData, True)
+        Type.GetType("RenveRa.Licensing, RenveRa").GetField("APP_REF").SetValue(Nothing, APP_REF)
     End Sub
 
     ''' <summary>A file of the job written into the data folder.</summary>
