@@ -49,7 +49,8 @@ Public Class Returns
         Me.Program = Program
         ' The program reads and writes dates as a UK machine does.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        ' A PRO start (008's own product, as its start names it) with no licence number (not a test licence).
+        ' A PRO start (for 008 its own product, as its start names it) with no licence number (not a
+        ' test licence).
         Dim Lic As Type = Type.GetType("RenveRa.Licensing, RenveRa", True)
         APP_REF = Lic.GetField("APP_REF").GetValue(Nothing)
         Lic.GetMethod("SetDetails").Invoke(Nothing, {If(Program = "ElreVex", "EXPBEN", "P")})
@@ -72,7 +73,7 @@ Public Class Returns
         SD.SelectSingleNode("HSDRTI/Servers/Test").InnerText = URL
         SD.Save(SF)
 
-        ' StartLicensed's steps, on this product's folder.
+        ' The start's steps behind the check (017's StartLicensed, 008's Startup), on this product's folder.
         App = Friendly(Program & ".My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
         Dim Up As Boolean
         PayrollDb.Within(Sub() Up = App.UpgradeDB(True))
