@@ -42,16 +42,11 @@ Namespace Global.System.Data.OleDb
             Dim SB As New SqliteConnectionStringBuilder
             SB.DataSource = Pth
             SB.FailIfMissing = True
-            Dim C As New SqliteConnection(SB.ConnectionString)
-            C.Open()
             ' Write-ahead logging lets one connection write while another still has a reader
-            ' open, as Jet allows.
-            Try
-                Using Cmd As New SqliteCommand("PRAGMA journal_mode=WAL", C)
-                    Cmd.ExecuteNonQuery()
-                End Using
-            Catch ex As SqliteException
-            End Try
+            ' open, as Jet allows. Asked for in the connection string, since Open otherwise sets
+            ' the journal mode back to Delete, which fails while another connection is open.
+            Dim C As New SqliteConnection(SB.ConnectionString & ";Journal Mode=WAL")
+            C.Open()
             Db = C
         End Sub
 
