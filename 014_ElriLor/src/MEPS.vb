@@ -365,7 +365,7 @@ Abort_Submit:
         If Array.Exists(SF, AddressOf Misc.IsTrue) Then RecFile = RF
     End Sub
     Private Function IsAllTrue(ByVal SF() As Boolean) As Boolean
-
+        Return SF IsNot Nothing AndAlso Array.TrueForAll(SF, AddressOf Misc.IsTrue)
     End Function
 
     Private Sub ViewFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewFileBtn.Click
@@ -516,6 +516,10 @@ Abort_Submit:
                 ' Name is set explicitly so key lookups by row index still resolve here.
                 Dim itm As ListViewItem = lvAll.Items(iLst).Clone
                 itm.Name = lvAll.Items(iLst).Name
+                ' The sub-items' Tags (payroll id, stats) are copied too: Clone may leave them out.
+                For iSub As Integer = 0 To itm.SubItems.Count - 1
+                    itm.SubItems(iSub).Tag = lvAll.Items(iLst).SubItems(iSub).Tag
+                Next
                 lvItms.Add(itm)
             End If
             Pump(iLst)
@@ -746,15 +750,15 @@ Abort_Submit:
     Private Sub SetRFilesToPayroll(ByVal P() As String, ByVal F() As String, ByVal SF() As Boolean)
         Dim cnnDB As AlveNia.DataConnection.ConnectionObj = DataCon.Opencon
         For i As Integer = 0 To UBound(P)
-            ' A receipt name goes into column 5 for each submitted row, and the payroll is marked
-            ' as claimed only where that row's submission succeeded. P, F and SF must be the same
-            ' length.
+            ' A receipt name goes into column 5 for each submitted row. The payroll is marked as
+            ' claimed only when the form was asked to (SetEAClaimed) and that row's submission
+            ' succeeded. P, F and SF must be the same length.
             Dim Itm As ListViewItem = lvAll.Items(P(i))
             Dim fItm As ListViewItem = lvFiltered.Items(P(i))
             Itm.SubItems(5).Text = F(i)
             fItm.SubItems(5).Text = F(i)
             Pump(i)
-            If SF(i) Then DataCon.SetEAClaimed(Converters.CDecL(CStr(Itm.SubItems(1).Tag)), cnnDB)
+            If SF(i) AndAlso SetEAClaimed Then DataCon.SetEAClaimed(Converters.CDecL(CStr(Itm.SubItems(1).Tag)), cnnDB)
         Next
         SetRecFile()
     End Sub

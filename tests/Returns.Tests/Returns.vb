@@ -21,6 +21,8 @@ Public Class Returns
     Public ReadOnly AppData As String
     Public ReadOnly App As Object
     Public ReadOnly DC As AlveNia.DataConnection
+    ''' <summary>The ids of the two payrolls made: Acme Ltd, Bravo Ltd.</summary>
+    Public ReadOnly PRIDs As New List(Of Long)
     ''' <summary>The captions of the message boxes shown, and the rows of any exceptions list, in order.</summary>
     Public ReadOnly Shown As New List(Of String)
     ''' <summary>The program whose start this is: RTISub (017), or ElreVex (008).</summary>
@@ -98,6 +100,7 @@ Public Class Returns
             ' The sender details, as Payroll Details keeps them.
             PR.senderType = "Employer" : PR.SenderID = App.AdvSetting.StringEnc("ISV123") : PR.SenderPassword = App.AdvSetting.StringEnc("testing1")
             DC.SavePayroll(PR)
+            PRIDs.Add(PR.ID)
         Next
     End Sub
 
