@@ -9,10 +9,11 @@ Imports Xunit
 
 ''' <summary>
 ''' RTISub (or 008's ElreVex) as its start leaves it behind the licence check, on a data folder of
-''' its own (a product name made for the test, laid by data/install.sh, the database upgraded by the
-''' program's UpgradeDB, the connection and advanced settings in My.Application, the document
-''' folders set); Settings.xml points at the gateway stand-in, started here on 127.0.0.1. Message
-''' boxes are noted and closed, other dialogs handed to the test, as a person would answer them.
+''' its own (a product name made for the test unless one is given, laid by data/install.sh, the
+''' database upgraded by the program's UpgradeDB, the connection and advanced settings in
+''' My.Application, the document folders set); Settings.xml points at the gateway stand-in, started
+''' here on 127.0.0.1. Message boxes are noted and closed, other dialogs handed to the test, as a
+''' person would answer them.
 ''' </summary>
 Public Class Returns
     Implements IDisposable
@@ -45,7 +46,8 @@ Public Class Returns
         Return Friendly(Program & ".Properties").GetProperty(Name).GetValue(Nothing)
     End Function
 
-    Public Sub New(Optional ByVal Program As String = "RTISub")
+    ''' <param name="Product">The product, whose data folder this is; by default one made for the test.</param>
+    Public Sub New(Optional ByVal Program As String = "RTISub", Optional ByVal Product As String = Nothing)
         Me.Program = Program
         ' The program reads and writes dates as a UK machine does.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
@@ -54,7 +56,7 @@ Public Class Returns
         Dim Lic As Type = Type.GetType("RenveRa.Licensing, RenveRa", True)
         APP_REF = Lic.GetField("APP_REF").GetValue(Nothing)
         Lic.GetMethod("SetDetails").Invoke(Nothing, {If(Program = "ElreVex", "EXPBEN", "P")})
-        Dim Product As String = "RTI Submission Tests " & Guid.NewGuid().ToString("N")
+        If Product Is Nothing Then Product = "RTI Submission Tests " & Guid.NewGuid().ToString("N")
         Lic.GetField("ProductName").SetValue(Nothing, Product)
         Lic.GetField("LicNo").SetValue(Nothing, "")
         AppData = CStr(Prop("AppDataPath")).Replace("\", "/")
@@ -121,16 +123,19 @@ Public Class Returns
     End Function
 
     ''' <summary>
-    ''' Runs a job; each message box it shows is noted (caption) and closed, an exceptions list is
-    ''' noted row by row and closed, any other dialog is handed to OnDialog once.
+    ''' Runs a job; each message box it shows is noted (caption) and closed (or answered with its
+    ''' button Answer, where it has one), an exceptions list is noted row by row and closed, any
+    ''' other dialog is handed to OnDialog once.
     ''' </summary>
-    Public Sub Run(ByVal Job As Action, Optional ByVal OnDialog As Action(Of Form) = Nothing)
+    Public Sub Run(ByVal Job As Action, Optional ByVal OnDialog As Action(Of Form) = Nothing, Optional ByVal Answer As String = "")
         Dim T As New Timer With {.Interval = 100}
         Dim Seen As New List(Of Form)
         AddHandler T.Tick, Sub()
                                For Each O As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If O.GetType().Name = "MessageBoxForm" Then
-                                       Shown.Add(O.Text) : O.Close()
+                                       Dim B As Button = O.Controls.OfType(Of Button).FirstOrDefault(Function(X) X.Text.Replace("&", "") = Answer)
+                                       Shown.Add(O.Text)
+                                       If B Is Nothing Then O.Close() Else B.PerformClick()
                                    ElseIf O.Name = "frmExc" AndAlso O.Visible Then
                                        For Each I As ListViewItem In CType(O.Controls.Find("lvExcs", True)(0), ListView).Items
                                            Shown.Add(I.Text & ": " & I.SubItems(1).Text)
