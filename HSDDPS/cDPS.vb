@@ -104,7 +104,7 @@ Public Class cDPS
                 For Each C As String In Cols
                     Dim S As String = If(R.ContainsKey(C), R(C), "")
                     Dim Dt As Date
-                    If DateFormat <> "" AndAlso Date.TryParseExact(S, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Dt) Then S = Format(Dt, DateFormat)
+                    If DateFormat <> "" AndAlso Date.TryParseExact(S, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Dt) Then S = Compatibility.VB6.Format(Dt, DateFormat)
                     If S.IndexOfAny({","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then S = """" & S.Replace("""", """""") & """"
                     V.Add(S)
                 Next

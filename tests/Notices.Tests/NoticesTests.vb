@@ -13,6 +13,12 @@ Public Class NoticesTests
     Private ReadOnly Served As String = Path.Combine(Dir, "served")
     Private ReadOnly DC As AlveNia.DataConnection
     Private ReadOnly DPS As HSDDPS.cDPS
+    Private ReadOnly Db As String = Path.Combine(Dir, "Payrolls.mdb")
+    ' As the program's PayrollsData.LoadPRDataForDPS: the payroll's sender details, reference and mark.
+    Private ReadOnly LoadPR As HSDDPS.LoadPRDataForDPS =
+        Sub(ByRef i As Integer, ByRef SN As String, ByRef SP As String, ByRef tr As String, ByRef HWM As Integer, ByRef Typ As String)
+            SN = "SENDER1" : SP = "secret" : tr = "123/A6" : HWM = DC.HighWaterMark(Typ, i)
+        End Sub
 
     Public Sub New()
         Directory.CreateDirectory(Served)
@@ -20,7 +26,6 @@ Public Class NoticesTests
         Do Until File.Exists(Path.Combine(Root.FullName, "data", "BlankPayrolls.sql"))
             Root = Root.Parent
         Loop
-        Dim Db As String = Path.Combine(Dir, "Payrolls.mdb")
         Using C As New SqliteConnection("Data Source=" & Db)
             C.Open()
             Using Cmd As SqliteCommand = C.CreateCommand()
@@ -35,11 +40,7 @@ Public Class NoticesTests
         L.Stop()
         NoticesService.NoticesService.Start("http://127.0.0.1:" & Port & "/", Served)
         File.WriteAllText(Path.Combine(Dir, "Settings.xml"), "<HSDRTI><Servers><DPS>http://127.0.0.1:" & Port & "/dps</DPS></Servers></HSDRTI>")
-        ' As the program's PayrollsData.LoadPRDataForDPS: the payroll's sender details, reference and mark.
-        DPS = New HSDDPS.cDPS(Path.Combine(Dir, "Settings.xml"), "1234", DC,
-            Sub(ByRef i As Integer, ByRef SN As String, ByRef SP As String, ByRef tr As String, ByRef HWM As Integer, ByRef Typ As String)
-                SN = "SENDER1" : SP = "secret" : tr = "123/A6" : HWM = DC.HighWaterMark(Typ, i)
-            End Sub)
+        DPS = New HSDDPS.cDPS(Path.Combine(Dir, "Settings.xml"), "1234", DC, LoadPR)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -78,6 +79,38 @@ Public Class NoticesTests
                 Assert.Equal({Path.Combine(SL1, "SL1NOT-2.xml")}, L1.ToArray())
                 Assert.Contains("SL1", File.ReadAllText(L1(0)))
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesEachNoticesIssueDateInTheImportExportDateFormat()
+        Using C As New SqliteConnection("Data Source=" & Db)
+            C.Open()
+            Using Cmd As New SqliteCommand("INSERT INTO payrolls (payrollName) VALUES (@N)", C)
+                Cmd.Parameters.AddWithValue("@N", "Acme Ltd")
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        File.WriteAllText(Path.Combine(Served, "a.xml"), Notice("P6", "123/A6", 1))
+        Dim Out As String = Directory.CreateDirectory(Path.Combine(Dir, "export")).FullName
+        ' Notifications > Export Messages as mainMenu opens it, the dates in the Import\Export option's
+        ' format (AdvSettings.DateFormat, DD/MM/YYYY unless changed).
+        Dim F As New HSDDPS.frmDPSExp With {.DataCon = DC, .P6NOTFolder = Directory.CreateDirectory(Path.Combine(Dir, "P6NOT")).FullName,
+            .VENDORID = "1234", .AppSettingsFile = Path.Combine(Dir, "Settings.xml"), .LoadPRDataForDPS = LoadPR, .DefPath = Out, .CSVDateFormat = "DD/MM/YYYY",
+            .ValidateFolder = Function(T, Caption) True, .MoveDPS = Sub(T, Fldr) Return,
+            .DPSNextFileName = Function(Fldr As String, T As String, PR As String, Ext As String, ByRef FN As String) Path.Combine(Fldr, T & "-" & PR & "." & Ext)}
+        F.Show()
+        ' Export, its message box closed as the user would.
+        Dim Tmr As New Timer With {.Interval = 100}
+        AddHandler Tmr.Tick, Sub()
+                                 For Each O As Form In Application.OpenForms.Cast(Of Form).Where(Function(X) X.GetType().Name = "MessageBoxForm").ToArray()
+                                     O.Close()
+                                 Next
+                             End Sub
+        Tmr.Start()
+        F.Controls.Cast(Of Control).SelectMany(Function(P) P.Controls.Cast(Of Control)).OfType(Of Button).First(Function(B) B.Text = "Export").PerformClick()
+        Tmr.Stop()
+        F.Close()
+        Assert.Equal({"Type,SequenceNumber,Issued,NINO,Surname", "P6,1,01/12/2026,AB123456C,Smith"}, File.ReadAllLines(Path.Combine(Out, "P6-Acme Ltd.csv")))
     End Sub
 
     <Fact>
