@@ -20,7 +20,7 @@ Public Class cNESTSubmit
     ''' Submits each of Files (or its text in XMLs when given) with UserIDs(i)/Pwds(i). IsRA(i) is True
     ''' when the service answered file i with a response; RecFiles/ErrFiles take the answers kept,
     ''' SubFiles the documents sent and LstExceptions the messages. True when the service answered.
-    ''' The counts at the end (statistics) are not sent.
+    ''' Each file's usage statistics (NoRecs(i) and the counts C1(i)..C9(i)) go to the statistics server.
     ''' </summary>
     Public Shared Function SubmitFile(ByVal Server As String, ByVal Endpoint As String, ByVal Files() As String, ByVal UserIDs() As String, ByVal Pwds() As String,
                                       ByVal PRODNM As String, ByVal PRODVER As String, ByVal XMLs() As String, ByVal IsVista As Boolean, ByVal Corporate As Boolean,
@@ -54,6 +54,13 @@ Public Class cNESTSubmit
                 Answered = True
             Catch ex As Exception
                 Scr.Log("The NEST service could not be reached: " & ex.Message)
+            End Try
+            Try
+                JalriLix.SubmitStats.SubmitXML(xmlPath, JalriLix.SubmitStats.BuildXML(PRODNM, PRODVER, Typ, AppRef, LicNo, SerNo, "", EmpRefs(i), NoRecs(i),
+                    cSubmit.Item(C1, i), cSubmit.Item(C2, i), cSubmit.Item(C3, i), cSubmit.Item(C4, i), cSubmit.Item(C5, i), cSubmit.Item(C6, i), cSubmit.Item(C7, i),
+                    cSubmit.Item(C8, i), cSubmit.Item(C9, i), False, If(Test, "1", ""), IsRA(i), If(IsRA(i), "SUCCESS", "ERROR"), "", "", ""), False, False, UserSettingsFile)
+            Catch ex As Exception
+                Scr.Log("The statistics could not be sent: " & ex.Message)
             End Try
         Next
         If ProcExcs IsNot Nothing Then LstExceptions = ProcExcs(Typ, SubIDs, RecFiles, ErrFiles, OwnerIDs, EmpNames, EmpRefs, Typ)

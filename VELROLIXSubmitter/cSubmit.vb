@@ -129,7 +129,7 @@ Public Class cSubmit
     End Function
 
     ''' <summary>Element i of an optional array, or the default when there is none.</summary>
-    Private Function Item(ByVal A() As String, ByVal i As Integer, Optional ByVal Def As String = "") As String
+    Friend Shared Function Item(ByVal A() As String, ByVal i As Integer, Optional ByVal Def As String = "") As String
         If A Is Nothing OrElse i > UBound(A) OrElse A(i) Is Nothing Then Return Def
         Return A(i)
     End Function

@@ -85,8 +85,8 @@ Partial Public Class NestTests
         End Try
     End Function
 
-    Private Function ImportEmployers(Rows As String()(), Optional Excs As List(Of String) = Nothing) As Boolean
-        Dim Refs As New ValneRia.RefsCol(Dir, "", Nothing, Dir, DC, "", "RTISUB")
+    Private Function ImportEmployers(Rows As String()(), Optional Excs As List(Of String) = Nothing, Optional Into As AlveNia.DataConnection = Nothing) As Boolean
+        Dim Refs As New ValneRia.RefsCol(Dir, "", Nothing, Dir, If(Into, DC), "", "RTISUB")
         Refs.OpenDoc(Sheet(Rows))
         Return Answering(Function() Refs.Validate(New ProgressBar, New Label) AndAlso Refs.ImportData(), Excs)
     End Function
@@ -131,6 +131,14 @@ Partial Public Class NestTests
         Assert.Empty(DC.PopulateNestIDList())
     End Sub
 
+    ' Two workers of the first employer enrolled, then their contributions (monthly).
+    Private Shared ReadOnly Enrol As String = "NEST Employer Ref,Title,Forename,Surname,Date Of Birth,NI Number,Address 1,Town Or City,PostCode,Country Name,Gender,Enrolment Type,Group Name,Payment Source,Start Date,Is Member Overseas National Awaiting NI Number" & vbLf &
+            "EMP123456789,MR,John,Smith,01/02/1980,AB123456C,1 High St,Leeds,LS1 1AA,UK,Male,AE,Staff,Payroll,01/04/2025,N" & vbLf &
+            "EMP123456789,Mrs,Jane,Jones,03/04/1985,CE654321A,2 Low St,Leeds,LS2 2BB,UK,F,AE,Staff,Payroll,01/04/2025,N"
+    Private Shared ReadOnly Update As String = "NEST Employer Ref,Payment Source,Frequency,Earnings Period End Date,Earnings Period Start Date,Payment Due Date,Surname,NI Number,Pensionable Earnings,Employer Contribution,Member Contribution" & vbLf &
+            "EMP123456789,Payroll,M1,30/04/2025,01/04/2025,22/05/2025,Smith,AB123456C,2000.00,60.00,40.00" & vbLf &
+            "EMP123456789,Payroll,M1,30/04/2025,01/04/2025,22/05/2025,Jones,CE654321A,1500.00,45.00,30.00"
+
     ' One import sent as 017's RefsCol sends it: validated, files generated and stored on the NEST
     ' connection, submitted; the response handed to OnAnswer.
     Private Function Submit(Imp As ElriLor.cNESTBase, Csv As String, Typ As String, Endpoint As String, OnAnswer As VELROLIXSubmitter.cNESTSubmit.ProcessFile) As String
@@ -161,9 +169,6 @@ Partial Public Class NestTests
     <Fact>
     Public Sub TwoWorkersEnrolledThenTheirContributionsSentAndTheScheduleRecorded()
         Assert.True(ImportEmployers(Employers))
-        Dim Enrol As String = "NEST Employer Ref,Title,Forename,Surname,Date Of Birth,NI Number,Address 1,Town Or City,PostCode,Country Name,Gender,Enrolment Type,Group Name,Payment Source,Start Date,Is Member Overseas National Awaiting NI Number" & vbLf &
-            "EMP123456789,MR,John,Smith,01/02/1980,AB123456C,1 High St,Leeds,LS1 1AA,UK,Male,AE,Staff,Payroll,01/04/2025,N" & vbLf &
-            "EMP123456789,Mrs,Jane,Jones,03/04/1985,CE654321A,2 Low St,Leeds,LS2 2BB,UK,F,AE,Staff,Payroll,01/04/2025,N"
         Dim EnrolRec As String = Submit(New ElriLor.cNESTEnrEmpImport, Enrol, "NstEnrlWrk", "EnrolWorkers", Nothing)
         Assert.Contains("<ewp:MembersEnrolled>2</ewp:MembersEnrolled>", File.ReadAllText(EnrolRec))
 
@@ -179,9 +184,6 @@ Partial Public Class NestTests
                                         V("EarningsPeriodEndDate"), V("EarningsPeriodStartDate"), V("DueDate"), V("PaymentSourceName"), V("PaymentFrequency"))
                 DC.CloseNestDBCon()
             End Sub
-        Dim Update As String = "NEST Employer Ref,Payment Source,Frequency,Earnings Period End Date,Earnings Period Start Date,Payment Due Date,Surname,NI Number,Pensionable Earnings,Employer Contribution,Member Contribution" & vbLf &
-            "EMP123456789,Payroll,M1,30/04/2025,01/04/2025,22/05/2025,Smith,AB123456C,2000.00,60.00,40.00" & vbLf &
-            "EMP123456789,Payroll,M1,30/04/2025,01/04/2025,22/05/2025,Jones,CE654321A,1500.00,45.00,30.00"
         Dim UpdRec As String = Submit(New ElriLor.cNESTUpdContImport, Update, "NstUpdCnts", "UpdateContributions", Store)
         Assert.DoesNotContain("msg:Record", File.ReadAllText(UpdRec))
 
