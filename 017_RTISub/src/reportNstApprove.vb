@@ -32,6 +32,7 @@ Public Class reportNstApprove
     End Sub
 
     Private Sub ApproveBtn_Click(sender As Object, e As EventArgs) Handles ApproveBtn.Click
+        If Not Licensing.CheckTest() Then Exit Sub
         Dim Lst As New List(Of ListViewItem)
         For Each LI As ListViewItem In lvScheds.CheckedItems
             If LI.SubItems(5).Text <> NESTMods.NEST_STAT_AA Then Continue For
