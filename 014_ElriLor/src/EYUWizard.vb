@@ -2378,6 +2378,8 @@ Public Class EYUWizard
   End Sub
 
   Private Sub LoadWizStarterDetails(frm As WizStarter)
+    frm.empName.Text = m_Data.Employer
+    frm.workNo.Text = m_Data.EtPayId
     frm(IsPensionData) = m_Data.StarterTyp
     frm.StartDateTxt = m_Data.EtStrStartDate
     frm.StarterDec = m_Data.EtStrStartDec
