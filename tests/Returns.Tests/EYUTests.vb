@@ -139,4 +139,56 @@ Public Class EYUTests
         Assert.Equal("response", Returns.Receipt(RecPth).GetElementsByTagName("Qualifier")(0).InnerText)
     End Sub
 
+    ''' <summary>
+    ''' The texts the forms read from their resources: each wizard step's information panel (the steps
+    ''' keyed through to the starter step, which shows the employee keyed first), the EPS form as
+    ''' mainMenu.SetEPSFormDetails sets it up, and the list of files sent before that
+    ''' Misc.ValidateIRMarks1 opens.
+    ''' </summary>
+    <Fact>
+    Public Sub TheWizardStepsTheEPSFormAndTheSentBeforeListShowTheirTexts()
+        Dim Blank As New List(Of String)
+        Dim Check = Sub(F As Form, Names As String()) Blank.AddRange(Names.Where(Function(N) F.Controls.Find(N, True)(0).Text = "").Select(Function(N) F.Name & "." & N))
+        Dim Starter() As String = Nothing
+        EYUMenu(Sub(F As Form)
+                    Select Case F.Name
+                        Case "EYUMenu"
+                            Returns.Press(F, "DataEntryBtn")
+                            F.Close()
+                            Return
+                        Case "WizEmpDets"
+                            SetText(F, "Ttl", "Mrs", "Fore1", "Ann", "Surname", "Brown", "DOB", "02/03/1985", "NINO", "ab123456c", "WorkNo", "E042",
+                                    "Add1", "2 Low Rd", "Add2", "Town", "PostCode", "AB1 2CD")
+                            CType(F, ElriLor.WizEmpDets).Gender = "F"
+                        Case "WizPayAndDeds"
+                            Check(F, {"Label5"})
+                            SetText(F, "taxCode", "1250L")
+                            CType(F, ElriLor.WizPayAndDeds).W1M1 = "No"
+                        Case "WizNIC", "WizStat"
+                            Check(F, {"Label5"})
+                        Case "WizStarter"
+                            Starter = {F.Controls.Find("empName", True)(0).Text, F.Controls.Find("workNo", True)(0).Text}
+                            Returns.Press(F, "CancelBtn")
+                            Return
+                    End Select
+                    Returns.Press(F, "NextBtn")
+                End Sub)
+
+        Dim Main As Form = Activator.CreateInstance(Returns.Friendly("RTISub.mainMenu"), True)
+        Dim EPS As New ElriLor.EPS
+        Main.GetType().GetMethod("SetEPSFormDetails").Invoke(Main, {EPS, -1L})
+        EPS.Show()
+        Application.DoEvents()
+        Check(EPS, {"lblEAP1", "lblEA1", "chkDMSANonApp"})
+        EPS.Close()
+        Dim Sent As New ElriLor.frmIRME
+        Sent.Show()
+        Application.DoEvents()
+        Check(Sent, {"Label1"})
+        Sent.Close()
+
+        Assert.Equal({"Brown, Ann", "E042"}, Starter)
+        Assert.Empty(Blank)
+    End Sub
+
 End Class
