@@ -63,6 +63,8 @@ Public Class EXBTests
         NS.AddNamespace("g", Gateway.Gateway.GT)
         Assert.Equal("ISV123", Doc.SelectSingleNode("//g:SenderID", NS).InnerText)
         Assert.Equal(2, Doc.SelectNodes("//*[local-name()='P11D']").Count)
+        ' The new envelope carries the EXB namespace of the shipped Settings.xml.
+        Assert.Equal("http://www.govtalk.gov.uk/taxation/EXB/25-26/1", Doc.SelectSingleNode("//*[local-name()='IRenvelope']").NamespaceURI)
         ' The gateway accepts it only with an IRmark of the body as sent.
         Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Submitted, R.Status)
         Assert.Contains("HMRC has received the IR-PAYE-EXB document", File.ReadAllText(R.RecFile(0)))

@@ -53,7 +53,7 @@ Public Class StartTests
             C.Open()
             Assert.Equal(16L, CLng(New SqliteCommand("SELECT Max([Number]) FROM Version", C).ExecuteScalar()))
         End Using
-        For Each F As String In {"FPS", "EPS", "EAS", "NVR", "EYU", "P45", "P60", "NESTAE", "PAYROLL", "RTINOT"}
+        For Each F As String In {"FPS", "EPS", "EAS", "NVR", "EYU", "P45", "P60", "EXB", "NESTAE", "PAYROLL", "RTINOT"}
             Assert.True(Directory.Exists(Data & "/UserDocs/" & F), F)
         Next
         Dim USF As New Xml.XmlDocument

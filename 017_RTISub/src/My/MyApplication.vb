@@ -150,6 +150,8 @@ Namespace My
 
         Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
             Dim frmSlash As SScrn = New SScrn
+            ' The splash is 008's form: its label names this program's product instead.
+            frmSlash.Label1.Text = My.Application.Info.ProductName & " developed by"
 
             Try
 
@@ -255,6 +257,7 @@ Namespace My
                             If AppTypeRef = "PRO" Then My.Settings.PGL2NOTFolder = Tmp & "\PGL2NOT"
                             If AppTypeRef = "PRO" Then My.Settings.P45Folder = Tmp & "\P45"
                             If AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "\P60"
+                            If AppTypeRef = "PRO" Then My.Settings.EXBFolder = Tmp & "\EXB"
                             My.Settings.NESTAEFolder = Tmp & "\NESTAE"
                             My.Settings.PAYROLLFolder = Tmp & "\PAYROLL"
                         End If
@@ -307,6 +310,9 @@ Namespace My
 
                         If My.Settings.P60Folder = "" And AppTypeRef = "PRO" Then My.Settings.P60Folder = Tmp & "P60"
                         CreateFolder(My.Settings.P60Folder, "PRO")
+
+                        If My.Settings.EXBFolder = "" And AppTypeRef = "PRO" Then My.Settings.EXBFolder = Tmp & "EXB"
+                        CreateFolder(My.Settings.EXBFolder, "PRO")
 
                         If My.Settings.PAYROLLFolder = "" Then My.Settings.PAYROLLFolder = Tmp & "PAYROLL"
                         CreateFolder(My.Settings.PAYROLLFolder)
