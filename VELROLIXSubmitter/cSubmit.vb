@@ -1,6 +1,7 @@
 ''' <summary>
-''' Sends GovTalk documents to the gateway, polls until the response, keeps the receipt (or the
-''' errors) beside the document, records the submission and asks the gateway to delete the answer.
+''' Sends GovTalk documents to the gateway, polls until the response, keeps a copy of each document
+''' and its receipt (or errors) side by side, records the submission and asks the gateway to delete
+''' the answer.
 ''' </summary>
 Public Class cSubmit
     Public AppPath As String = ""
@@ -78,7 +79,11 @@ Public Class cSubmit
                 Dim A As XMLData.Answer = Post(URL, Xml(i))
                 CorrID(i) = A.CorrID
                 If A.Qualifier = "acknowledgement" Then Status = VELROLIXSubmissions.cDataAccess.AWAITING
-                If DA IsNot Nothing Then SubID = DA.AddSubmission(Item(Senders, i, Sender), Typ, File, Status, Item(GenIRMark, i), Item(GenClass, i),
+                ' The forms delete the files they generated when they close: the record points at a
+                ' copy of the document kept beside its receipt ("Sub " and its name).
+                Dim Kept As String = JoinPath(Fldr, "Sub " & FN(i))
+                IO.File.Copy(File, Kept, True)
+                If DA IsNot Nothing Then SubID = DA.AddSubmission(Item(Senders, i, Sender), Typ, Kept, Status, Item(GenIRMark, i), Item(GenClass, i),
                                                                  Item(GenOffNo, i) & "/" & Item(GenOffRef, i), A.CorrID, Item(GenMinDt, i), Item(GenMaxDt, i))
                 If A.Qualifier = "acknowledgement" Then
                     Res(i) = True
