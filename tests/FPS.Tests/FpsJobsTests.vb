@@ -46,6 +46,8 @@ Public Class FpsJobsTests
                                               F.Close()
                                           End Sub)
         Assert.NotNull(Viewed)
+        ' Submission History > View Submission opens the document sent, FPS13 long closed.
+        Assert.Contains("JK112233D", History.ViewSubmission(AddressOf A.Run))
     End Sub
 
     <Fact>

@@ -43,23 +43,30 @@ Public Class NVRTests
         Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Validated, R.Status)
 
         Dim Sent As String = ""
-        ' Submit Data (SubmitNVR) behind its licence check, which refuses here.
-        W.Run(Sub() Refs.SubmitData(New ProgressBar, Nothing, Nothing, True),
-              Sub(F As Form)
-                  CType(F.Controls.Find("lstPayroll", True)(0), ListControl).SelectedIndex = 0
-                  Returns.Press(F, "GFileBtn")
-                  Sent = W.Made("NVR").Single()
-                  Returns.Press(F, "SubFileBtn")
-                  F.Close()
-              End Sub)
+        ' Submit Data (SubmitNVR) behind its licence check, which refuses here: first the file is
+        ' generated and the form closed unsubmitted, then generated and submitted.
+        For Each Submit As Boolean In {False, True}
+            W.Run(Sub() Refs.SubmitData(New ProgressBar, Nothing, Nothing, True),
+                  Sub(F As Form)
+                      CType(F.Controls.Find("lstPayroll", True)(0), ListControl).SelectedIndex = 0
+                      Returns.Press(F, "GFileBtn")
+                      Sent = W.Made("NVR").Single()
+                      If Submit Then Returns.Press(F, "SubFileBtn")
+                      F.Close()
+                  End Sub)
+            ' The form deletes the files it generated when it closes.
+            Assert.Empty(W.Made("NVR"))
+        Next
 
-        Assert.Equal({"Validate Data", "Generate File"}, W.Shown.ToArray())
+        Assert.Equal({"Validate Data", "Generate File", "Generate File"}, W.Shown.ToArray())
         Assert.Contains("<NINO>AB123456C</NINO>", Sent)
         Assert.Contains("<NINO>CE654321A</NINO>", Sent)
         Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Submitted, R.Status)
         Dim Rec As XmlDocument = Returns.Receipt(R.RecFile.Single())
         Assert.Equal("response", Rec.GetElementsByTagName("Qualifier")(0).InnerText)
         Assert.Equal("HMRC-PAYE-RTI-NVR", Rec.GetElementsByTagName("Class")(0).InnerText)
+        ' Submission History > View Submission opens the document sent.
+        Assert.Contains("CE654321A", History.ViewSubmission(AddressOf W.Run))
     End Sub
 
     <Fact>
