@@ -137,6 +137,21 @@ Public Class SubmitterTests
     End Sub
 
     <Fact>
+    Public Sub ASecondDocumentOfTheSameNameKeepsTheFirstWhereItsRecordPoints()
+        ' The forms name a document by type, payroll and day, and delete it when they close.
+        Dim IRmark As String = ""
+        Dim Rec As String = ""
+        For Each Pass As Integer In {1, 2}
+            WriteFPS("FPS-1.xml", IRmark)
+            Assert.True(NewSubmitter(IRmark, New List(Of String)).HMRCSubmitXML(Nothing, Nothing, URL, Fldr, "FPS-1.xml", "FPS", "FPS", Rec, True))
+            File.Delete(Fldr & "FPS-1.xml")
+        Next
+        Dim Kept() As String = {CStr(Query("SELECT xmlFile FROM submissions WHERE subID=1")), CStr(Query("SELECT xmlFile FROM submissions WHERE subID=2"))}
+        Assert.NotEqual(Kept(0), Kept(1))
+        Assert.All(Kept, Sub(K) Assert.Contains(IRmark, File.ReadAllText(K)))
+    End Sub
+
+    <Fact>
     Public Sub ArchiveSubmissionsMovesAnsweredRecordsOlderThanThePreviousTaxYear()
         Dim TYStart As New Date(Today.Year, 4, 6)
         If Today < TYStart Then TYStart = TYStart.AddYears(-1)
