@@ -80,10 +80,10 @@ Public Class cSubmit
                 CorrID(i) = A.CorrID
                 If A.Qualifier = "acknowledgement" Then Status = VELROLIXSubmissions.cDataAccess.AWAITING
                 ' The forms delete the files they generated when they close: the record points at a
-                ' copy of the document kept beside its receipt, named by its correlation ID too, as
-                ' a later document of the same day gets the same name.
+                ' copy of the document as sent, kept beside its receipt, named by its correlation ID
+                ' too, as a later document of the same day gets the same name.
                 Dim Kept As String = JoinPath(Fldr, "Sub " & A.CorrID & " " & FN(i))
-                IO.File.Copy(File, Kept, True)
+                IO.File.WriteAllText(Kept, Xml(i))
                 If DA IsNot Nothing Then SubID = DA.AddSubmission(Item(Senders, i, Sender), Typ, Kept, Status, Item(GenIRMark, i), Item(GenClass, i),
                                                                  Item(GenOffNo, i) & "/" & Item(GenOffRef, i), A.CorrID, Item(GenMinDt, i), Item(GenMaxDt, i))
                 If A.Qualifier = "acknowledgement" Then
