@@ -315,7 +315,7 @@ Partial Public Class cFPSImport
             'check for relevant columns
             If Not HasColumn("CalcStudLoanDeds") Then CalcCols = AddStrings(CalcCols, "Calc Student Loan Deductions") : HasCols = False
             If Not HasColumn("PrevStudLoanRec") Then CalcCols = AddStrings(CalcCols, "Prev Student Loan Recovered") : HasCols = False
-            If Not HasColumn("StudLoanPlanType") Then CalcCols = AddStrings(CalcCols, "Student Loan Plan Type") : HasCols = False
+            If Not HasColumn("Employment.Payment.StudentLoanRecovered.PlanType") Then CalcCols = AddStrings(CalcCols, "Student Loan Plan Type") : HasCols = False
             'if NIObj is nothing - i.e. we didn't set up a NI object within the earlier for NI calcs
             'then set up any appropriate NI calculator
             If NIObj Is Nothing Then
