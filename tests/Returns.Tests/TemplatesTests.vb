@@ -123,10 +123,12 @@ Public Class TemplatesTests
         Main.GetType().GetField("optTaxYear").SetValue(Main, 2026)
         W.Run(Sub() Returns.Press(Main, "FPSExsDocBtn"),
               Sub(D As Form)
-                  ' The open file dialog: the file's name typed in, then Open.
+                  ' The open file dialog: its folder typed in and opened, then the file's name, then Open.
                   Dim All As Control() = Inside(D).ToArray()
-                  All.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = F
-                  All.OfType(Of Button).First(Function(B) B.Text = "Open").PerformClick()
+                  For Each T As String In {UserDocs, Path.GetFileName(F)}
+                      All.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = T
+                      All.OfType(Of Button).First(Function(B) B.Text = "Open").PerformClick()
+                  Next
               End Sub)
         W.Run(Sub() Returns.Press(Main, "FPSValidateBtn"),
               Sub(D As Form)
