@@ -121,15 +121,12 @@ Public Class TemplatesTests
             {"Total NIC 1", {"300.00", "200.00"}}, {"Total NIC To Date 1", {"900.00", "600.00"}}, {"Employee Conts 1", {"200.00", "100.00"}}, {"Employee Conts To Date 1", {"600.00", "300.00"}}}
         Type(F, Rows)
         Main.GetType().GetField("optTaxYear").SetValue(Main, 2026)
-        W.Run(Sub() Returns.Press(Main, "FPSExsDocBtn"),
-              Sub(D As Form)
-                  ' The open file dialog: its folder typed in and opened, then the file's name, then Open.
-                  Dim All As Control() = Inside(D).ToArray()
-                  For Each T As String In {UserDocs, Path.GetFileName(F)}
-                      All.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = T
-                      All.OfType(Of Button).First(Function(B) B.Text = "Open").PerformClick()
-                  Next
-              End Sub)
+        ' Import File as it takes the workbook chosen in its file dialog. The dialog is left out: it
+        ' would keep this test's folder, deleted afterwards, as the last folder of the next dialogs.
+        Dim Refs As RTISub.RefsCol = CType(Member(Main, "Refs"), RTISub.RefsCol)
+        Refs.UseTaxYearEnd = 2026
+        Refs.Typ = "FPS"
+        W.Run(Sub() Refs.OpenDoc(F))
         W.Run(Sub() Returns.Press(Main, "FPSValidateBtn"),
               Sub(D As Form)
                   ' Select File: the imported workbook among the documents opened.
