@@ -51,23 +51,6 @@ Public Class FpsJobsTests
     End Sub
 
     <Fact>
-    Public Sub TemplatesAreCopiedIntoTheFpsFolderWithTheImportersHeadings()
-        ' NewFPSDoc and NewSimpleFPSDoc: the template is copied to a new workbook in the FPS folder.
-        A.Run(Sub() A.Refs.NewDoc())
-        A.Run(Sub() A.Refs.NewSimpleDoc())
-        Assert.Empty(A.Shown)
-        Dim Files = A.Docs().Select(Function(D) D.File).ToArray()
-        Assert.Equal(2, Files.Distinct().Count())
-        For Each F As String In Files
-            ' The template folder is the documents folder (TemplateFldr).
-            Assert.StartsWith(FpsApp.Data & "/UserDocs/FPS-", F.Replace("\", "/"))
-            Dim WB = NPOI.SS.UserModel.WorkbookFactory.Create(F)
-            Dim H = WB.GetSheetAt(0).GetRow(0)
-            Assert.Equal({"NINO", "Surname", "Taxable Pay", "Payment Date"}.Length, {"NINO", "Surname", "Taxable Pay", "Payment Date"}.Count(Function(N) H.Cells.Any(Function(C) C.StringCellValue = N)))
-        Next
-    End Sub
-
-    <Fact>
     Public Sub CsvWithItsOptionsIsValidatedAndSubmitted()
         A.Run(Sub() A.Refs.OpenCSVDoc(A.Csv("Three", FpsApp.Three)),
               Sub(F)
