@@ -9,12 +9,9 @@ Partial Public Class NestTests
     Private Shared ReadOnly Stats As String = StartStats()
 
     Private Shared Function StartStats() As String
-        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        L.Start()
-        Dim Port As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port
-        L.Stop()
-        StatsServer.StatsServer.Start("http://127.0.0.1:" & Port & "/")
-        Return "http://127.0.0.1:" & Port & "/lictest.aspx"
+        Dim Root As String = Returns.FreeLoopback()
+        StatsServer.StatsServer.Start(Root)
+        Return Root & "lictest.aspx"
     End Function
 
     ''' <summary>017 behind its licence check with the employers imported; NEST sends go without the sender details prompt.</summary>

@@ -19,12 +19,9 @@ Partial Public Class NestTests
         New String() {"EMP987654321", "Bolt Co", "bolt.user", "Secret2", "321/ZX9"}}
 
     Private Shared Function StartService() As String
-        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        L.Start()
-        Dim Port As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port
-        L.Stop()
-        NestService.NestService.Start("http://127.0.0.1:" & Port & "/")
-        Return "http://127.0.0.1:" & Port & "/nest/"
+        Dim Root As String = Returns.FreeLoopback()
+        NestService.NestService.Start(Root)
+        Return Root & "nest/"
     End Function
 
     Public Sub New()

@@ -31,12 +31,18 @@ Public Class Returns
     Private ReadOnly APP_REF As Object
 
     Private Shared Function StartGateway() As String
+        Dim Root As String = FreeLoopback()
+        Gateway.Gateway.Start(Root)
+        Return Root & "submission"
+    End Function
+
+    ''' <summary>The root address of a free port on 127.0.0.1, for a stand-in started by a test.</summary>
+    Public Shared Function FreeLoopback() As String
         Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         L.Start()
         Dim Port As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port
         L.Stop()
-        Gateway.Gateway.Start("http://127.0.0.1:" & Port & "/")
-        Return "http://127.0.0.1:" & Port & "/submission"
+        Return "http://127.0.0.1:" & Port & "/"
     End Function
 
     ''' <summary>A type of a program, found in the assembly its namespace names.</summary>

@@ -1,3 +1,3 @@
-' The product name the File menu's Backup and Restore read (My.Application.Info.ProductName): the
-' name of the program's data folder. No company is given, as the data paths read it.
+' The product name that Backup and Restore from backup read (My.Application.Info.ProductName):
+' the name of the program's data folder. No company is given, as the data paths read it.
 <Assembly: Reflection.AssemblyProduct("Expenses and Benefits Submissions")>
