@@ -34,6 +34,9 @@ Public Class FpsApp
     End Function
 
     Public Sub New()
+        ' Mono's file dialog starts in the last folder it kept here; when that folder is gone, a
+        ' full path typed into it is not taken and the automatic route's dialog never closes.
+        File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config"))
         If Directory.Exists(Data) Then Directory.Move(Data, Kept)
         Dim Root As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do Until File.Exists(Path.Combine(Root.FullName, "data", "install.sh"))
