@@ -2,6 +2,10 @@ Imports System.IO
 Imports System.Reflection
 Imports Xunit
 
+' The forms are drawn through libgdiplus and Pango, which are not safe to use from two threads at
+' once (two test classes side by side corrupted the heap): the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The print jobs of 017's P45 and P60 dialogs: cP45Import.PrintData and cP60Import.PrintData on
 ''' a CSV of the payroll chosen, the program's data folder made for the test (its own product
