@@ -134,7 +134,7 @@ Public Class TemplatesTests
                   LV.Items.Cast(Of ListViewItem).Single(Function(I) I.Text = F).Selected = True
                   Inside(D).OfType(Of Button).First(Function(B) B.Text = "OK").PerformClick()
               End Sub)
-        Dim Doc As RTISub.RefsCol.Ref = CType(Member(Member(Main, "Refs"), "Refs"), Dictionary(Of String, RTISub.RefsCol.Ref)).Values.Single(Function(R) R.File = F)
+        Dim Doc As RTISub.RefsCol.Ref = CType(Member(Refs, "Refs"), Dictionary(Of String, RTISub.RefsCol.Ref)).Values.Single(Function(R) R.File = F)
         Main.Close()
         Assert.Equal({"Validate Data"}, W.Shown.ToArray())
         Assert.Equal(RTISub.RefsCol.Ref.DocStatus.Validated, Doc.Status)
