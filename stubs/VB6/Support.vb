@@ -18,9 +18,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             End Function
         End Class
 
-        ' VB6 reads y and d in either case.
+        ' VB6 reads y, d and m in either case; m is the month, except right after an hour (h or hh), where it is the minute.
         Public Function Format(Expression As Object, Optional Style As String = "", Optional DayOfWeek As FirstDayOfWeek = FirstDayOfWeek.Sunday, Optional WeekOfYear As FirstWeekOfYear = FirstWeekOfYear.Jan1) As String
-            If TypeOf Expression Is Date AndAlso Style IsNot Nothing Then Style = Style.Replace("Y", "y").Replace("D", "d")
+            If TypeOf Expression Is Date AndAlso Style IsNot Nothing Then
+                Dim S As String = Style.Replace("Y", "y").Replace("D", "d")
+                Style = Text.RegularExpressions.Regex.Replace(S, "(?i)m+", Function(M) If(Text.RegularExpressions.Regex.IsMatch(S.Substring(0, M.Index), "(?i)h[^a-z]*$"), M.Value.ToLower(), M.Value.ToUpper()))
+            End If
             Return Strings.Format(Expression, Style)
         End Function
 

@@ -93,9 +93,9 @@ Public Class NoticesTests
         File.WriteAllText(Path.Combine(Served, "a.xml"), Notice("P6", "123/A6", 1))
         Dim Out As String = Directory.CreateDirectory(Path.Combine(Dir, "export")).FullName
         ' Notifications > Export Messages as mainMenu opens it, the dates in the Import\Export option's
-        ' format (AdvSettings.DateFormat, DD/MM/YYYY unless changed).
+        ' format (AdvSettings.DateFormat, DD/MM/YYYY unless changed; Advanced Settings takes it in lower case too).
         Dim F As New HSDDPS.frmDPSExp With {.DataCon = DC, .P6NOTFolder = Directory.CreateDirectory(Path.Combine(Dir, "P6NOT")).FullName,
-            .VENDORID = "1234", .AppSettingsFile = Path.Combine(Dir, "Settings.xml"), .LoadPRDataForDPS = LoadPR, .DefPath = Out, .CSVDateFormat = "DD/MM/YYYY",
+            .VENDORID = "1234", .AppSettingsFile = Path.Combine(Dir, "Settings.xml"), .LoadPRDataForDPS = LoadPR, .DefPath = Out, .CSVDateFormat = "dd/mm/yyyy",
             .ValidateFolder = Function(T, Caption) True, .MoveDPS = Sub(T, Fldr) Return,
             .DPSNextFileName = Function(Fldr As String, T As String, PR As String, Ext As String, ByRef FN As String) Path.Combine(Fldr, T & "-" & PR & "." & Ext)}
         F.Show()
