@@ -26,16 +26,17 @@ Public Class TemplatesTests
     End Function
 
     ''' <summary>
-    ''' Opens one of mainMenu's menus from its menu item and presses Open Template in it, for each
-    ''' year of its list when it has one; returns the number of presses.
+    ''' Opens one of mainMenu's menus from its menu item and presses Open Template in it, as it opens
+    ''' when no year is chosen and for each year of its list when it has one; returns the number of presses.
     ''' </summary>
     Private Function OpenTemplates(ByVal Main As Form, ByVal Item As String, ByVal ParamArray Buttons() As String) As Integer
         Dim N As Integer = 0
         W.Run(Sub() CType(Member(Main, Item), ToolStripMenuItem).PerformClick(),
               Sub(D As Form)
                   Dim Years As ComboBox = CType(D.Controls.Find("cboTY", True).FirstOrDefault(), ComboBox)
-                  For I As Integer = 0 To If(Years Is Nothing, 0, Years.Items.Count - 1)
-                      If Years IsNot Nothing Then Years.SelectedIndex = I
+                  ' A menu that opens with no year chosen (EYU's) is pressed as it opens too.
+                  For I As Integer = If(Years IsNot Nothing AndAlso Years.SelectedIndex < 0, -1, 0) To If(Years Is Nothing, 0, Years.Items.Count - 1)
+                      If Years IsNot Nothing AndAlso I >= 0 Then Years.SelectedIndex = I
                       For Each B As String In Buttons
                           Returns.Press(D, B)
                           N += 1
