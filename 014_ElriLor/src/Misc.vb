@@ -343,14 +343,14 @@ Module Misc
         If E = True Then
             TB.ReadOnly = False
             TB.TabStop = True
-            ' OLE system colours are used, so the box follows the Windows window and button-face
-            ' colours.
-            TB.BackColor = ColorTranslator.FromOle(&H80000005)
+            ' The window and button-face system colours, as FromOle(&H80000005) and FromOle(&H8000000F)
+            ' give on Windows (Mono's FromOle reads them as plain RGB, near-black).
+            TB.BackColor = SystemColors.Window
 
         Else
             TB.ReadOnly = True
             TB.TabStop = False
-            TB.BackColor = ColorTranslator.FromOle(&H8000000F)
+            TB.BackColor = SystemColors.Control
         End If
     End Sub
     ''' <summary>
@@ -358,9 +358,9 @@ Module Misc
     ''' </summary>
     Public Sub EnabTB2(ByRef TB As TextBox, ByRef E As Boolean)
         If E = True Then
-            TB.BackColor = ColorTranslator.FromOle(&H80000005)
+            TB.BackColor = SystemColors.Window
         Else
-            TB.BackColor = ColorTranslator.FromOle(&H8000000F)
+            TB.BackColor = SystemColors.Control
         End If
     End Sub
     Public Function fNbrD(ByRef fKey As Short) As Short
