@@ -32,15 +32,18 @@ Public Module SubmitHelper
     End Function
 
     ''' <summary>
-    ''' Keeps the final answer beside the document ("Rec " or "Err " and its name), records it and
-    ''' asks the gateway to delete it. Returns the file kept.
+    ''' Keeps the final answer beside the document ("Rec " or "Err " and its name), and a copy named
+    ''' by its correlation ID too, which the record points at (a later document of the same day gets
+    ''' the same name); asks the gateway to delete it. Returns the file kept under the plain name.
     ''' </summary>
     Friend Function KeepAnswer(ByVal DA As VELROLIXSubmissions.cDataAccess, ByVal SubID As Long, ByVal A As XMLData.Answer, ByVal XMLFile As String, ByVal URL As String) As String
         Dim Ok As Boolean = (A.Qualifier = "response")
         Dim P As Integer = Math.Max(XMLFile.LastIndexOf("\"), XMLFile.LastIndexOf("/")) + 1
         Dim F As String = XMLFile.Substring(0, P) & If(Ok, "Rec ", "Err ") & XMLFile.Substring(P)
+        Dim Own As String = XMLFile.Substring(0, P) & If(Ok, "Rec ", "Err ") & A.CorrID & " " & XMLFile.Substring(P)
         A.Save(F)
-        If DA IsNot Nothing Then DA.SetResponse(SubID, If(Ok, "SUCCESS", "ERROR"), If(Ok, F, ""), If(Ok, "", F))
+        IO.File.Copy(F, Own, True)
+        If DA IsNot Nothing Then DA.SetResponse(SubID, If(Ok, "SUCCESS", "ERROR"), If(Ok, Own, ""), If(Ok, "", Own))
         Try
             Post(URL, XMLTasks.DeleteMsg(A.Cls, A.CorrID))
         Catch ex As Exception

@@ -142,9 +142,10 @@ Public Class AutoFolderTests
         Assert.Equal(3, L.Count(Function(S) S.EndsWith(",File submitted")))
         Assert.Contains(L, Function(S) S.EndsWith("Complete - No Errors"))
         ' Each return's receipt came back from the gateway, and its statistics record (the test-in-live
-        ' flag unset) reached the server.
-        Assert.Equal(2, Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec *").Length)
-        Assert.Single(Directory.GetFiles(Dir & "\UserDocs\EPS", "Rec *"))
+        ' flag unset) reached the server (each kept under the document's name, and under its
+        ' correlation ID too).
+        Assert.Equal(2, Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec FPS*").Length)
+        Assert.Single(Directory.GetFiles(Dir & "\UserDocs\EPS", "Rec EPS*"))
         Assert.Equal(Before + 3, Stats())
     End Sub
 
@@ -157,7 +158,7 @@ Public Class AutoFolderTests
         AF.PerformProcess()
 
         Assert.Equal({"FPS-A.xml", "FPS-B.xml"}, Moved("Processed"))
-        Dim Rec As String = Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec *").Single()
+        Dim Rec As String = Directory.GetFiles(Dir & "\UserDocs\FPS", "Rec FPS*").Single()
         Dim Sent As New XmlDocument
         Sent.Load(Rec.Replace("Rec ", ""))
         Assert.Equal(2, Sent.GetElementsByTagName("Employee").Count)

@@ -107,9 +107,11 @@ Public Class SubmitterTests
         Assert.Equal({"set 1"}, Subs.ToArray())
         Assert.Equal("SUCCESS", Query("SELECT Status FROM submissions WHERE subID=1"))
         Assert.Equal(IRmark, Query("SELECT IRmark FROM submissions WHERE subID=1"))
-        Assert.Equal(Rec, Query("SELECT RecFile FROM submissions WHERE subID=1"))
-        ' The answer was deleted from the gateway once kept.
+        ' The record points at the answer named by its correlation ID too.
         Dim CorrID As String = Query("SELECT CorrelationID FROM submissions WHERE subID=1")
+        Assert.Equal(Fldr & "Rec " & CorrID & " FPS-1.xml", Query("SELECT RecFile FROM submissions WHERE subID=1"))
+        Assert.Equal(File.ReadAllText(Rec), File.ReadAllText(Fldr & "Rec " & CorrID & " FPS-1.xml"))
+        ' The answer was deleted from the gateway once kept.
         Assert.Contains("<Qualifier>error</Qualifier>", Gateway.Gateway.Handle(
             "<GovTalkMessage xmlns='http://www.govtalk.gov.uk/CM/envelope'><EnvelopeVersion>2.0</EnvelopeVersion><Header><MessageDetails><Class>HMRC-PAYE-RTI-FPS</Class><Qualifier>poll</Qualifier><Function>submit</Function><CorrelationID>" & CorrID & "</CorrelationID></MessageDetails></Header></GovTalkMessage>", URL))
     End Sub
@@ -133,11 +135,11 @@ Public Class SubmitterTests
         Assert.StartsWith("The supplied IRmark is incorrect: received " & IRmark, E.GetElementsByTagName("Text")(0).InnerText)
         Assert.Equal({"set 1", "clear 1"}, Subs.ToArray())
         Assert.Equal("ERROR", Query("SELECT Status FROM submissions WHERE subID=1"))
-        Assert.Equal(Rec(0), Query("SELECT ErrorFile FROM submissions WHERE subID=1"))
+        Assert.Equal(Fldr & "Err " & Query("SELECT CorrelationID FROM submissions WHERE subID=1") & " FPS-2.xml", Query("SELECT ErrorFile FROM submissions WHERE subID=1"))
     End Sub
 
     <Fact>
-    Public Sub ASecondDocumentOfTheSameNameKeepsTheFirstWhereItsRecordPoints()
+    Public Sub ASecondDocumentOfTheSameNameKeepsTheFirstAndItsAnswerWhereItsRecordPoints()
         ' The forms name a document by type, payroll and day, and delete it when they close.
         Dim IRmark As String = ""
         Dim Rec As String = ""
@@ -149,6 +151,13 @@ Public Class SubmitterTests
         Dim Kept() As String = {CStr(Query("SELECT xmlFile FROM submissions WHERE subID=1")), CStr(Query("SELECT xmlFile FROM submissions WHERE subID=2"))}
         Assert.NotEqual(Kept(0), Kept(1))
         Assert.All(Kept, Sub(K) Assert.Contains(IRmark, File.ReadAllText(K)))
+        ' Each record points at its own answer; the answer under the plain name is the latest.
+        Dim CorrIDs() As String = {CStr(Query("SELECT CorrelationID FROM submissions WHERE subID=1")), CStr(Query("SELECT CorrelationID FROM submissions WHERE subID=2"))}
+        Assert.NotEqual(CorrIDs(0), CorrIDs(1))
+        For i As Integer = 0 To 1
+            Assert.Contains("<CorrelationID>" & CorrIDs(i) & "</CorrelationID>", File.ReadAllText(CStr(Query("SELECT RecFile FROM submissions WHERE subID=" & (i + 1)))))
+        Next
+        Assert.Contains("<CorrelationID>" & CorrIDs(1) & "</CorrelationID>", File.ReadAllText(Rec))
     End Sub
 
     <Fact>
