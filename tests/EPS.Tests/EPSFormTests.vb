@@ -159,10 +159,9 @@ Public Class EPSFormTests
     <Fact>
     Public Sub DateBoxesShowTheWindowColourWhenEditableAndTheButtonFaceWhenNot()
         Dim F As ElriLor.EPS = OpenEPS(#4/5/2026#)
-        ' Scheme ceased ticked, period of inactivity not: the ceased date can be typed in, the
-        ' inactivity dates can't.
+        ' Scheme ceased ticked: the ceased date can be typed in; period of inactivity unticked as the
+        ' form opens: its dates can't.
         CType(Box(F, "chkSC"), CheckBox).Checked = True
-        CType(Box(F, "chkPIA"), CheckBox).Checked = False
         Assert.Equal(SystemColors.Window, Box(F, "ceasedDate").BackColor)
         Assert.False(CType(Box(F, "ceasedDate"), TextBox).ReadOnly)
         Assert.Equal(SystemColors.Control, Box(F, "PIAFDDay").BackColor)
