@@ -46,7 +46,8 @@ Public Class reqResp
         Try
             Dim A As XMLData.Answer = Post(SubServer, XMLTasks.PollMsg(CStr(R("ClassString")), CStr(R("CorrelationID"))))
             If A.Qualifier <> "response" AndAlso A.Qualifier <> "error" Then Return VELROLIXSubmissions.cDataAccess.AWAITING
-            Dim XMLFile As String = CStr(R("xmlFile"))
+            ' The record points at the copy kept as sent ("Sub <correlation ID> <name>"): the answer is kept under the document's name.
+            Dim XMLFile As String = CStr(R("xmlFile")).Replace("Sub " & CStr(R("CorrelationID")) & " ", "")
             If XMLFile = "" AndAlso NextFileName IsNot Nothing Then XMLFile = NextFileName(Typ, CStr(R("SenderID")), "")
             KeepAnswer(SData, SubID, A, XMLFile, SubServer)
             Dim Status As String = If(A.Qualifier = "response", "SUCCESS", "ERROR")

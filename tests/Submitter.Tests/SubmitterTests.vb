@@ -161,6 +161,30 @@ Public Class SubmitterTests
     End Sub
 
     <Fact>
+    Public Sub ALateAnswerFetchedByRequestResponsesIsKeptUnderTheDocumentsName()
+        Dim IRmark As String = ""
+        Dim Xml As String = WriteFPS("FPS-1.xml", IRmark)
+        ' Acknowledged, its answer not polled yet: the record stays AWAITING and points at the copy kept as sent, as cSubmit leaves it.
+        Dim Ack As New XmlDocument
+        Ack.LoadXml(Gateway.Gateway.Handle(Xml, URL))
+        Dim CorrID As String = Ack.GetElementsByTagName("CorrelationID")(0).InnerText
+        File.WriteAllText(Fldr & "Sub " & CorrID & " FPS-1.xml", Xml)
+        Dim DA As VELROLIXSubmissions.cDataAccess = VELROLIXSubmissions.SubmissionRecs.GetDataAccessComp("RTISUB", AppData)
+        DA.AddSubmission("7", "FPS", Fldr & "Sub " & CorrID & " FPS-1.xml", VELROLIXSubmissions.cDataAccess.AWAITING, IRmark, "HMRC-PAYE-RTI-FPS", "123/AB45678", CorrID, "", "")
+        Using R As New VELROLIXSubmitter.reqResp With {.SData = DA, .SubServer = URL}
+            R.ListView1.Items.AddRange(DA.GetAwaitingResponseLVI(Nothing, {7}).ToArray())
+            R.Show()
+            R.Controls.OfType(Of Button)().Single(Function(B) B.Text = "Request Responses").PerformClick()
+            Assert.Equal("SUCCESS", R.ListView1.Items(0).SubItems(3).Text)
+        End Using
+        DA.Close()
+        ' View Receipt opens the plain name, View Response the record's: both hold this answer.
+        Assert.Contains("<CorrelationID>" & CorrID & "</CorrelationID>", File.ReadAllText(Fldr & "Rec FPS-1.xml"))
+        Assert.Equal(Fldr & "Rec " & CorrID & " FPS-1.xml", Query("SELECT RecFile FROM submissions WHERE subID=1"))
+        Assert.Contains("<CorrelationID>" & CorrID & "</CorrelationID>", File.ReadAllText(Fldr & "Rec " & CorrID & " FPS-1.xml"))
+    End Sub
+
+    <Fact>
     Public Sub ArchiveSubmissionsMovesAnsweredRecordsOlderThanThePreviousTaxYear()
         Dim TYStart As New Date(Today.Year, 4, 6)
         If Today < TYStart Then TYStart = TYStart.AddYears(-1)
