@@ -109,7 +109,9 @@ namespace HSDRevoke
             // Opening with RegCreateKeyEx creates the key if it is absent, so reading has the side
             // effect of adding an empty key. hKey is both the root passed in and the handle
             // received, so the root is lost after this call.
-            RetVal = -((RegCreateKeyEx(hKey, ref tmpVal, 0, ref lpClass, 0, KEY_ALL_ACCESS, ref SA, ref hKey, ref dwDisp) == ERROR_SUCCESS) ? 1 : 0);
+            RetVal = -((RegCreateKeyEx(hKey, ref tmpVal, 0, ref lpClass, 0, KEY_QUERY_VALUE, ref SA, ref hKey, ref dwDisp) == ERROR_SUCCESS) ? 1 : 0);
+            if (RetVal == 0)
+                return sValue;
             // A newly created key cannot hold the value yet, so the query is skipped and a marker
             // string is returned instead.
             if (dwDisp == REG_CREATED_NEW_KEY)
@@ -118,10 +120,10 @@ namespace HSDRevoke
             }
             else
             {
-                // The query result in rc is not checked; if the value is missing, whatever
-                // dwcbData holds still decides what is returned.
+                // The value is used only when the query succeeds; otherwise an empty string is
+                // returned.
                 rc = RegQueryValueEx(hKey, ref valName, 0, ref dwType, ref valTxt, ref dwcbData);
-                if (dwcbData > 0)
+                if (rc == ERROR_SUCCESS && dwcbData > 0)
                 {
                     // The returned count includes the trailing null, so one is dropped: a value
                     // "ABC" gives dwcbData 4 and Left(valTxt, 3).
@@ -141,7 +143,7 @@ namespace HSDRevoke
         /// <summary>
         /// Writes valText as REG_SZ under the machine-wide key, creating the key if needed. Both
         /// valName and valText are trimmed in place, so the caller's strings change. The result
-        /// reflects only whether closing the key succeeded.
+        /// is false when the key cannot be opened, the value cannot be written or closing fails.
         /// </summary>
         public static bool RegWriteDat(ref string regSK, ref string valName, ref string valText)
         {
@@ -162,10 +164,14 @@ namespace HSDRevoke
             ret = true;
 
             RetVal = -((RegCreateKeyEx(hKey, ref tmpVal, 0, ref lpClass, 0, KEY_ALL_ACCESS, ref SA, ref hKey, ref dwDisp) == ERROR_SUCCESS) ? 1 : 0);
+            if (RetVal == 0)
+                return false;
 
-            // The length passed excludes a terminating null.
-            dwcbData = Strings.Len(valText);
+            // The length passed includes a terminating null.
+            dwcbData = Strings.Len(valText) + 1;
             rc = RegSetValueEx(hKey, ref valName, 0, REG_SZ, ref valText, dwcbData);
+            if (rc != ERROR_SUCCESS)
+                ret = false;
             RetVal = -((RegCloseKey(hKey) == ERROR_SUCCESS) ? 1 : 0);
             if (RetVal == 0)
                 ret = false;
