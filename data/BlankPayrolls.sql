@@ -1,6 +1,6 @@
 -- The blank payroll database ("Blank Payrolls.mdb"), as an SQLite script: the tables that no
 -- CREATE in the program makes, at version 1, before the Converter's first step. The Converter
--- (013_LantaLio) copies the blank file to Payrolls.mdb and upgrades the copy step by step to
+-- (LantaLio) copies the blank file to Payrolls.mdb and upgrades the copy step by step to
 -- version 16. Made with:  sqlite3 "Blank Payrolls.mdb" < BlankPayrolls.sql
 -- Column types are Jet's names (read back as Jet's types); text compares without regard to case.
 CREATE TABLE Version([Number] LONG);
