@@ -78,11 +78,11 @@ Partial Public Class DataConnection
     ''' Returns an empty string for a null field. This avoids CStr failing on DBNull.
     ''' </summary>
     Private Function GetData(ByVal DR As OleDbDataReader, ByVal N As String) As String
-        Dim OrgLen As Integer = DR.GetOrdinal(N)
-        If DR.IsDBNull(OrgLen) Then
+        Dim Ord As Integer = DR.GetOrdinal(N)
+        If DR.IsDBNull(Ord) Then
             GetData = ""
         Else
-            GetData = CStr(DR.GetValue(OrgLen))
+            GetData = CStr(DR.GetValue(Ord))
         End If
     End Function
 #End Region
@@ -101,7 +101,7 @@ Partial Public Class DataConnection
                 End If
                 ' A result of zero or below counts as not found. Only then is the National
                 ' Insurance number tried, so a works-number match always wins.
-                If CDecI(CStr(retval)) <= 0 AndAlso (NINO <> "") Then
+                If retval <= 0 AndAlso (NINO <> "") Then
                     retval = GetEIDForNINO(Con, PRID, NINO)
                 End If
                 If Not Con Is Nothing Then

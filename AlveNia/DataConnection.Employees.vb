@@ -14,7 +14,7 @@ Partial Public Class DataConnection
 
         ' Starts at -1 so the first row read lands at index 0.
         Dim intIndex As Integer = -1
-        Dim strrary() As Employee = Nothing
+        Dim Emps() As Employee = Nothing
         Dim cnn As OleDbConnection = Nothing
         Dim dbReader As OleDbDataReader = Nothing
 
@@ -28,88 +28,88 @@ Partial Public Class DataConnection
                         intIndex += 1
                         ' Grows the array by one slot per row, copying the earlier slots each
                         ' time. A run of 500 employees makes 500 resizes.
-                        ReDim Preserve strrary(intIndex)
-                        strrary(intIndex) = New Employee()
-                        strrary(intIndex).PRID = CLongS(GetText(dbReader, "payrollID"))
-                        strrary(intIndex).ID = CLongS(GetText(dbReader, "employeeID"))
+                        ReDim Preserve Emps(intIndex)
+                        Emps(intIndex) = New Employee()
+                        Emps(intIndex).PRID = CLongS(GetText(dbReader, "payrollID"))
+                        Emps(intIndex).ID = CLongS(GetText(dbReader, "employeeID"))
                         ' Every field except PRID and ID is kept as the text GetText returns,
                         ' including dates and amounts. No parsing or range check is done here.
-                        strrary(intIndex).PaymentToNonInd = GetText(dbReader, "PaymentToNonInd")
-                        strrary(intIndex).Ttl = GetText(dbReader, "Ttl")
-                        strrary(intIndex).Fore1 = GetText(dbReader, "Fore1")
-                        strrary(intIndex).Fore2 = GetText(dbReader, "Fore2")
-                        strrary(intIndex).Initials = GetText(dbReader, "Initials")
-                        strrary(intIndex).Sur = GetText(dbReader, "Sur")
-                        strrary(intIndex).Gender = GetText(dbReader, "Gender")
-                        strrary(intIndex).BirthDate = GetText(dbReader, "BirthDate")
-                        strrary(intIndex).NINO = GetText(dbReader, "NINO")
-                        strrary(intIndex).PayId = GetText(dbReader, "PayId")
-                        strrary(intIndex).PassportNumber = GetText(dbReader, "PassportNumber")
-                        strrary(intIndex).Line1 = GetText(dbReader, "Address1")
-                        strrary(intIndex).Line2 = GetText(dbReader, "Address2")
-                        strrary(intIndex).Line3 = GetText(dbReader, "Address3")
-                        strrary(intIndex).Line4 = GetText(dbReader, "Address4")
-                        strrary(intIndex).UKPostcode = GetText(dbReader, "UKPostcode")
-                        strrary(intIndex).ForeignCountry = GetText(dbReader, "ForeignCountry")
+                        Emps(intIndex).PaymentToNonInd = GetText(dbReader, "PaymentToNonInd")
+                        Emps(intIndex).Ttl = GetText(dbReader, "Ttl")
+                        Emps(intIndex).Fore1 = GetText(dbReader, "Fore1")
+                        Emps(intIndex).Fore2 = GetText(dbReader, "Fore2")
+                        Emps(intIndex).Initials = GetText(dbReader, "Initials")
+                        Emps(intIndex).Sur = GetText(dbReader, "Sur")
+                        Emps(intIndex).Gender = GetText(dbReader, "Gender")
+                        Emps(intIndex).BirthDate = GetText(dbReader, "BirthDate")
+                        Emps(intIndex).NINO = GetText(dbReader, "NINO")
+                        Emps(intIndex).PayId = GetText(dbReader, "PayId")
+                        Emps(intIndex).PassportNumber = GetText(dbReader, "PassportNumber")
+                        Emps(intIndex).Line1 = GetText(dbReader, "Address1")
+                        Emps(intIndex).Line2 = GetText(dbReader, "Address2")
+                        Emps(intIndex).Line3 = GetText(dbReader, "Address3")
+                        Emps(intIndex).Line4 = GetText(dbReader, "Address4")
+                        Emps(intIndex).UKPostcode = GetText(dbReader, "UKPostcode")
+                        Emps(intIndex).ForeignCountry = GetText(dbReader, "ForeignCountry")
                         ' These fields are not read by this query. They are set to empty strings
                         ' rather than left unassigned.
-                        strrary(intIndex).PrtnrTtl = ""
-                        strrary(intIndex).PrtnrFore1 = ""
-                        strrary(intIndex).PrtnrFore2 = ""
-                        strrary(intIndex).PrtnrInitials = ""
-                        strrary(intIndex).PrtnrSur = ""
-                        strrary(intIndex).PrtnrBirthDate = ""
-                        strrary(intIndex).PrtnrNINO = ""
-                        strrary(intIndex).TaxCode = GetText(dbReader, "TaxCode")
-                        strrary(intIndex).BasisNonCumulative = GetText(dbReader, "W1M1")
-                        strrary(intIndex).IncBHC = GetText(dbReader, "IncBHC")
-                        strrary(intIndex).OrigSortCode = GetText(dbReader, "OrigSortCode")
-                        strrary(intIndex).RecSortCode = GetText(dbReader, "RecSortCode")
-                        strrary(intIndex).NILetter = ""
-                        strrary(intIndex).StudentLoan = ""
-                        strrary(intIndex).SrtrStudentLoan = ""
-                        strrary(intIndex).PayFreq = GetText(dbReader, "PayFreq")
-                        strrary(intIndex).HoursWorked = ""
-                        strrary(intIndex).IsDirector = ""
-                        strrary(intIndex).DirectorsNIC = ""
-                        strrary(intIndex).ApptOfDirector = ""
-                        strrary(intIndex).NoStarter = GetText(dbReader, "startDateSubmitted")
-                        strrary(intIndex).StartDate = GetText(dbReader, "StartDate")
-                        strrary(intIndex).LeavingDateSubmitted = GetText(dbReader, "LeaveDateSubmitted")
-                        strrary(intIndex).LeavingDate = GetText(dbReader, "LeaveDate")
-                        strrary(intIndex).Bereaved = GetText(dbReader, "OccPensionBereaved")
-                        strrary(intIndex).occPenAmount = GetText(dbReader, "OccPensionAmount")
-                        strrary(intIndex).Notes = GetText(dbReader, "Notes")
-                        strrary(intIndex).OccPenInd = GetText(dbReader, "OccPenInd")
-                        strrary(intIndex).StartDec = ""
-                        strrary(intIndex).Stay183DaysOrMore = ""
-                        strrary(intIndex).StayLessThan183Days = ""
-                        strrary(intIndex).InOutUK = ""
-                        strrary(intIndex).EEACitizen = ""
-                        strrary(intIndex).EPM6 = ""
-                        strrary(intIndex).P45TaxCode = GetText(dbReader, "P45TaxCode")
-                        strrary(intIndex).P45BasisNonCumulative = GetText(dbReader, "P45W1M1")
-                        strrary(intIndex).P45TotalPay = GetText(dbReader, "P45TotalPay")
-                        strrary(intIndex).P45TotalTax = GetText(dbReader, "P45TotalTax")
-                        strrary(intIndex).P45LeavingDate = GetText(dbReader, "P45LeavingDate")
-                        strrary(intIndex).StartingForm = GetText(dbReader, "StartingForm")
-                        strrary(intIndex).regPayAmount = GetText(dbReader, "regPayAmount")
-                        strrary(intIndex).IsRegHours = ""
-                        strrary(intIndex).RegNoHours = ""
-                        strrary(intIndex).RegHourRate = ""
-                        strrary(intIndex).IsRegDays = ""
-                        strrary(intIndex).RegNoDays = ""
-                        strrary(intIndex).RegDayRate = ""
-                        strrary(intIndex).TaxWkOfApptOfDirector = ""
-                        strrary(intIndex).PFTDTaxYearEndDate = GetText(dbReader, "PFTDTaxYearEndDate")
-                        strrary(intIndex).PFTDGross = GetText(dbReader, "PFTDGross")
-                        strrary(intIndex).PFTDTax = GetText(dbReader, "PFTDTax")
-                        strrary(intIndex).RegTxblAmt = GetText(dbReader, "RegTxblAmt")
-                        strrary(intIndex).RegNonTxblAmt = GetText(dbReader, "RegNonTxblAmt")
-                        strrary(intIndex).RegPaytTyp = GetText(dbReader, "RegPaytTyp")
+                        Emps(intIndex).PrtnrTtl = ""
+                        Emps(intIndex).PrtnrFore1 = ""
+                        Emps(intIndex).PrtnrFore2 = ""
+                        Emps(intIndex).PrtnrInitials = ""
+                        Emps(intIndex).PrtnrSur = ""
+                        Emps(intIndex).PrtnrBirthDate = ""
+                        Emps(intIndex).PrtnrNINO = ""
+                        Emps(intIndex).TaxCode = GetText(dbReader, "TaxCode")
+                        Emps(intIndex).BasisNonCumulative = GetText(dbReader, "W1M1")
+                        Emps(intIndex).IncBHC = GetText(dbReader, "IncBHC")
+                        Emps(intIndex).OrigSortCode = GetText(dbReader, "OrigSortCode")
+                        Emps(intIndex).RecSortCode = GetText(dbReader, "RecSortCode")
+                        Emps(intIndex).NILetter = ""
+                        Emps(intIndex).StudentLoan = ""
+                        Emps(intIndex).SrtrStudentLoan = ""
+                        Emps(intIndex).PayFreq = GetText(dbReader, "PayFreq")
+                        Emps(intIndex).HoursWorked = ""
+                        Emps(intIndex).IsDirector = ""
+                        Emps(intIndex).DirectorsNIC = ""
+                        Emps(intIndex).ApptOfDirector = ""
+                        Emps(intIndex).NoStarter = GetText(dbReader, "startDateSubmitted")
+                        Emps(intIndex).StartDate = GetText(dbReader, "StartDate")
+                        Emps(intIndex).LeavingDateSubmitted = GetText(dbReader, "LeaveDateSubmitted")
+                        Emps(intIndex).LeavingDate = GetText(dbReader, "LeaveDate")
+                        Emps(intIndex).Bereaved = GetText(dbReader, "OccPensionBereaved")
+                        Emps(intIndex).occPenAmount = GetText(dbReader, "OccPensionAmount")
+                        Emps(intIndex).Notes = GetText(dbReader, "Notes")
+                        Emps(intIndex).OccPenInd = GetText(dbReader, "OccPenInd")
+                        Emps(intIndex).StartDec = ""
+                        Emps(intIndex).Stay183DaysOrMore = ""
+                        Emps(intIndex).StayLessThan183Days = ""
+                        Emps(intIndex).InOutUK = ""
+                        Emps(intIndex).EEACitizen = ""
+                        Emps(intIndex).EPM6 = ""
+                        Emps(intIndex).P45TaxCode = GetText(dbReader, "P45TaxCode")
+                        Emps(intIndex).P45BasisNonCumulative = GetText(dbReader, "P45W1M1")
+                        Emps(intIndex).P45TotalPay = GetText(dbReader, "P45TotalPay")
+                        Emps(intIndex).P45TotalTax = GetText(dbReader, "P45TotalTax")
+                        Emps(intIndex).P45LeavingDate = GetText(dbReader, "P45LeavingDate")
+                        Emps(intIndex).StartingForm = GetText(dbReader, "StartingForm")
+                        Emps(intIndex).regPayAmount = GetText(dbReader, "regPayAmount")
+                        Emps(intIndex).IsRegHours = ""
+                        Emps(intIndex).RegNoHours = ""
+                        Emps(intIndex).RegHourRate = ""
+                        Emps(intIndex).IsRegDays = ""
+                        Emps(intIndex).RegNoDays = ""
+                        Emps(intIndex).RegDayRate = ""
+                        Emps(intIndex).TaxWkOfApptOfDirector = ""
+                        Emps(intIndex).PFTDTaxYearEndDate = GetText(dbReader, "PFTDTaxYearEndDate")
+                        Emps(intIndex).PFTDGross = GetText(dbReader, "PFTDGross")
+                        Emps(intIndex).PFTDTax = GetText(dbReader, "PFTDTax")
+                        Emps(intIndex).RegTxblAmt = GetText(dbReader, "RegTxblAmt")
+                        Emps(intIndex).RegNonTxblAmt = GetText(dbReader, "RegNonTxblAmt")
+                        Emps(intIndex).RegPaytTyp = GetText(dbReader, "RegPaytTyp")
                         ' Runs only after every field above has been assigned. Any new assignment
                         ' must go above this call so it is set before SetOrigs runs.
-                        strrary(intIndex).SetOrigs()
+                        Emps(intIndex).SetOrigs()
                     Loop
                 End If
                 ' The reader is closed before its connection. Either check is false when the run
@@ -140,7 +140,7 @@ Partial Public Class DataConnection
         ' Returns Nothing, not an empty array, when pID is not positive, no connection is
         ' available or the run has no rows. Callers must test for Nothing before using Length or
         ' For Each. After an error it returns the rows already read, or Nothing if none were read.
-        Return strrary
+        Return Emps
 
     End Function
 
@@ -226,7 +226,7 @@ Partial Public Class DataConnection
     Public Function GetNonSubmiittedEmployees(ByVal pID As Long) As Employee()
 
         Dim intIndex As Integer = -1
-        Dim strrary() As Employee = Nothing
+        Dim Emps() As Employee = Nothing
         Dim cnn As OleDbConnection = Nothing
         Dim dbReader As OleDbDataReader = Nothing
 
@@ -240,83 +240,83 @@ Partial Public Class DataConnection
                     dbReader = ToBeSubmitedEmployeesList(cnn, pID)
                     Do While dbReader.Read()
                         intIndex += 1
-                        ReDim Preserve strrary(intIndex)
-                        strrary(intIndex) = New Employee()
+                        ReDim Preserve Emps(intIndex)
+                        Emps(intIndex) = New Employee()
                         ' Unlike GetEmployees, PRID is not read here, so each Employee keeps
                         ' whatever PRID the Employee constructor gives it.
-                        strrary(intIndex).ID = CLongS(GetText(dbReader, "employeeID"))
-                        strrary(intIndex).PaymentToNonInd = GetText(dbReader, "PaymentToNonInd")
-                        strrary(intIndex).Ttl = GetText(dbReader, "Ttl")
-                        strrary(intIndex).Fore1 = GetText(dbReader, "Fore1")
-                        strrary(intIndex).Fore2 = GetText(dbReader, "Fore2")
-                        strrary(intIndex).Initials = GetText(dbReader, "Initials")
-                        strrary(intIndex).Sur = GetText(dbReader, "Sur")
-                        strrary(intIndex).Gender = GetText(dbReader, "Gender")
-                        strrary(intIndex).BirthDate = GetText(dbReader, "BirthDate")
-                        strrary(intIndex).NINO = GetText(dbReader, "NINO")
-                        strrary(intIndex).PayId = GetText(dbReader, "PayId")
-                        strrary(intIndex).PassportNumber = GetText(dbReader, "PassportNumber")
-                        strrary(intIndex).Line1 = GetText(dbReader, "Address1")
-                        strrary(intIndex).Line2 = GetText(dbReader, "Address2")
-                        strrary(intIndex).Line3 = GetText(dbReader, "Address3")
-                        strrary(intIndex).Line4 = GetText(dbReader, "Address4")
-                        strrary(intIndex).UKPostcode = GetText(dbReader, "UKPostcode")
-                        strrary(intIndex).ForeignCountry = GetText(dbReader, "ForeignCountry")
-                        strrary(intIndex).PrtnrTtl = ""
-                        strrary(intIndex).PrtnrFore1 = ""
-                        strrary(intIndex).PrtnrFore2 = ""
-                        strrary(intIndex).PrtnrInitials = ""
-                        strrary(intIndex).PrtnrSur = ""
-                        strrary(intIndex).PrtnrBirthDate = ""
-                        strrary(intIndex).PrtnrNINO = ""
-                        strrary(intIndex).TaxCode = GetText(dbReader, "TaxCode")
-                        strrary(intIndex).BasisNonCumulative = GetText(dbReader, "W1M1")
-                        strrary(intIndex).IncBHC = GetText(dbReader, "IncBHC")
-                        strrary(intIndex).OrigSortCode = GetText(dbReader, "OrigSortCode")
-                        strrary(intIndex).RecSortCode = GetText(dbReader, "RecSortCode")
-                        strrary(intIndex).NILetter = ""
-                        strrary(intIndex).StudentLoan = ""
-                        strrary(intIndex).SrtrStudentLoan = ""
-                        strrary(intIndex).PayFreq = GetText(dbReader, "PayFreq")
-                        strrary(intIndex).HoursWorked = ""
-                        strrary(intIndex).IsDirector = ""
-                        strrary(intIndex).DirectorsNIC = ""
-                        strrary(intIndex).ApptOfDirector = ""
-                        strrary(intIndex).NoStarter = GetText(dbReader, "startDateSubmitted")
-                        strrary(intIndex).StartDate = GetText(dbReader, "StartDate")
-                        strrary(intIndex).LeavingDateSubmitted = GetText(dbReader, "LeaveDateSubmitted")
-                        strrary(intIndex).LeavingDate = GetText(dbReader, "leaveDate")
-                        strrary(intIndex).Bereaved = GetText(dbReader, "OccPensionBereaved")
-                        strrary(intIndex).occPenAmount = GetText(dbReader, "OccPensionAmount")
-                        strrary(intIndex).Notes = GetText(dbReader, "Notes")
-                        strrary(intIndex).OccPenInd = GetText(dbReader, "OccPenInd")
-                        strrary(intIndex).StartDec = ""
-                        strrary(intIndex).Stay183DaysOrMore = ""
-                        strrary(intIndex).StayLessThan183Days = ""
-                        strrary(intIndex).InOutUK = ""
-                        strrary(intIndex).EEACitizen = ""
-                        strrary(intIndex).EPM6 = ""
-                        strrary(intIndex).P45TaxCode = GetText(dbReader, "P45TaxCode")
-                        strrary(intIndex).P45BasisNonCumulative = GetText(dbReader, "P45W1M1")
-                        strrary(intIndex).P45TotalPay = GetText(dbReader, "P45TotalPay")
-                        strrary(intIndex).P45TotalTax = GetText(dbReader, "P45TotalTax")
-                        strrary(intIndex).P45LeavingDate = GetText(dbReader, "P45LeavingDate")
-                        strrary(intIndex).StartingForm = GetText(dbReader, "StartingForm")
-                        strrary(intIndex).regPayAmount = GetText(dbReader, "regPayAmount")
-                        strrary(intIndex).IsRegHours = ""
-                        strrary(intIndex).RegNoHours = ""
-                        strrary(intIndex).RegHourRate = ""
-                        strrary(intIndex).IsRegDays = ""
-                        strrary(intIndex).RegNoDays = ""
-                        strrary(intIndex).RegDayRate = ""
-                        strrary(intIndex).TaxWkOfApptOfDirector = ""
-                        strrary(intIndex).PFTDTaxYearEndDate = GetText(dbReader, "PFTDTaxYearEndDate")
-                        strrary(intIndex).PFTDGross = GetText(dbReader, "PFTDGross")
-                        strrary(intIndex).PFTDTax = GetText(dbReader, "PFTDTax")
-                        strrary(intIndex).RegTxblAmt = GetText(dbReader, "RegTxblAmt")
-                        strrary(intIndex).RegNonTxblAmt = GetText(dbReader, "RegNonTxblAmt")
-                        strrary(intIndex).RegPaytTyp = GetText(dbReader, "RegPaytTyp")
-                        strrary(intIndex).SetOrigs()
+                        Emps(intIndex).ID = CLongS(GetText(dbReader, "employeeID"))
+                        Emps(intIndex).PaymentToNonInd = GetText(dbReader, "PaymentToNonInd")
+                        Emps(intIndex).Ttl = GetText(dbReader, "Ttl")
+                        Emps(intIndex).Fore1 = GetText(dbReader, "Fore1")
+                        Emps(intIndex).Fore2 = GetText(dbReader, "Fore2")
+                        Emps(intIndex).Initials = GetText(dbReader, "Initials")
+                        Emps(intIndex).Sur = GetText(dbReader, "Sur")
+                        Emps(intIndex).Gender = GetText(dbReader, "Gender")
+                        Emps(intIndex).BirthDate = GetText(dbReader, "BirthDate")
+                        Emps(intIndex).NINO = GetText(dbReader, "NINO")
+                        Emps(intIndex).PayId = GetText(dbReader, "PayId")
+                        Emps(intIndex).PassportNumber = GetText(dbReader, "PassportNumber")
+                        Emps(intIndex).Line1 = GetText(dbReader, "Address1")
+                        Emps(intIndex).Line2 = GetText(dbReader, "Address2")
+                        Emps(intIndex).Line3 = GetText(dbReader, "Address3")
+                        Emps(intIndex).Line4 = GetText(dbReader, "Address4")
+                        Emps(intIndex).UKPostcode = GetText(dbReader, "UKPostcode")
+                        Emps(intIndex).ForeignCountry = GetText(dbReader, "ForeignCountry")
+                        Emps(intIndex).PrtnrTtl = ""
+                        Emps(intIndex).PrtnrFore1 = ""
+                        Emps(intIndex).PrtnrFore2 = ""
+                        Emps(intIndex).PrtnrInitials = ""
+                        Emps(intIndex).PrtnrSur = ""
+                        Emps(intIndex).PrtnrBirthDate = ""
+                        Emps(intIndex).PrtnrNINO = ""
+                        Emps(intIndex).TaxCode = GetText(dbReader, "TaxCode")
+                        Emps(intIndex).BasisNonCumulative = GetText(dbReader, "W1M1")
+                        Emps(intIndex).IncBHC = GetText(dbReader, "IncBHC")
+                        Emps(intIndex).OrigSortCode = GetText(dbReader, "OrigSortCode")
+                        Emps(intIndex).RecSortCode = GetText(dbReader, "RecSortCode")
+                        Emps(intIndex).NILetter = ""
+                        Emps(intIndex).StudentLoan = ""
+                        Emps(intIndex).SrtrStudentLoan = ""
+                        Emps(intIndex).PayFreq = GetText(dbReader, "PayFreq")
+                        Emps(intIndex).HoursWorked = ""
+                        Emps(intIndex).IsDirector = ""
+                        Emps(intIndex).DirectorsNIC = ""
+                        Emps(intIndex).ApptOfDirector = ""
+                        Emps(intIndex).NoStarter = GetText(dbReader, "startDateSubmitted")
+                        Emps(intIndex).StartDate = GetText(dbReader, "StartDate")
+                        Emps(intIndex).LeavingDateSubmitted = GetText(dbReader, "LeaveDateSubmitted")
+                        Emps(intIndex).LeavingDate = GetText(dbReader, "leaveDate")
+                        Emps(intIndex).Bereaved = GetText(dbReader, "OccPensionBereaved")
+                        Emps(intIndex).occPenAmount = GetText(dbReader, "OccPensionAmount")
+                        Emps(intIndex).Notes = GetText(dbReader, "Notes")
+                        Emps(intIndex).OccPenInd = GetText(dbReader, "OccPenInd")
+                        Emps(intIndex).StartDec = ""
+                        Emps(intIndex).Stay183DaysOrMore = ""
+                        Emps(intIndex).StayLessThan183Days = ""
+                        Emps(intIndex).InOutUK = ""
+                        Emps(intIndex).EEACitizen = ""
+                        Emps(intIndex).EPM6 = ""
+                        Emps(intIndex).P45TaxCode = GetText(dbReader, "P45TaxCode")
+                        Emps(intIndex).P45BasisNonCumulative = GetText(dbReader, "P45W1M1")
+                        Emps(intIndex).P45TotalPay = GetText(dbReader, "P45TotalPay")
+                        Emps(intIndex).P45TotalTax = GetText(dbReader, "P45TotalTax")
+                        Emps(intIndex).P45LeavingDate = GetText(dbReader, "P45LeavingDate")
+                        Emps(intIndex).StartingForm = GetText(dbReader, "StartingForm")
+                        Emps(intIndex).regPayAmount = GetText(dbReader, "regPayAmount")
+                        Emps(intIndex).IsRegHours = ""
+                        Emps(intIndex).RegNoHours = ""
+                        Emps(intIndex).RegHourRate = ""
+                        Emps(intIndex).IsRegDays = ""
+                        Emps(intIndex).RegNoDays = ""
+                        Emps(intIndex).RegDayRate = ""
+                        Emps(intIndex).TaxWkOfApptOfDirector = ""
+                        Emps(intIndex).PFTDTaxYearEndDate = GetText(dbReader, "PFTDTaxYearEndDate")
+                        Emps(intIndex).PFTDGross = GetText(dbReader, "PFTDGross")
+                        Emps(intIndex).PFTDTax = GetText(dbReader, "PFTDTax")
+                        Emps(intIndex).RegTxblAmt = GetText(dbReader, "RegTxblAmt")
+                        Emps(intIndex).RegNonTxblAmt = GetText(dbReader, "RegNonTxblAmt")
+                        Emps(intIndex).RegPaytTyp = GetText(dbReader, "RegPaytTyp")
+                        Emps(intIndex).SetOrigs()
                     Loop
                 End If
                 ' The reader is closed before its connection, on both the normal and the error
@@ -344,7 +344,7 @@ Partial Public Class DataConnection
         End Try
         ' Returns Nothing when pID is not positive, there is no connection or no employee in the
         ' run is waiting. The rows read before an error are returned as they stand.
-        Return strrary
+        Return Emps
 
     End Function
 

@@ -68,7 +68,6 @@ Partial Public Class DataConnection
                 dr = NESTEMPREFList(mycnn)
                 If dr.IsClosed = False Then
                     Do While dr.Read()
-                        Dim lvi As New ListViewItem()
                         'ID
                         Dim ID As Long = CDecL(GetTextTest(dr, "NESTEmployerID"))
                         Dim CORD As String = UCase(GetTextTest(dr, "NESTEmployerReferenceNumber"))
@@ -113,7 +112,6 @@ Partial Public Class DataConnection
                 prdr = PayrollsList(mycnn)
                 If prdr.IsClosed = False Then
                     Do While prdr.Read()
-                        Dim lvi As New ListViewItem()
                         'PAyroll ID
                         Dim cord As String = GetTextTest(prdr, "HMRCOfficeRef")
                         Dim ONO As String = GetTextTest(prdr, "HMRCOfficeNo")
@@ -125,7 +123,6 @@ Partial Public Class DataConnection
                         ' When two payrolls share an office reference, the first one read keeps
                         ' the key.
                         If D.ContainsKey(bcRef) = False Then D.Add(bcRef, PRID)
-                        lvi.Name = lvi.Tag
                     Loop
                     prdr.Close()
                 End If
@@ -159,7 +156,6 @@ Partial Public Class DataConnection
                 If prdr.IsClosed = False Then
                     Dim x As Integer
                     Do While prdr.Read()
-                        Dim lvi As New ListViewItem()
                         'Payroll ID
                         Dim PrID As String = GetTextTest(prdr, "payrollID")
                         ' x tracks the insert position. Because the box was just cleared, item
@@ -201,7 +197,6 @@ Partial Public Class DataConnection
                 If prdr.IsClosed = False Then
                     Dim x As Integer
                     Do While prdr.Read()
-                        Dim lvi As New ListViewItem()
                         'Payroll ID
                         Dim PrID As String = GetTextTest(prdr, "payrollID")
                         Lst.Items.Insert(x, GetTextTest(prdr, "payrollName", "Payroll " & PrID))
@@ -240,7 +235,6 @@ Partial Public Class DataConnection
                 If prdr.IsClosed = False Then
                     Dim x As Integer
                     Do While prdr.Read()
-                        Dim lvi As New ListViewItem()
                         'Payroll ID
                         Dim PrID As String = GetTextTest(prdr, "payrollID")
                         Lst.Items.Insert(x, GetTextTest(prdr, "payrollName", "Payroll " & PrID))
@@ -278,7 +272,6 @@ Partial Public Class DataConnection
                 If prdr.IsClosed = False Then
                     Dim x As Integer
                     Do While prdr.Read()
-                        Dim lvi As New ListViewItem()
                         'Payroll ID
                         Dim PrID As String = GetTextTest(prdr, "payrollID")
                         Lst.Items.Insert(x, GetTextTest(prdr, "payrollName", "Payroll " & PrID))

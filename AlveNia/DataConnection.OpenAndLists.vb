@@ -674,7 +674,6 @@ Partial Public Class DataConnection
                 dbReader = NESTEmployerList(dbConnection, OrgName, EmpRef)
                 If dbReader.IsClosed = False Then
                     Do While dbReader.Read
-                        Dim lvtem As New System.Windows.Forms.ListViewItem
                         Dim TagS As String = GetTextTest(dbReader, "NESTEmployerID")
                         ' Items are inserted at the running count, which keeps reader order. An
                         ' employer with no name is shown as "Employer" followed by its ID.

@@ -30,7 +30,7 @@ Partial Public Class DataConnection
                         ' Concatenating with "" turns a DBNull into an empty string. Name is set
                         ' as well, so a row can be found by key through lv.Items.
                         LI.Tag = "" & DR("paymentID")
-                        LI.Name = CStr("" & DR("paymentID"))
+                        LI.Name = "" & DR("paymentID")
                         LI.Text = GetDateString(DR, "PmtDate", "dd/MM/yyyy")
                         LI.SubItems.Add("" & DR("PayFreq"))
                         LI.SubItems.Add(FormatC("" & DR("TaxablePay")))

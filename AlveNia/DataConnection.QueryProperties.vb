@@ -134,7 +134,7 @@ Partial Public Class DataConnection
     ''' </summary>
     Private Property CurrTaxYearEndDate(ByVal DB As OleDbConnection, ByVal prID As Long, ByVal Def As Date) As Date
         Get
-            Dim TYSD As Date = Def
+            Dim TYED As Date = Def
             Dim command As New OleDbCommand("SELECT payrolls.CurrTaxYrEndDate " &
                        "FROM payrolls " &
                        "WHERE (((payrolls.payrollID)=?));", DB)
@@ -143,11 +143,11 @@ Partial Public Class DataConnection
             If DBRead.Read() Then
                 Dim i As Integer = DBRead.GetOrdinal("CurrTaxYrEndDate")
                 If Not DBRead.IsDBNull(i) Then
-                    TYSD = DBRead.GetDateTime(i)
+                    TYED = DBRead.GetDateTime(i)
                 End If
             End If
 
-            CurrTaxYearEndDate = TYSD
+            CurrTaxYearEndDate = TYED
 
         End Get
         Set(ByVal value As Date)
@@ -364,14 +364,13 @@ Partial Public Class DataConnection
         End Get
     End Property
     ''' <summary>
-    ''' Despite the parameter name, eID is matched against paymentID here, so this returns at most
-    ''' one payment.
+    ''' etID is matched against paymentID, so this returns at most one payment.
     ''' </summary>
-    Private ReadOnly Property EmploymentRec(ByVal DB As OleDbConnection, ByVal eID As Long) As OleDbDataReader
+    Private ReadOnly Property EmploymentRec(ByVal DB As OleDbConnection, ByVal etID As Long) As OleDbDataReader
         Get
             Dim command As New OleDbCommand("SELECT payments.* FROM payments " &
                        "WHERE (((payments.paymentID)=?));", DB)
-            command.Parameters.AddWithValue("[paymentID]", eID)
+            command.Parameters.AddWithValue("[paymentID]", etID)
             EmploymentRec = command.ExecuteReader()
         End Get
     End Property
@@ -449,9 +448,8 @@ Partial Public Class DataConnection
 
     ''' <summary>
     ''' Returns the payslip data for a single payment, with its employee and payroll name joined in.
-    ''' eID is a paymentID here.
     ''' </summary>
-    Private ReadOnly Property PayslipRec(ByVal DB As OleDbConnection, ByVal eID As Long) As OleDbDataReader
+    Private ReadOnly Property PayslipRec(ByVal DB As OleDbConnection, ByVal ppID As Long) As OleDbDataReader
         Get
             Dim command As New OleDbCommand("SELECT employees.employeeID, employees.PaymentToNonInd, employees.Ttl, employees.Fore1, employees.Fore2, employees.Initials, employees.Sur, employees.Address1, employees.Address2, employees.Address3, employees.Address4, employees.UKPostcode, employees.ForeignCountry, " &
                                 "Payrolls.payrollName, Payments.PayFreq, Payments.GrossPay, Payments.TaxDeductedOrRefunded, " &
@@ -462,7 +460,7 @@ Partial Public Class DataConnection
                                 "Payments.UCFPLSTot, Payments.UCFPLSNonTax " &
                                "FROM (Payments INNER JOIN employees ON Payments.employeeID = employees.employeeID) INNER JOIN Payrolls ON employees.payrollID = Payrolls.payrollID " &
                                "WHERE (((Payments.paymentID)=?));", DB)
-            command.Parameters.AddWithValue("[paymentID]", eID)
+            command.Parameters.AddWithValue("[paymentID]", ppID)
             PayslipRec = command.ExecuteReader()
         End Get
     End Property

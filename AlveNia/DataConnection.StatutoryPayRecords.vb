@@ -261,7 +261,6 @@ Partial Public Class DataConnection
         EPTD = 0
         ETTD = 0
         Dim YSD As Date = GetTaxYrStartDate(LD)
-        Dim CYSD As Date = YSD
         ' Last day of the tax year: one year after the start, minus one day.
         Dim YED As Date = YSD.AddYears(1).AddDays(-1)
         Dim BNC As Boolean = False
@@ -285,7 +284,7 @@ Partial Public Class DataConnection
                         WN = GetText(DR, "WeekNo")
                         MN = GetText(DR, "MonthNo")
                     End If
-                    If CYSD <= CDate(GetText(DR, "PmtDate")) Then
+                    If YSD <= CDate(GetText(DR, "PmtDate")) Then
                         EPTD += CDecS(GetText(DR, "TaxablePay"))
                         ETTD += CDecS(GetText(DR, "TaxDeductedOrRefunded"))
                     End If
@@ -301,7 +300,7 @@ Partial Public Class DataConnection
                     Case Else
                         ' P45 figures count only if the leaving date falls on or after the start
                         ' of this tax year.
-                        If CYSD <= CDate(P45LD) Then
+                        If YSD <= CDate(P45LD) Then
                             CPTD += P45TP
                             CTTD += P45TT
                         End If
@@ -309,7 +308,7 @@ Partial Public Class DataConnection
                 If IsDate(PFTDTYD) Then
                     ' PFTD figures count only if their tax-year end date lies within this tax
                     ' year, both ends inclusive.
-                    If CYSD <= CDate(PFTDTYD) AndAlso YED >= CDate(PFTDTYD) Then
+                    If YSD <= CDate(PFTDTYD) AndAlso YED >= CDate(PFTDTYD) Then
                         CPTD += PFTDG
                         CTTD += PFTDT
                         EPTD += PFTDG

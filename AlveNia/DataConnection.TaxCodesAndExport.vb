@@ -192,16 +192,16 @@ Partial Public Class DataConnection
                         End If
                     End While
                     Rd.Close()
-                    Dim selectcmdUpdatePay, Amt As OleDb.OleDbCommand
+                    Dim selectcmdUpdatePay, LastDateCmd As OleDb.OleDbCommand
                     ' A connection allows only one open reader at a time, so the per-employee
                     ' queries run only after the employee reader is closed, each reusing Rd in
                     ' turn.
                     For I = 0 To lastcount
                         ' Latest payment date among payments already submitted and not refunded;
                         ' left unset when the employee has none.
-                        Amt = New OleDb.OleDbCommand("SELECT Max(payments.PmtDate) AS MaxOfPmtDate FROM payments GROUP BY payments.employeeID, payments.FPSSubmitted, Payments.Refunded HAVING (((payments.employeeID)=?) AND ((payments.FPSSubmitted)=True)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);", dbConnection)
-                        Amt.Parameters.AddWithValue("[EmployeeID]", RPD(I).EmployeeID)
-                        Rd = Amt.ExecuteReader()
+                        LastDateCmd = New OleDb.OleDbCommand("SELECT Max(payments.PmtDate) AS MaxOfPmtDate FROM payments GROUP BY payments.employeeID, payments.FPSSubmitted, Payments.Refunded HAVING (((payments.employeeID)=?) AND ((payments.FPSSubmitted)=True)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);", dbConnection)
+                        LastDateCmd.Parameters.AddWithValue("[EmployeeID]", RPD(I).EmployeeID)
+                        Rd = LastDateCmd.ExecuteReader()
                         If Rd.Read() Then
                             RPD(I).LastPaymentDate = GetText(Rd, "MaxOfPmtDate")
                         End If
@@ -218,8 +218,7 @@ Partial Public Class DataConnection
                             RPD(I).TaxDeducted = GetText(Rd, "TaxDeductedOrRefunded")
                             RPD(I).PayPeriodRef = GetText(Rd, "PayFreq")
                             ' Employee NI is always reported as 0.00 here.
-                            Dim E As Decimal : E = 0
-                            RPD(I).EmployeeNI = Format(E, "0.00")
+                            RPD(I).EmployeeNI = Format(0D, "0.00")
                             RPD(I).NetPayment = GetPay(Rd)
                             RPD(I).Created = True
                             RPD(I).PaymentID = GetText(Rd, "PaymentID")

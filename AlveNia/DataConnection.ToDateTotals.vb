@@ -542,7 +542,7 @@ Partial Public Class DataConnection
                         Ps.GPDesc = GetText(DR, "PayFreq")
                         ' Gross shown excludes the non-tax/non-NIC payment. For example, GrossPay
                         ' 1000 with NonTaxOrNICPmt 50 gives 950.
-                        Ps.GPAmt = CDec(GetDec(DR, "GrossPay")) - CDec(GetDec(DR, "NonTaxOrNICPmt"))
+                        Ps.GPAmt = GetDec(DR, "GrossPay") - GetDec(DR, "NonTaxOrNICPmt")
                         Ps.Stat = CDec(0)
                         Ps.BenefitsTaxedViaPayroll = CDec(0)
                         Ps.NonTaxOrNICPmt = GetDec(DR, "NonTaxOrNICPmt")

@@ -12,9 +12,9 @@ Class SQLBuilder
     Private _Names() As String = Nothing
     Private _Values() As String
     ''' <summary>
-    ''' TriState.True converts to True, so a new builder starts in insert mode.
+    ''' A new builder starts in insert mode.
     ''' </summary>
-    Private _IsInsert As Boolean = TriState.True
+    Private _IsInsert As Boolean = True
 
     Property TableName() As String
         Get

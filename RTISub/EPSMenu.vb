@@ -31,9 +31,7 @@ Public Class EPSMenu
     End Sub
 
     Private Sub NewEPSDoc()
-        Dim x As String = "EPS"
-
-        If RTI.ValidateFolder(x, "New Document") Then
+        If RTI.ValidateFolder("EPS", "New Document") Then
             Me.Cursor = Cursors.WaitCursor
             Refs.Typ = "EPS"
             Refs.NewDoc()

@@ -43,13 +43,12 @@ Public Class EYUMenu
         End If
         If Ref = "" Then
             PTY = tyend.Year
-            PTY = CDecI(tyend.Year.ToString)
         Else
             ' A Ref that matches no list entry leaves the combo unselected, so the default year is
             ' used below.
             PTY = CDecI(Ref)
             If cboTY.SelectedIndex = -1 Then
-                PTY = CDecI(tyend.Year.ToString)
+                PTY = tyend.Year
             End If
         End If
     End Sub

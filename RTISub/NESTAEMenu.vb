@@ -105,9 +105,7 @@ Public Class NESTAEMenu
     End Sub
 
     Private Sub ViewUpdContExc()
-        ' Each panel passes its own key, "NstUpdCnts" here and "NstEnrlWrk" for enrolment, so the
-        ' two exception lists stay apart.
-        RefsUpdConts.ViewExceptions("NstUpdCnts")
+        RefsUpdConts.ViewExceptions(NESTMods.NEST_UpdateContSchedule)
     End Sub
 
     ''' <summary>
@@ -171,7 +169,7 @@ Public Class NESTAEMenu
     End Sub
 
     Private Sub ViewEnrEmpExce()
-        RefsEnrEmp.ViewExceptions("NstEnrlWrk")
+        RefsEnrEmp.ViewExceptions(NESTMods.NEST_EnrolWrkr)
     End Sub
 
     Private Sub EnrEmpNewDocBtn_Click(sender As Object, e As EventArgs) Handles EnrEmpNewDocBtn.Click

@@ -143,8 +143,8 @@ Module NESTMods
         Try
             Select Case Typ
                 Case NEST_UpdateContSchedule
-                    Dim ERef As String = ""
-                    Dim CRef As String = ""
+                    Dim SchRef As String = ""
+                    Dim EmpRef As String = ""
                     ' Nothing assigned to a Decimal is 0, so Amt starts at zero until the reply is
                     ' read.
                     Dim Amt As Decimal = Nothing
@@ -156,13 +156,10 @@ Module NESTMods
                     Dim DueDate As String = ""
                     Dim PaymentSource As String = ""
                     Dim Freq As String = ""
-                    ' GetUpdateContVals takes the employer reference before the schedule
-                    ' reference. So CRef gets the NEST employer reference and ERef the schedule
-                    ' number, and SaveNESTContSchedule receives them in that order.
-                    GetUpdateContVals(file, CRef, ERef, Amt, EPED, EPSD, DueDate, PaymentSource, Freq)
+                    GetUpdateContVals(file, EmpRef, SchRef, Amt, EPED, EPSD, DueDate, PaymentSource, Freq)
                     Dim DCon As New AlveNia.DataConnection(Properties.PayrollsFile, "<payroll-db-key>")
                     DCon.OpenNestDBCon()
-                    DCon.SaveNESTContSchedule(CRef, ERef, Amt, Stat, EPED, EPSD, DueDate, PaymentSource, Freq)
+                    DCon.SaveNESTContSchedule(EmpRef, SchRef, Amt, Stat, EPED, EPSD, DueDate, PaymentSource, Freq)
                     DCon.CloseNestDBCon()
                 Case NEST_GetSetupDetails
 

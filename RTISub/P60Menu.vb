@@ -90,8 +90,7 @@ Public Class P60Menu
     End Sub
 
     Private Sub NewP60Doc()
-        Dim p As String = "DOCS"
-        If RTI.ValidateFolder(p, "New Document") = False Then Exit Sub
+        If RTI.ValidateFolder("DOCS", "New Document") = False Then Exit Sub
 
         Me.Cursor = Cursors.WaitCursor
         ' Typ and UseTaxYearEnd are set before each Refs call so that the action uses the year

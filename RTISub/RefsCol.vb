@@ -1106,7 +1106,6 @@ Public Class RefsCol
         EPS.PRODVER = Properties.PRODVER
         EPS.SetYearFlag = False
         EPS.CurrentTaxYearStartDate = RTI.CurrentTaxYearStartDate
-        Dim IsXML As Boolean = R.IsXML
         EPS.ShowDialog()
         If EPS.Submitted Then
             R.Status = R.DocStatus.Submitted
@@ -1167,7 +1166,7 @@ Public Class RefsCol
                             AEFiles, IORN, IRRN, Properties.PRODNM, Properties.PRODVER, MartXML, _
                             Properties.IsVista, My.Application.AdvSetting.BSSubType = "C", NESTMods.NESTBatchSize, _
                             subIDS, Licensing.LicNo, Licensing.SerNo, Licensing.AppRef, Properties.SERVSTAT = "1", _
-                            Properties.StatServer, Properties.xmlPath, EmpRef, RecFile, "NstUpdCnts", _
+                            Properties.StatServer, Properties.xmlPath, EmpRef, RecFile, NESTMods.NEST_UpdateContSchedule, _
                             AddressOf NESTMods.ProcessNESTFile, IsRA, True, UpdIDS, _
                             AddressOf NESTMods.ProcessExceptions, EEIDS, strErrFile, subFile, EmpName, xLstExceptions, _
                              Properties.UserSettingsFile, R.NESTUpdcontImporter.W1C, R.NESTUpdcontImporter.W2C, R.NESTUpdcontImporter.W4C, _
@@ -1265,7 +1264,7 @@ Public Class RefsCol
                             AEFiles, IORN, IRRN, Properties.PRODNM, Properties.PRODVER, MartXML, _
                             Properties.IsVista, My.Application.AdvSetting.BSSubType = "C", NESTMods.NESTBatchSize, _
                             subIDS, Licensing.LicNo, Licensing.SerNo, Licensing.AppRef, Properties.SERVSTAT = "1", _
-                            Properties.StatServer, Properties.xmlPath, EmpRef, RecFile, "NstEnrlWrk", _
+                            Properties.StatServer, Properties.xmlPath, EmpRef, RecFile, NESTMods.NEST_EnrolWrkr, _
                             AddressOf NESTMods.ProcessNESTFile, IsRA, True, UpdIDS, _
                             AddressOf NESTMods.ProcessExceptions, EEIDS, strErrFile, subFile, EmpName, xLstExceptions, Properties.UserSettingsFile, _
                             Job, JRef, CM1, CM3, CM6, CMA, OM1, OM3, OM6) Then

@@ -990,8 +990,8 @@ Friend Class mainMenu
     End Sub
 
     Private Sub PeriodOfInactivityToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PeriodOfInactivityToolStripMenuItem.Click
-        Dim rpnenr As New reportPOI
-        rpnenr.ShowDialog()
+        Dim rptPOI As New reportPOI
+        rptPOI.ShowDialog()
     End Sub
 
     Private Sub EmploymentAllowanceToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles EmploymentAllowanceToolStripMenuItem.Click

@@ -111,8 +111,7 @@ Public Class reportEA
         Dim RDT As New Date(Year(TDt), Month(TDt), 5)
         If TDt.Day > 19 Then RDT = RDT.AddMonths(1)
 
-        Dim ODt As Date = RDT
-        fs.UseTaxMonth = ODt
+        fs.UseTaxMonth = RDT
         fs.ORTaxMonth = True
 
         fs.ValidateIRMark = True
@@ -139,19 +138,18 @@ Public Class reportEA
         Dim RDT As New Date(Year(TDt), Month(TDt), 5)
         If TDt.Day > 19 Then RDT = RDT.AddMonths(1)
 
-        Dim ODt As Date = RDT
         Dim D(lvRpt.CheckedItems.Count - 1) As String, R(lvRpt.CheckedItems.Count - 1) As String
         For P As Integer = 0 To lvRpt.CheckedItems.Count - 1
             Dim SB As New Text.StringBuilder
 
             '" Name, PRID, Submission date, period, genMet, genMet2, area, Y/N "
-            SB.AppendFormat("{0},{1},{2},{3},{4},{5},{6},{7}", lvRpt.CheckedItems(P).Text, lvRpt.CheckedItems(P).Tag, VELROLIXDataClasses.GlobalProcs.FormatXD(ODt), TaxMonth(ODt), "", "", "", "Yes")
+            SB.AppendFormat("{0},{1},{2},{3},{4},{5},{6},{7}", lvRpt.CheckedItems(P).Text, lvRpt.CheckedItems(P).Tag, VELROLIXDataClasses.GlobalProcs.FormatXD(RDT), TaxMonth(RDT), "", "", "", "Yes")
             D(P) = SB.ToString
             ' R runs parallel to D, so index P refers to the same scheme in both arrays.
             R(P) = lvRpt.CheckedItems(P).SubItems(1).Text
         Next
 
-        Dim tR As New RefsCol.Ref("TMP", ODt.Year)
+        Dim tR As New RefsCol.Ref("TMP", RDT.Year)
         With tR
             .Type = "EPS"
             .EPSImporter = New ElriLor.cEPSBulkImport(My.Application.DataCon)
@@ -183,7 +181,6 @@ Public Class reportEA
             .PRODVER = Properties.PRODVER
             .SetYearFlag = False
             .CurrentTaxYearStartDate = CurrentTaxYearStartDate
-            Dim M As Boolean = R.IsXML
             ' The bulk run marks Employment Allowance as claimed, in the same way the single path
             ' does.
             .SetEAClaimed = True

@@ -150,11 +150,11 @@ Public Class reportPOI
     End Sub
 
     Private Sub SubEPS(ByVal R As RefsCol.Ref)
-        Dim dfsf As New ElriLor.MEPS
-        dfsf.ReqPwd = My.Application.AdvSetting.ReqSenderPassword
-        dfsf.ReqSndrID = My.Application.AdvSetting.ReqSenderID
-        dfsf.ExtImporter = R.EPSImporter
-        With dfsf
+        Dim MEPSFrm As New ElriLor.MEPS
+        MEPSFrm.ReqPwd = My.Application.AdvSetting.ReqSenderPassword
+        MEPSFrm.ReqSndrID = My.Application.AdvSetting.ReqSenderID
+        MEPSFrm.ExtImporter = R.EPSImporter
+        With MEPSFrm
             .ValidateIRMark = True
             .ValidateFolder = AddressOf RTI.ValidateFolder
             .DataCon = My.Application.DataCon
@@ -176,11 +176,11 @@ Public Class reportPOI
 
         End With
 
-        dfsf.ShowDialog()
+        MEPSFrm.ShowDialog()
 
-        If dfsf.Submitted Then
+        If MEPSFrm.Submitted Then
             R.Status = RefsCol.Ref.DocStatus.Submitted
-            R.RecFile = dfsf.RecFile
+            R.RecFile = MEPSFrm.RecFile
         End If
 
     End Sub

@@ -78,7 +78,7 @@ Namespace My
 
         Public ReadOnly Property FilterIndex(Optional ByVal IncCSV As Boolean = False) As Integer
             Get
-                Dim strRet As Integer
+                Dim Ret As Integer
                 Dim Temp As String
 
 
@@ -92,38 +92,38 @@ Namespace My
                         ' falls back to 1.
                         Select Case Temp
                             Case "XML"
-                                strRet = 3
+                                Ret = 3
                             Case "CSV"
-                                strRet = 2
+                                Ret = 2
                             Case Else
-                                strRet = 1
+                                Ret = 1
                         End Select
                     Else
                         If Temp = "CSV" Then
-                            strRet = 2
+                            Ret = 2
                         Else
-                            strRet = 1
+                            Ret = 1
                         End If
                     End If
                 Else
                     ' Without the CSV pair, xml moves up to index 2.
                     If Me.AllowXML Then
                         If Temp = "XML" Then
-                            strRet = 2
+                            Ret = 2
                         Else
-                            strRet = 1
+                            Ret = 1
                         End If
                     Else
-                        strRet = 1
+                        Ret = 1
                     End If
                 End If
-                Return strRet
+                Return Ret
             End Get
         End Property
 
         Public ReadOnly Property FilterIndexNoXML(Optional ByVal IncCSV As Boolean = False) As Integer
             Get
-                Dim strRet As Integer
+                Dim Ret As Integer
                 Dim Temp As String
 
 
@@ -131,14 +131,14 @@ Namespace My
 
                 If IncCSV = True Then
                     If Temp = "CSV" Then
-                        strRet = 2
+                        Ret = 2
                     Else
-                        strRet = 1
+                        Ret = 1
                     End If
                 Else
-                    strRet = 1
+                    Ret = 1
                 End If
-                Return strRet
+                Return Ret
             End Get
         End Property
 
