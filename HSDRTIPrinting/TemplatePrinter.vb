@@ -73,7 +73,7 @@ Public Class TemplatePrinter
         End If
         Dim T As XElement = XElement.Load(F)
         TName = Name
-        Pages = T.Elements("Page").Select(Function(P) CStr(P.@Caption)).ToList()
+        Pages = T.Elements("Page").Select(Function(P) P.@Caption).ToList()
         Fields = T.Elements("Field").ToList()
         OffX = CSng(XOffSet) : OffY = CSng(YOffSet)
         Return Pages.Count > 0
@@ -90,7 +90,7 @@ Public Class TemplatePrinter
     ''' <summary>Document Index of the single document begun by SingleDocPrintP45Init.</summary>
     Public Sub SingleDocPrintP45(ByVal Index As Long, ByVal ParamArray Values() As Object)
         Docs(CInt(Index)) = Values2Fields(P45Names, Values)
-        Step1()
+        StepProgress()
     End Sub
 
     Public Sub SingleDocPrintP45End()
@@ -107,7 +107,7 @@ Public Class TemplatePrinter
 
     Public Sub SingleDocPrintP60(ByVal Index As Long, ByVal ParamArray Values() As Object)
         Docs(CInt(Index)) = Values2Fields(P60Names, Values)
-        Step1()
+        StepProgress()
     End Sub
 
     Public Sub SingleDocPrintP60End()
@@ -134,7 +134,7 @@ Public Class TemplatePrinter
         Docs = New List(Of Dictionary(Of String, String)) From {Values2Fields(Names, Values)}
         Doc.DocumentName = Trim(TName & " " & Docs(0)("Surname") & " " & Docs(0)("Forename"))
         Output()
-        Step1()
+        StepProgress()
     End Sub
 
     Private Function Values2Fields(ByVal Names() As String, ByVal Values() As Object) As Dictionary(Of String, String)
@@ -147,7 +147,7 @@ Public Class TemplatePrinter
         Return D
     End Function
 
-    Private Sub Step1()
+    Private Sub StepProgress()
         If PBar IsNot Nothing AndAlso PBar.Value < PBar.Maximum Then PBar.Value += 1 : Application.DoEvents()
     End Sub
 

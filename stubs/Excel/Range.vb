@@ -236,12 +236,12 @@ Namespace Microsoft.Office.Interop.Excel
             For Each Cl As ICell In ExistingCells()
                 Dim Orig As ICellStyle = Cl.CellStyle
                 Cl.CellStyle = DerivedStyle(Orig, "B" & B, Sub(S)
-                                                                Dim OF1 As IFont = Orig.GetFont(WS.WB.Book)
+                                                                Dim OrigFont As IFont = Orig.GetFont(WS.WB.Book)
                                                                 Dim NF As IFont = WS.WB.Book.CreateFont()
-                                                                NF.FontName = OF1.FontName
-                                                                NF.FontHeightInPoints = OF1.FontHeightInPoints
-                                                                NF.IsItalic = OF1.IsItalic
-                                                                NF.Color = OF1.Color
+                                                                NF.FontName = OrigFont.FontName
+                                                                NF.FontHeightInPoints = OrigFont.FontHeightInPoints
+                                                                NF.IsItalic = OrigFont.IsItalic
+                                                                NF.Color = OrigFont.Color
                                                                 NF.IsBold = B
                                                                 S.SetFont(NF)
                                                             End Sub)

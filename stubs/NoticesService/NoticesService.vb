@@ -49,7 +49,7 @@ Public Module NoticesService
             Try
                 Ans = Handle(New StreamReader(Ctx.Request.InputStream, Text.Encoding.UTF8).ReadToEnd(), DataFolder)
             Catch ex As Exception
-                Ctx.Response.StatusCode = 500
+                Ctx.Response.StatusCode = CInt(HttpStatusCode.InternalServerError)
                 Ans = Envelope("<soap:Fault><faultcode>soap:Client</faultcode><faultstring>" & Global.System.Security.SecurityElement.Escape(ex.Message) & "</faultstring></soap:Fault>")
             End Try
             Dim B() As Byte = Text.Encoding.UTF8.GetBytes(Ans)

@@ -132,7 +132,7 @@ Public Class EPSFormTests
         Assert.Equal("25-26", V("r:RelatedTaxYear"))
         ' The mark the form's file carries is the one its Body gives, as the gateway works it out.
         Dim Sent As String = ""
-        Dim Calc As String = Gateway.Gateway.IRmark(CType(Doc.GetElementsByTagName("Body", "http://www.govtalk.gov.uk/CM/envelope")(0), XmlElement), Sent)
+        Dim Calc As String = Gateway.Gateway.IRmark(CType(Doc.GetElementsByTagName("Body", Gateway.Gateway.GT)(0), XmlElement), Sent)
         Assert.NotEqual("", Sent)
         Assert.Equal(Calc, Sent)
         Assert.True(F.SubFileBtn.Enabled AndAlso F.ViewFileBtn.Enabled)

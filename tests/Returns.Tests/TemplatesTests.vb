@@ -48,7 +48,7 @@ Public Class TemplatesTests
     End Function
 
     ''' <summary>Two rows typed under the workbook's headings, dates as date cells, and saved, as the user does in Excel.</summary>
-    Private Shared Sub Type(ByVal F As String, ByVal Rows As Dictionary(Of String, String()))
+    Private Shared Sub TypeRows(ByVal F As String, ByVal Rows As Dictionary(Of String, String()))
         Dim XL As New Microsoft.Office.Interop.Excel.Application
         Dim WB As Microsoft.Office.Interop.Excel.Workbook = XL.Workbooks.Open(F)
         Dim WS As Microsoft.Office.Interop.Excel.Worksheet = WB.Worksheets(1)
@@ -120,7 +120,7 @@ Public Class TemplatesTests
             {"NILetter 1", {"A", "A"}}, {"Gross Earnings For NICs In Period 1", {"3000.00", "2000.00"}}, {"Gross Earnings For NICs YTD 1", {"9000.00", "6000.00"}},
             {"LEL YTD 1", {"1599.00", "1599.00"}}, {"LEL to PT YTD 1", {"1449.00", "1449.00"}}, {"PT to UEL YTD 1", {"5952.00", "2952.00"}},
             {"Total NIC 1", {"300.00", "200.00"}}, {"Total NIC To Date 1", {"900.00", "600.00"}}, {"Employee Conts 1", {"200.00", "100.00"}}, {"Employee Conts To Date 1", {"600.00", "300.00"}}}
-        Type(F, Rows)
+        TypeRows(F, Rows)
         Main.GetType().GetField("optTaxYear").SetValue(Main, 2026)
         ' Import File as it takes the workbook chosen in its file dialog. The dialog is left out: it
         ' would keep this test's folder, deleted afterwards, as the last folder of the next dialogs.
