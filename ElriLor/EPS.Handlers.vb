@@ -30,7 +30,7 @@ Partial Public Class EPS
         End If
     End Sub
 
-    Private Sub findPName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIncCeased.CheckedChanged
         PopLV()
     End Sub
 

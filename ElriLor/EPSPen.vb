@@ -49,14 +49,14 @@ Partial Public Class EPSPen
     Private Function validTaxMonth() As Boolean
         Dim RV As Boolean = False
         Dim S As String = ""
-        Dim TYSD As Date = New DateTime(2014, 4, 5)
+        Dim TYED As Date = New DateTime(2014, 4, 5)
         If opt2122.Checked Then
-            TYSD = New DateTime(2022, 4, 5)
+            TYED = New DateTime(2022, 4, 5)
         End If
         If opt2021.Checked Then
-            TYSD = New DateTime(2021, 4, 5)
+            TYED = New DateTime(2021, 4, 5)
         End If
-        If Not Validation.validTaxMonth(MonthNo.Text, S, TYSD) Then
+        If Not Validation.validTaxMonth(MonthNo.Text, S, TYED) Then
             MsgBox(S, MsgBoxStyle.Exclamation, "Invalid Value")
         Else
             RV = True
@@ -441,11 +441,11 @@ Partial Public Class EPSPen
 
         Dim EPSimp As cEPSImport
         Try
-            Dim DateFrom2013 As Date = #4/6/2020#
-            Dim DateTo2014 As Date = #4/5/2021#
+            Dim TaxYearFrom As Date = #4/6/2020#
+            Dim TaxYearTo As Date = #4/5/2021#
             If opt2122.Checked Then
-                DateFrom2013 = #4/6/2021#
-                DateTo2014 = #4/5/2022#
+                TaxYearFrom = #4/6/2021#
+                TaxYearTo = #4/5/2022#
             End If
             If DecAndQuests() Then
 
@@ -456,8 +456,8 @@ Partial Public Class EPSPen
                     ElseIf Not System.Text.RegularExpressions.Regex.IsMatch(rdYear.Text, "^2[0-9]{3}|[0-9]{1,2}$") Then
                         MsgBox("Please enter a [Tax Month End Date].", MsgBoxStyle.Exclamation, "   Invalid Value")
                         rdYear.Focus()
-                    ElseIf (RetDateDate < DateFrom2013) OrElse
-                           (RetDateDate > DateTo2014) Then
+                    ElseIf (RetDateDate < TaxYearFrom) OrElse
+                           (RetDateDate > TaxYearTo) Then
                         MsgBox("Please enter a [Tax Month End Date] that is within the selected tax year.", MsgBoxStyle.Exclamation, "   Invalid Value")
                     ElseIf RetDateDate < #4/6/2013# Then
                         MsgBox("Please enter a [Tax Month End Date] that is after the 5th April 2013.", MsgBoxStyle.Exclamation, "   Invalid Value")
@@ -486,9 +486,9 @@ Partial Public Class EPSPen
                                 EPSimp.NextFileName = NextFileName
                                 EPSimp.LoadPRData = LoadPRData
                                 ' The calendar year in which the selected tax year ends.
-                                EPSimp.UseTaxYearEnd = DateTo2014.Year
+                                EPSimp.UseTaxYearEnd = TaxYearTo.Year
                                 EPSimp.PB = Prog
-                                EPSimp.SetRTY(DateTo2014.Year)
+                                EPSimp.SetRTY(TaxYearTo.Year)
                                 EPSimp.BecauseSchemeCeased = chkSC.CheckState > 0
                                 EPSimp.ForYear = chkFFY.CheckState > 0
                                 EPSimp.DateSchemeCeased = ceasedDate.Text
@@ -874,7 +874,7 @@ Partial Public Class EPSPen
                 SPD = Mid(TB.Text, 1, DP - 1)
                 DPD = Mid(TB.Text, DP + 1)
             Else
-                SPD = CStr(TB.Text)
+                SPD = TB.Text
                 DPD = ""
             End If
             If DPD = "" Then
@@ -930,11 +930,11 @@ Partial Public Class EPSPen
     Private Function ValidDateSC() As Boolean
         Dim RV As Boolean = False
 
-        Dim DateFrom2013 As Date = #4/6/2020#
-        Dim DateTo2014 As Date = #4/5/2021#
+        Dim TaxYearFrom As Date = #4/6/2020#
+        Dim TaxYearTo As Date = #4/5/2021#
         If opt2122.Checked Then
-            DateFrom2013 = #4/6/2021#
-            DateTo2014 = #4/5/2022#
+            TaxYearFrom = #4/6/2021#
+            TaxYearTo = #4/5/2022#
         End If
 
 
@@ -955,8 +955,8 @@ Partial Public Class EPSPen
         End If
 
         If chkSC.Checked Then
-            If (CDate(ceasedDate.Text) < DateFrom2013) Or
-               (CDate(ceasedDate.Text) > DateTo2014) Then
+            If (CDate(ceasedDate.Text) < TaxYearFrom) Or
+               (CDate(ceasedDate.Text) > TaxYearTo) Then
                 MsgBox("The [Date Scheme Ceased] must be in the selected tax year.", MsgBoxStyle.Exclamation, "   Invalid Value")
                 ceasedDate.Focus()
                 Exit Function
@@ -977,11 +977,11 @@ Partial Public Class EPSPen
     Private Function ValidNPD() As Boolean
         Dim RV As Boolean = False
 
-        Dim DateFrom2013 As Date = #4/6/2020#
-        Dim DateTo2014 As Date = #4/5/2021#
+        Dim TaxYearFrom As Date = #4/6/2020#
+        Dim TaxYearTo As Date = #4/5/2021#
         If opt2122.Checked Then
-            DateFrom2013 = #4/6/2021#
-            DateTo2014 = #4/5/2022#
+            TaxYearFrom = #4/6/2021#
+            TaxYearTo = #4/5/2022#
         End If
 
 
@@ -1003,14 +1003,14 @@ Partial Public Class EPSPen
             ElseIf Not IsDate(NPFPTDISO) Then
                 MsgBox("Please enter a valid [No Payment Made To Date] value.", MsgBoxStyle.Exclamation, "   Invalid Value")
                 NPFPTDMonth.Focus()
-            ElseIf NPFPFDDate < DateFrom2013 Then
-                MsgBox("Please make sure that the [No Payment Made From Date] is after 5th April " & CStr(Year(DateFrom2013)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
+            ElseIf NPFPFDDate < TaxYearFrom Then
+                MsgBox("Please make sure that the [No Payment Made From Date] is after 5th April " & CStr(Year(TaxYearFrom)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
                 NPFPFDMonth.Focus()
-            ElseIf NPFPTDDate < DateFrom2013 Then
-                MsgBox("Please make sure that the [No Payment Made To Date] is after 5th April " & CStr(Year(DateFrom2013)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
+            ElseIf NPFPTDDate < TaxYearFrom Then
+                MsgBox("Please make sure that the [No Payment Made To Date] is after 5th April " & CStr(Year(TaxYearFrom)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
                 NPFPTDMonth.Focus()
-            ElseIf NPFPTDDate > DateTo2014 Then
-                MsgBox("Please make sure that the [No Payment Made To Date] is on or before 5th April " & CStr(Year(DateTo2014)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
+            ElseIf NPFPTDDate > TaxYearTo Then
+                MsgBox("Please make sure that the [No Payment Made To Date] is on or before 5th April " & CStr(Year(TaxYearTo)) & ".", MsgBoxStyle.Exclamation, "   Invalid Values")
                 NPFPTDMonth.Focus()
             ElseIf NPFPFDDate > CurrentTaxMonthEnd Then
                 MsgBox("Please make sure that the [No Payment Made From Date] is before the end of the current tax month.", MsgBoxStyle.Exclamation, "   Invalid Values")
@@ -1446,7 +1446,7 @@ Partial Public Class EPSPen
                 SPD = Mid(S, 1, DP - 1)
                 DPD = Mid(S, DP + 1)
             Else
-                SPD = CStr(S)
+                SPD = S
                 DPD = ""
             End If
             If DPD = "" Then

@@ -7,9 +7,9 @@ Module EPSValidation
     ''' </summary>
     Private ReadOnly Property CurrentTaxMonthEnd As Date
         Get
-            Dim TMED As Date = Now.Date
-            Dim E As Date = New Date(TMED.Year, TMED.Month, 5)
-            If E < TMED Then E = E.AddMonths(1)
+            Dim Tdy As Date = Now.Date
+            Dim E As Date = New Date(Tdy.Year, Tdy.Month, 5)
+            If E < Tdy Then E = E.AddMonths(1)
             Return E
         End Get
     End Property
@@ -19,9 +19,9 @@ Module EPSValidation
     ''' </summary>
     Public ReadOnly Property NextTaxMonth2 As Date '0:00 6th
         Get
-            Dim TMSD As Date = Now.Date
-            Dim S As Date = New Date(TMSD.Year, TMSD.Month, 6)
-            If S <= TMSD Then S = S.AddMonths(1)
+            Dim Tdy As Date = Now.Date
+            Dim S As Date = New Date(Tdy.Year, Tdy.Month, 6)
+            If S <= Tdy Then S = S.AddMonths(1)
             Return S
         End Get
     End Property

@@ -143,7 +143,7 @@ Public Class EXB
         DeleteSubmissions.DeleteFile(EXBFldr, XMLFile)
     End Sub
 
-    Private Sub FPS_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub EXB_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         PopLV()
         ' A preset payroll ID locks the selection so the user cannot switch schemes.
         If AutosetPR > -1 Then
@@ -175,9 +175,8 @@ Public Class EXB
     Private Sub GFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles GFileBtn.Click
         Dim tCur As Cursor = Cursor
         Cursor = Cursors.WaitCursor
-        ' 0 and 1 convert to False and True. Close is disabled too, so the form cannot close
-        ' mid-generation.
-        EnableBtns(0)
+        ' Close is disabled too, so the form cannot close mid-generation.
+        EnableBtns(False)
         ExtGFile()
 
         ' Shrinks the form back below the buttons to hide the progress area: 115 + 25 + 48 = 188.
@@ -186,7 +185,7 @@ Public Class EXB
         lblGenPB.Text = ""
         ' Lets the cleared label repaint before the buttons come back.
         Application.DoEvents()
-        EnableBtns(1)
+        EnableBtns(True)
         Cursor = tCur
     End Sub
 
@@ -256,7 +255,7 @@ Public Class EXB
             ExtImporter.PB = Prog
             ExtImporter.SetRTY(RelatedTaxYEar)
             RC = CInt(ExtImporter.RC)
-            GenFiles = ExtImporter.GenerateFile(CInt(GetItemData(lstPayroll, lstPayroll.SelectedIndex)), RC, XMLConts)
+            GenFiles = ExtImporter.GenerateFile(GetItemData(lstPayroll, lstPayroll.SelectedIndex), RC, XMLConts)
 
             ' Nothing means generation produced no files. View and Submit stay disabled and the
             ' previous GenIRMark and similar arrays are kept.
@@ -427,7 +426,7 @@ Public Class EXB
 
     End Sub
 
-    Private Sub findPName_TextChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
         PopLV()
     End Sub
 

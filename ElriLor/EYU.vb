@@ -14,13 +14,13 @@ Public Partial Class EYU
             ' Tax years ending 2014 or later use the Generate/View/Submit/Close flow. Earlier
             ' years show only Submit/Cancel, and Submit generates and sends in one step through
             ' ExtGFile.
-            Dim vbVar As Boolean = value >= 2014
-            OkBtn.Visible = Not vbVar
-            CancelBtn.Visible = Not vbVar
-            GFileBtn.Visible = vbVar
-            ViewFileBtn.Visible = vbVar
-            SubFileBtn.Visible = vbVar
-            CloseBtn.Visible = vbVar
+            Dim UseGenerateFlow As Boolean = value >= 2014
+            OkBtn.Visible = Not UseGenerateFlow
+            CancelBtn.Visible = Not UseGenerateFlow
+            GFileBtn.Visible = UseGenerateFlow
+            ViewFileBtn.Visible = UseGenerateFlow
+            SubFileBtn.Visible = UseGenerateFlow
+            CloseBtn.Visible = UseGenerateFlow
         End Set
     End Property
     Public Property AppDataPath As String
@@ -357,8 +357,8 @@ Local_Error:
         ' Buttons are disabled during generation so it cannot be started twice or mixed with view
         ' or submit. Their earlier states are kept for restoring.
         GFileBtn.Enabled = False
-        Dim vbVar As Boolean = ViewFileBtn.Enabled
-        Dim vbVar1 As Boolean = SubFileBtn.Enabled
+        Dim Oldvfb As Boolean = ViewFileBtn.Enabled
+        Dim Oldsfb As Boolean = SubFileBtn.Enabled
         ViewFileBtn.Enabled = False
         SubFileBtn.Enabled = False
         Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -370,10 +370,10 @@ Local_Error:
         ' Only states that generation did not set are restored. A failed regeneration leaves View
         ' and Submit as they were before the click, and a successful one keeps its own settings.
         If ViewFileBtn.Enabled = False Then
-            ViewFileBtn.Enabled = vbVar
+            ViewFileBtn.Enabled = Oldvfb
         End If
         If SubFileBtn.Enabled = False Then
-            SubFileBtn.Enabled = vbVar1
+            SubFileBtn.Enabled = Oldsfb
         End If
     End Sub
     Private Sub ViewFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewFileBtn.Click
@@ -456,15 +456,15 @@ Local_Error:
             SubFileBtn.Enabled = False
         End If
     End Sub
-    Private Sub findPName_TextChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
         Call PopLV()
     End Sub
     Private Sub PopLV()
         ' The fourth argument is the inverse of the checkbox. A checked box passes False so that
         ' ceased schemes are listed.
-        Dim Ceased As Boolean = True
-        If chkIncCeased.Checked Then Ceased = False
-        Call DataCon.PopulatePRLst(lstPayroll, "", "", Ceased, True)
+        Dim ExclCeased As Boolean = True
+        If chkIncCeased.Checked Then ExclCeased = False
+        Call DataCon.PopulatePRLst(lstPayroll, "", "", ExclCeased, True)
     End Sub
     Private Sub FindBtn_Click(sender As Object, e As EventArgs) Handles FindBtn.Click
         Dim SelPayroll As SelectPayroll

@@ -1748,13 +1748,13 @@ Public Class EYUWizard
       frm.CPTtoUEL.Visible = True
       frm.APTtoUEL.Visible = True
 
-      Dim ClNo As Integer = frm.PGE.Top
-      ClNo = SetTBTops(ClNo, frm.lblGE, frm.PGE, frm.CGE, frm.AGE)
-      ClNo = SetTBTops(ClNo, frm.lbltoLEL, frm.PtoLEL, frm.CtoLEL, frm.AtoLEL)
-      ClNo = SetTBTops(ClNo, frm.lblAboveLEL, frm.PAboveLEL, frm.CAboveLEL, frm.AAboveLEL)
-      ClNo = SetTBTops(ClNo, frm.lblPTtoUEL, frm.PPTtoUEL, frm.CPTtoUEL, frm.APTtoUEL)
-      ClNo = SetTBTops(ClNo, frm.lblEmperNI, frm.PEmperNI, frm.CEmperNI, frm.AEmperNI)
-      ClNo = SetTBTops(ClNo, frm.lblEmpeeNI, frm.PEmpeeNI, frm.CEmpeeNI, frm.AEmpeeNI)
+      Dim NextTop As Integer = frm.PGE.Top
+      NextTop = SetTBTops(NextTop, frm.lblGE, frm.PGE, frm.CGE, frm.AGE)
+      NextTop = SetTBTops(NextTop, frm.lbltoLEL, frm.PtoLEL, frm.CtoLEL, frm.AtoLEL)
+      NextTop = SetTBTops(NextTop, frm.lblAboveLEL, frm.PAboveLEL, frm.CAboveLEL, frm.AAboveLEL)
+      NextTop = SetTBTops(NextTop, frm.lblPTtoUEL, frm.PPTtoUEL, frm.CPTtoUEL, frm.APTtoUEL)
+      NextTop = SetTBTops(NextTop, frm.lblEmperNI, frm.PEmperNI, frm.CEmperNI, frm.AEmperNI)
+      NextTop = SetTBTops(NextTop, frm.lblEmpeeNI, frm.PEmpeeNI, frm.CEmpeeNI, frm.AEmpeeNI)
     Else
       frm.SCON.Visible = True
       frm.lblSCON.Visible = True
@@ -1772,14 +1772,14 @@ Public Class EYUWizard
       frm.CPTtoUEL.Visible = False
       frm.APTtoUEL.Visible = False
 
-      Dim ClNo As Integer = frm.PGE.Top
-      ClNo = SetTBTops(ClNo, frm.lblGE, frm.PGE, frm.CGE, frm.AGE)
-      ClNo = SetTBTops(ClNo, frm.lbltoLEL, frm.PtoLEL, frm.CtoLEL, frm.AtoLEL)
-      ClNo = SetTBTops(ClNo, frm.lblAboveLEL, frm.PAboveLEL, frm.CAboveLEL, frm.AAboveLEL)
-      ClNo = SetTBTops(ClNo, frm.lblPTtoUAP, frm.PPTtoUAP, frm.CPTtoUAP, frm.APTtoUAP)
-      ClNo = SetTBTops(ClNo, frm.lblUAPtoUEL, frm.PUAPtoUEL, frm.CUAPtoUEL, frm.AUAPtoUEL)
-      ClNo = SetTBTops(ClNo, frm.lblEmperNI, frm.PEmperNI, frm.CEmperNI, frm.AEmperNI)
-      ClNo = SetTBTops(ClNo, frm.lblEmpeeNI, frm.PEmpeeNI, frm.CEmpeeNI, frm.AEmpeeNI)
+      Dim NextTop As Integer = frm.PGE.Top
+      NextTop = SetTBTops(NextTop, frm.lblGE, frm.PGE, frm.CGE, frm.AGE)
+      NextTop = SetTBTops(NextTop, frm.lbltoLEL, frm.PtoLEL, frm.CtoLEL, frm.AtoLEL)
+      NextTop = SetTBTops(NextTop, frm.lblAboveLEL, frm.PAboveLEL, frm.CAboveLEL, frm.AAboveLEL)
+      NextTop = SetTBTops(NextTop, frm.lblPTtoUAP, frm.PPTtoUAP, frm.CPTtoUAP, frm.APTtoUAP)
+      NextTop = SetTBTops(NextTop, frm.lblUAPtoUEL, frm.PUAPtoUEL, frm.CUAPtoUEL, frm.AUAPtoUEL)
+      NextTop = SetTBTops(NextTop, frm.lblEmperNI, frm.PEmperNI, frm.CEmperNI, frm.AEmperNI)
+      NextTop = SetTBTops(NextTop, frm.lblEmpeeNI, frm.PEmpeeNI, frm.CEmpeeNI, frm.AEmpeeNI)
     End If
 
     With m_Data.NIL(NICPage - 1)

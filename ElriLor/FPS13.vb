@@ -299,7 +299,7 @@ L0:
             Else
                 ' For imported data, viewing is offered only below the FPS_COMPRESS record count
                 ' and only when the output was not split.
-                Return CInt(RC) < Constants.FPS_COMPRESS And Not ExtImporter.HasSplitFile(False)
+                Return RC < Constants.FPS_COMPRESS And Not ExtImporter.HasSplitFile(False)
             End If
         End Get
     End Property
@@ -452,7 +452,7 @@ L0:
                 ' records, and only when CompressFiles reports success. Regeneration changes the
                 ' files, so GenIRMark is re-read from the importer before any IRmark check. If
                 ' regeneration throws, proceed stays False and nothing is submitted.
-                If (ExtImporter.HasSplitFile(False) Or RC < 5000) AndAlso CompressFiles(FPSFolder, XMLFile) Then
+                If (ExtImporter.HasSplitFile(False) Or RC < FPS_COMPRESS) AndAlso CompressFiles(FPSFolder, XMLFile) Then
                     lblGenPB.Text = "Compressing File"
                     Me.Height = GenPB.Top + GenPB.Height + 48
                     GenPB.Value = 0
@@ -645,7 +645,7 @@ L0:
     Private Sub ClearSubmitted(ByVal CorrID As String, ByVal ID As String)
         If SetSub Then ExtImporter.ClearSubmitted(ID)
     End Sub
-    Private Sub findPName_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkIncCeased.CheckedChanged
         PopLV()
     End Sub
     Private Sub PopLV()

@@ -222,8 +222,6 @@ Close_Form:
     Private Sub EnabOpts()
 
         EnabTB(ceasedDate, chkSC.Checked)
-        Dim ESC As Boolean = chkSC.Checked
-        Dim FFY As Boolean = chkFFY.Checked
 
     End Sub
     Private Sub ceasedDate_KeyPress(sender As Object, e As KeyPressEventArgs) Handles ceasedDate.KeyPress
@@ -271,7 +269,7 @@ Close_Form:
         End If
 
     End Sub
-    Private Sub findPName_TextChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(sender As Object, e As EventArgs) Handles chkIncCeased.CheckedChanged
         PopLV()
     End Sub
 

@@ -84,8 +84,7 @@ Module ImportXML
 
         ' Closing tags need their own pattern because the opening-tag pattern cannot match past a
         ' "/". Values containing a quote, ">" or "=" are left untouched.
-        Dim Ret As String = Regex.Replace(Regex.Replace(Regex.Replace(Regex.Replace(Regex.Replace(Orig, " xmlns:[^"">=]*=""[^"">=]*""", ""), " xmlns=""[^"">=]*""", ""), "<[^/ ="">]*:", "<"), "</[^/ ="">]*:", "</"), " [^</>= ""]*:[^"">=]*=""[^"">=]*""", "")
-        Return Ret
+        Return Regex.Replace(Regex.Replace(Regex.Replace(Regex.Replace(Regex.Replace(Orig, " xmlns:[^"">=]*=""[^"">=]*""", ""), " xmlns=""[^"">=]*""", ""), "<[^/ ="">]*:", "<"), "</[^/ ="">]*:", "</"), " [^</>= ""]*:[^"">=]*=""[^"">=]*""", "")
     End Function
 
 

@@ -247,9 +247,9 @@ Partial Public Class MEPS
         ' F holds one row index per selected payroll, so an upper bound above 0 means more than
         ' one file was generated.
         If UBound(F) > 0 Then
-            MsgBox("The EPS files were successfully generated and are now ready to view or submit.", 64, "Generate File")
+            MsgBox("The EPS files were successfully generated and are now ready to view or submit.", MsgBoxStyle.Information, "Generate File")
         Else
-            MsgBox("The EPS file was successfully generated and is now ready to view or submit.", 64, "Generate File")
+            MsgBox("The EPS file was successfully generated and is now ready to view or submit.", MsgBoxStyle.Information, "Generate File")
         End If
         Exit Sub
 ERROR_TITLE:
@@ -284,10 +284,10 @@ ERROR_TITLE:
             Dim SubmitRV() As Boolean = Nothing
             Dim SubRV() As Misc.lvSubRVTyp = Nothing
             Dim SubRVCount As Integer = 0
-            Dim UseRandVollNo As Boolean = Misc.ValidateIRMarks1("EPS", ValidateIRMark, EPSFolder, lvFiltered, SubRV, SubRVCount, New [Delegate].IncFileProg(AddressOf IncPBSubmit), CancelProcess)
+            Dim AllIRMarksOK As Boolean = Misc.ValidateIRMarks1("EPS", ValidateIRMark, EPSFolder, lvFiltered, SubRV, SubRVCount, New [Delegate].IncFileProg(AddressOf IncPBSubmit), CancelProcess)
             ' When this is True, every checked row is submitted. Otherwise only the rows flagged
             ' RV in SubRV are sent, and only if at least one row is flagged.
-            If UseRandVollNo Then
+            If AllIRMarksOK Then
                 ClearMsg("Preparing to submit <CNTR> of " & lvFiltered.CheckedItems.Count & " files")
                 RC = GetSelectedPayrollsData(P2, P, xml, FN, GenIRMark, GenClass, GenMinDt, GenMaxDt, GenOffRef, GenOffNo, Stats)
                 If CancelProcess.IsCancelled Then GoTo Abort_Submit

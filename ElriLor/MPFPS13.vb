@@ -288,7 +288,7 @@ L1:
     Private Sub EnabOpts()
         ' The date box is enabled only while the ceased box is both ticked and enabled, so it
         ' locks with the options after generation.
-        Misc.EnabTB(Me.ceasedDate, CBool(Me.chkSC.Checked And Me.chkSC.Enabled))
+        Misc.EnabTB(Me.ceasedDate, Me.chkSC.Checked And Me.chkSC.Enabled)
     End Sub
     Private Sub SubFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SubFileBtn.Click
         If Me.lvFiltered.CheckedItems.Count = 0 Then MsgBox("Please select at least one of the payrolls", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "   Missing Value") : Exit Sub
@@ -349,7 +349,7 @@ L1:
         Get
             Dim res As Boolean = True
             If Me.chkFFY.Checked Or (Me.chkSC.Checked AndAlso IsDate(Me.ceasedDate.Text)) Then
-                Dim d As New Date(CInt(optRTY), 4, 19)
+                Dim d As New Date(optRTY, 4, 19)
                 If Now.Date > d Then res = False
             End If
             ValidFinalSub = res
@@ -519,9 +519,8 @@ L1:
     End Sub
     Private Sub ceasedDate_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ceasedDate.KeyPress
         Dim KeyAscii As Short = CShort(Asc(e.KeyChar))
-        Dim valKeyAscii As Long = Misc.fNbrD(KeyAscii)
         ' The typed key is replaced by whatever character Misc.fNbrD returns for it.
-        e.KeyChar = Chr(CInt(valKeyAscii))
+        e.KeyChar = Chr(Misc.fNbrD(KeyAscii))
     End Sub
     Private Sub ceasedDate_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ceasedDate.Validated
         If Me.ceasedDate.Text = "" Then Exit Sub

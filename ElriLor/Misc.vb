@@ -316,7 +316,6 @@ Module Misc
         End If
     End Function
     Private Function CalcMonthNo(ByVal Dt As Date, ByVal P As Integer) As Integer
-        Dim TYS As Date = GetTaxYrStartDate(Dt)
         Dim m As Integer = Dt.Month
         ' A tax month runs from the 6th to the 5th. So 5 May gives 5-4=1, 6 May gives 5-3=2, and
         ' 10 January gives -2+12=10.

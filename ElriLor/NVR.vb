@@ -16,7 +16,7 @@ Partial Public Class NVR
     Public ExtImporter As cNVRImport
     Public RecFile() As String = Nothing, Submitted As Boolean = False
     Public ValidateFolder As ValidateFolder, DataCon As DataConnection, ValidSenderDetails As ValidSenderDetails, MoveNVR As MoveNVR
-    Public SubmitStatisticsAlt As VELROLIXSubmitter.Misc.SubmitStatistics, MoveReceipt As VELROLIXSubmitter.Misc.MoveReceipt, NextFileName As NextFileName
+    Public SubmitStatistics As VELROLIXSubmitter.Misc.SubmitStatistics, MoveReceipt As VELROLIXSubmitter.Misc.MoveReceipt, NextFileName As NextFileName
     Public LoadPRData As LoadPRData
     Public ReqPwd As Boolean, ReqSndrID As Boolean
 
@@ -261,7 +261,7 @@ L0:
         cSub.GenOffNo = GenOffNo
         cSub.GenOffRef = GenOffRef
         cSub.Stats = Stats
-        Dim RC1() As Boolean = cSub.HMRCSubmitXMLString(SubmitStatisticsAlt, MoveReceipt, Properties.SubServer, xml, NVRFolder, FN, strOut, "NVR", RecFile, False)
+        Dim RC1() As Boolean = cSub.HMRCSubmitXMLString(SubmitStatistics, MoveReceipt, Properties.SubServer, xml, NVRFolder, FN, strOut, "NVR", RecFile, False)
         ' One successful file is enough to mark the whole submission as sent.
         If Array.Exists(RC1, AddressOf Misc.IsTrue) Then
             Submitted = True
@@ -294,10 +294,9 @@ L0:
         End If
     End Sub
     ''' <summary>
-    ''' Despite its name, this handler runs on the ceased-schemes checkbox and refills the payroll
-    ''' list.
+    ''' Runs on the ceased-schemes checkbox and refills the payroll list.
     ''' </summary>
-    Private Sub findPName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIncCeased.CheckedChanged
+    Private Sub chkIncCeased_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIncCeased.CheckedChanged
         Call PopLV()
     End Sub
     Private Sub PopLV()

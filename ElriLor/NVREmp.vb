@@ -157,7 +157,7 @@ Partial Public Class NVREmp
         ' submission.
         DeleteFile(NVRFolder, XMLFile)
     End Sub
-    Private Sub NVR_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub NVREmp_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Me.retDate.Text = Format(Today, "dd/MM/yyyy")
         Me.DataCon.PopulatePRCB(Me.cboPayroll, True)
         ' Setting the selection fires SelectedIndexChanged, which fills the employee list for that
@@ -255,14 +255,14 @@ L0:
     End Sub
     Private Sub GFileBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GFileBtn.Click
         Dim Curs As Cursor = Me.Cursor
-        Dim z As Boolean
-        Dim y As Boolean
+        Dim SavView As Boolean
+        Dim SavSub As Boolean
 
         ' View and Submit are disabled during generation. Afterwards, any button that generation
         ' did not enable gets its earlier state back.
         Me.GFileBtn.Enabled = False
-        z = Me.ViewFileBtn.Enabled
-        y = Me.SubFileBtn.Enabled
+        SavView = Me.ViewFileBtn.Enabled
+        SavSub = Me.SubFileBtn.Enabled
         Me.ViewFileBtn.Enabled = False
         Me.SubFileBtn.Enabled = False
 
@@ -273,8 +273,8 @@ L0:
         Me.GFileBtn.Enabled = True
         Me.Cursor = Curs
 
-        If Me.ViewFileBtn.Enabled = False Then Me.ViewFileBtn.Enabled = z
-        If Me.SubFileBtn.Enabled = False Then Me.SubFileBtn.Enabled = y
+        If Me.ViewFileBtn.Enabled = False Then Me.ViewFileBtn.Enabled = SavView
+        If Me.SubFileBtn.Enabled = False Then Me.SubFileBtn.Enabled = SavSub
     End Sub
 
     Private Sub ViewFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewFileBtn.Click
@@ -313,7 +313,7 @@ L0:
     Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer)
         Dim Submitter As New VELROLIXSubmitter.cSubmit
         Dim RepTyp As String
-        Dim DelFiles As String() = Nothing
+        Dim RecFiles As String() = Nothing
 
         ' RC appears in the report text, e.g. "No Records: 12".
         RepTyp = "Report Type: NINO Verification Request" & vbNewLine & _
@@ -335,12 +335,12 @@ L0:
         Submitter.GenOffNo = Me.GenOffNo
         Submitter.GenOffRef = Me.GenOffRef
         Submitter.Stats = Me.Stats
-        Dim swRes = Submitter.HMRCSubmitXMLString(Me.SubmitStatistics, Me.MoveReceipt, Properties.SubServer, xml, Me.NVRFolder, FN, RepTyp, "NVR", DelFiles, False)
-        ' A single successful file is enough to mark the form Submitted and to hand DelFiles to
+        Dim swRes = Submitter.HMRCSubmitXMLString(Me.SubmitStatistics, Me.MoveReceipt, Properties.SubServer, xml, Me.NVRFolder, FN, RepTyp, "NVR", RecFiles, False)
+        ' A single successful file is enough to mark the form Submitted and to hand RecFiles to
         ' RecFile.
         If Array.Exists(swRes, AddressOf IsTrue) Then
             Me.Submitted = True
-            Me.RecFile = DelFiles
+            Me.RecFile = RecFiles
         End If
     End Sub
 

@@ -60,11 +60,11 @@ Public Class SelectPayroll
     End Sub
 
     Private Sub PopLV()
-        Dim m_ActiveOnly As Boolean = True
+        Dim ActiveOnly As Boolean = True
 
-        If chkIncCeased.Checked Then m_ActiveOnly = False
+        If chkIncCeased.Checked Then ActiveOnly = False
 
-        m_DataCon.PopulatePRLv(lvPayrolls, findPName.Text, findPRef.Text, m_ActiveOnly, Nothing)
+        m_DataCon.PopulatePRLv(lvPayrolls, findPName.Text, findPRef.Text, ActiveOnly, Nothing)
     End Sub
 
     Private Sub CancelBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CancelBtn.Click

@@ -14,7 +14,7 @@ Module Validation
     End Function
 
     Public Function ValidUTR(S As String, Typ As String, ByRef Msg As String) As Boolean
-        Dim MOD11 As Integer, MOD_RES As Integer, TST As Integer, TDN As Integer
+        Dim MOD_RES As Integer, TST As Integer, TDN As Integer
         Dim WT() As Integer
 
         ValidUTR = True
@@ -27,7 +27,6 @@ Module Validation
                 For TDN = 1 To 9
                     TST += Val(S.Substring(TDN, 1)) * WT(TDN)
                 Next TDN
-                MOD11 = CInt(TST \ 11)
                 MOD_RES = TST Mod 11
                 TST = 11 - MOD_RES
                 If TST > 9 Then TST -= 9
@@ -205,8 +204,7 @@ Module Validation
 
             Dim DT As Date = CDate(S)
             DT = DT.Date
-            Dim CDT As Date = Now
-            CDT = fDT.Date
+            Dim CDT As Date = fDT.Date
             If DT > CDT Then V = False
         End If
         Return V
@@ -235,8 +233,7 @@ Module Validation
 
             Dim DT As Date = CDate(S)
             DT = DT.Date
-            Dim CDT As Date = Now
-            CDT = fDT.Date
+            Dim CDT As Date = fDT.Date
             Dim X As Date = fDT.Date.AddYears(-130)
             If DT <= X Or CDT < DT Then
                 V = False

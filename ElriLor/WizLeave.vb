@@ -69,7 +69,7 @@ Public Class WizLeave
       Return m_Direction
     End Get
   End Property
-  Private Sub WizEmp1_Load( ByVal sender As Object, ByVal e As System.EventArgs ) Handles MyBase.Load
+  Private Sub WizLeave_Load( ByVal sender As Object, ByVal e As System.EventArgs ) Handles MyBase.Load
     fgLoading = True
     ' The lists must be filled before LoadData runs, or the TCPTyp setters it may call find no
     ' items to select.

@@ -91,7 +91,7 @@ Public Class WizNIC
       Return m_Direction
     End Get
   End Property
-  Private Sub WizEmp1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub WizNIC_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     ' The letter list must be bound before LoadData runs, because the NILetter setter can only
     ' select a letter that is already in the combo box. UseTaxYearEnd must therefore be set before
@@ -489,27 +489,27 @@ Public Class WizNIC
   ''' Each row's previous and correct boxes share one handler, so editing either side refreshes that
   ''' row's adjustment. A hand-typed adjustment is overwritten by the next edit to either box.
   ''' </summary>
-  Private Sub TaxPay_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CtoLEL.TextChanged, PtoLEL.TextChanged
+  Private Sub ToLEL_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CtoLEL.TextChanged, PtoLEL.TextChanged
     CalcValues(PtoLEL, CtoLEL, AtoLEL)
   End Sub
 
-  Private Sub TaxDed_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CAboveLEL.TextChanged, PAboveLEL.TextChanged
+  Private Sub AboveLEL_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CAboveLEL.TextChanged, PAboveLEL.TextChanged
     CalcValues(PAboveLEL, CAboveLEL, AAboveLEL)
   End Sub
 
-  Private Sub SLR_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PEmpeeNI.TextChanged, CEmpeeNI.TextChanged
+  Private Sub EmpeeNI_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PEmpeeNI.TextChanged, CEmpeeNI.TextChanged
     CalcValues(PEmpeeNI, CEmpeeNI, AEmpeeNI)
   End Sub
 
-  Private Sub EPCViaNPA_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CUAPtoUEL.TextChanged, PUAPtoUEL.TextChanged
+  Private Sub UAPtoUEL_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CUAPtoUEL.TextChanged, PUAPtoUEL.TextChanged
     CalcValues(PUAPtoUEL, CUAPtoUEL, AUAPtoUEL)
   End Sub
 
-  Private Sub EPCNotNPA_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CEmperNI.TextChanged, PEmperNI.TextChanged
+  Private Sub EmperNI_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CEmperNI.TextChanged, PEmperNI.TextChanged
     CalcValues(PEmperNI, CEmperNI, AEmperNI)
   End Sub
 
-  Private Sub BensTaxed_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CPTtoUAP.TextChanged, PPTtoUAP.TextChanged
+  Private Sub PTtoUAP_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CPTtoUAP.TextChanged, PPTtoUAP.TextChanged
     CalcValues(PPTtoUAP, CPTtoUAP, APTtoUAP)
   End Sub
 

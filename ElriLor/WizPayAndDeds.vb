@@ -68,7 +68,7 @@ Public Class WizPayAndDeds
 
 #Region "Form Events"
 
-  Private Sub WizEmp1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub WizPayAndDeds_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ' fgLoading stops the TextChanged handlers from recalculating adjustments while LoadData fills
     ' the boxes. LoadData must be set before the form is shown, because calling a Nothing delegate
     ' throws.

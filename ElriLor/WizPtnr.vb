@@ -14,7 +14,7 @@ Public Class WizPtnr
             Return m_Direction
         End Get
     End Property
-    Private Sub WizEmp1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub WizPtnr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         fgLoading = True
         ' LoadData is invoked without a Nothing check, so it must be set before the form loads.
         LoadData(Me)

@@ -291,7 +291,7 @@ Public Class WizStarter
         End Get
     End Property
 
-    Private Sub WizEmp1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub WizStarter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' SetVis uses these three gaps to rebuild the layout, so they are measured from the
         ' designer layout before LoadData can trigger it. With the designer values, offsetG = 257
         ' - 101 - 142 = 14 and offSetC = 436 - 173 - 257 = 6.

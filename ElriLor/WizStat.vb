@@ -28,7 +28,7 @@ Public Class WizStat
     Dim m_Direction As EYUWizard.NextStep = EYUWizard.NextStep.Cancelled
 
 
-    Private Sub WizEmp1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub WizStat_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         fgLoading = True
 
         ' LoadData must be assigned before the form is shown, as it is called here without a

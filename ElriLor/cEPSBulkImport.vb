@@ -470,7 +470,7 @@ Public Class cEPSBulkImport
 
     Function ProcessSheet2013(ByVal File As String, Optional ByVal IsXML As Boolean = False, Optional ByVal IsCSV As Boolean = False, _
                               Optional ByVal AddToExist As Boolean = False) As Boolean
-        Dim XMLFile As String
+        Dim CSVFile As String
         Dim RRC As Long
         Dim EmpDetsOK As Boolean
         Dim Rws() As EPSRow
@@ -489,7 +489,7 @@ Public Class cEPSBulkImport
         Else
             InitPB(True)
 
-            XMLFile = ""
+            CSVFile = ""
             RC = 0
             Rws = Nothing
             Es = Nothing
@@ -503,11 +503,11 @@ Public Class cEPSBulkImport
             ' headers assumes the fixed CSVHeaders order. A spreadsheet is first exported to a
             ' temporary CSV, so all three paths then read the same way.
             If IsCSV And CSV_IncHdrs Then
-                LoadCSVColsHdr(File, XMLFile, RRC, CSV_Delimeter, CSV_DataEnc)
+                LoadCSVColsHdr(File, CSVFile, RRC, CSV_Delimeter, CSV_DataEnc)
             ElseIf IsCSV Then
-                LoadCSVExcColsHdr(File, XMLFile, RRC, CSV_Delimeter, CSV_DataEnc)
+                LoadCSVExcColsHdr(File, CSVFile, RRC, CSV_Delimeter, CSV_DataEnc)
             Else
-                LoadSSColsHdr(File, XMLFile, RRC)
+                LoadSSColsHdr(File, CSVFile, RRC)
             End If
 
             IncPB()
@@ -527,7 +527,7 @@ Public Class cEPSBulkImport
                 ' The exported spreadsheet CSV always uses commas and keeps its header row. This
                 ' is why those values are fixed when IsCSV is False. Offset returns the number of
                 ' blank rows before the first data row.
-                GetData2013(XMLFile, Rws, RC, Es, EC, RRC, IIf(IsCSV, CSV_Delimeter, ","), IIf(IsCSV, CSV_IncHdrs, True), IsCSV, RRC, Offset)
+                GetData2013(CSVFile, Rws, RC, Es, EC, RRC, IIf(IsCSV, CSV_Delimeter, ","), IIf(IsCSV, CSV_IncHdrs, True), IsCSV, RRC, Offset)
                 IncPB()
 
                 ' The exceptions file is only created when validation will actually run.
@@ -551,9 +551,9 @@ Public Class cEPSBulkImport
                 End If
             End If
             Keys = Nothing
-            ' For a CSV, XMLFile is the user's own file, so only the temporary export made from a
+            ' For a CSV, CSVFile is the user's own file, so only the temporary export made from a
             ' spreadsheet is deleted.
-            If Not IsCSV Then Kill(XMLFile)
+            If Not IsCSV Then Kill(CSVFile)
         End If
     End Function
 
@@ -608,16 +608,12 @@ Public Class cEPSBulkImport
     End Function
 
     Public Function GenerateFile(ByRef PI() As String, ByRef RC As Integer, ByRef conts() As String) As String()
-        Dim Rst() As String = Nothing
-        Dim O() As String = Nothing
-        Dim JIC() As String = Nothing
+        Dim FN() As String = Nothing
 
         MoveEPS()
 
-        O = GenerateXML2013(Rows, RC, PI, JIC, True)
-        conts = O
-        Rst = JIC
-        GenerateFile = Rst
+        conts = GenerateXML2013(Rows, RC, PI, FN, True)
+        Return FN
 
     End Function
 
@@ -681,7 +677,6 @@ Public Class cEPSBulkImport
         EC = 0
 
         Dim FParser As Microsoft.VisualBasic.FileIO.TextFieldParser = New FileIO.TextFieldParser(N, GetFileEncoding(N))
-        Dim RcsInFile As Integer = CInt(NR)
 
         FParser.TextFieldType = FileIO.FieldType.Delimited
         FParser.SetDelimiters(Del)
@@ -1575,7 +1570,7 @@ ErrHandler:
     End Sub
 
     Private Function ProcessXML2013(ByVal Con As AlveNia.DataConnection, ByVal File As String, Optional ByVal AddToExist As Boolean = False) As Boolean
-        Dim XMLFile As String
+        Dim ErrMsg As String
         Dim Es() As Exceptions
         Dim EC As Integer
         Dim xmlDoc As Xml.XmlDocument
@@ -1583,7 +1578,7 @@ ErrHandler:
         FPS_MaxReached = False
         InitPB(True)
 
-        XMLFile = ""
+        ErrMsg = ""
         Es = Nothing
         EC = 0
         ' A fresh import restarts the record count, while an added file continues from the
@@ -1592,8 +1587,8 @@ ErrHandler:
         xmlDoc = New Xml.XmlDocument
 
 
-        If Not LoadXMLObj(xmlDoc, File, "GovTalkMessage/Body/IRenvelope/EmployerPaymentSummary", "EmployerPaymentSummary", True, XMLFile) Then
-            AddExc(Es, EC, "", "Error Loading File" & IIf(XMLFile <> "", " - " & XMLFile, ""))
+        If Not LoadXMLObj(xmlDoc, File, "GovTalkMessage/Body/IRenvelope/EmployerPaymentSummary", "EmployerPaymentSummary", True, ErrMsg) Then
+            AddExc(Es, EC, "", "Error Loading File" & IIf(ErrMsg <> "", " - " & ErrMsg, ""))
         Else
 
             If Not AddToExist Then

@@ -1,7 +1,6 @@
 Imports VELROLIXBase
 
 Imports Misc = VELROLIXBase.Misc
-Imports PayRoll = HmrcRtiXml
 Imports VELROLIXSubmitter
 
 Partial Public Class cEYUImport
@@ -68,7 +67,7 @@ Partial Public Class cEYUImport
             ' field.
             Return (CallByName(P, N, vbGet))
         Catch ex As Exception
-            Return (CStr(""))
+            Return ""
         End Try
     End Function
     Public Function IsSDR(ByVal P As PDETS) As Boolean
@@ -189,7 +188,7 @@ Partial Public Class cEYUImport
         If SplitFiles Then
             RI = RecordsPerFile
         End If
-        Dim P As PayRoll.EarlierYearUpdateBuilder = OpenObj(PI)
+        Dim P As HmrcRtiXml.EarlierYearUpdateBuilder = OpenObj(PI)
         Dim SBMTRStats As New SubmitterStats(P.HMRCOfficeRef, P.HMRCOfficeNo)
         Dim E As Long = 0
         For i As Object = 0 To RC - 1

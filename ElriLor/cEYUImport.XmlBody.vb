@@ -130,16 +130,16 @@ Partial Public Class cEYUImport
         mretDate = retDate
 
         Dim rti As Date = CDate(retDate)
-        Dim relatedTaxYearStart As Date
+        Dim relatedTaxYearEnd As Date
 
-        relatedTaxYearStart = DateSerial(Year(rti), 4, 5)
+        relatedTaxYearEnd = DateSerial(Year(rti), 4, 5)
         ' A date later than 5 April belongs to the tax year that ends the following April. The 5th
         ' itself stays in the current year.
-        If relatedTaxYearStart < rti Then relatedTaxYearStart = DateAdd(DateInterval.Year, 1, relatedTaxYearStart)
+        If relatedTaxYearEnd < rti Then relatedTaxYearEnd = DateAdd(DateInterval.Year, 1, relatedTaxYearEnd)
 
-        relatedTaxYear = Format(relatedTaxYearStart, "yyyy-MM-dd")
+        relatedTaxYear = Format(relatedTaxYearEnd, "yyyy-MM-dd")
 
-        rti = relatedTaxYearStart
+        rti = relatedTaxYearEnd
         Dim CRT2 As Date = DateAdd(DateInterval.Year, -1, rti)
         ' RTY is the two-digit start year and end year, e.g. "23-24".
         RTY = Format(CRT2, "yy") & "-" & Format(rti, "yy")
@@ -151,7 +151,6 @@ Partial Public Class cEYUImport
     ''' PerEnd becomes "2024-04-05".
     ''' </summary>
     Public Sub SetPerEnd(ByRef retDate As String)
-        Dim strYY1 As String = "20" & Mid(retDate, 1, 2)
         Dim strYY2 As String = "20" & Mid(retDate, 4, 2)
 
         PerEnd = strYY2 & "-04-05"
@@ -233,7 +232,6 @@ Partial Public Class cEYUImport
             ' BypassCheck skips IR mark validation entirely. When validation runs, Val records a
             ' pass or fail for each file.
             If BypassCheck OrElse ValidateIRMarks1("EYU", True, NVRFolder, XMLFile, GenIRMark, Val, er, Nothing, Nothing) Then
-                Dim l As Integer = UBound(XMLFile)
                 Call SubmitXML(XMLConts, XMLFile, S, RC, AutoClose)
             Else
                 ' When some files fail, only the files that passed are submitted. Their record

@@ -107,10 +107,10 @@ Public Class cEPSImport
     Private Sub SubmitXML(ByRef XML As String, ByRef FN As String)
 
         Dim SUB1 As New VELROLIXSubmitter.cSubmit
-        Dim CORR_ID As String
-        Dim DesID As String
-        DesID = ""
-        CORR_ID = "Report Type: Employer Payment Summary"
+        Dim Desc As String
+        Dim RecF As String
+        RecF = ""
+        Desc = "Report Type: Employer Payment Summary"
 
         SUB1.DOCDESC = "EPS"
         SUB1.AppPath = AppDataPath
@@ -134,9 +134,9 @@ Public Class cEPSImport
         SUB1.Stats = Stats
 
         ' Submitted and RecFile change only when the submitter reports success, and RecFile takes
-        ' whatever DesID holds after the call.
-        If SUB1.HMRCSubmitXML(SubmitStatistics, MoveReceipt, Properties.SubServer, EPSFolder, FN, CORR_ID, "EPS", DesID, False) Then
-            RecFile = DesID
+        ' whatever RecF holds after the call.
+        If SUB1.HMRCSubmitXML(SubmitStatistics, MoveReceipt, Properties.SubServer, EPSFolder, FN, Desc, "EPS", RecF, False) Then
+            RecFile = RecF
             Submitted = True
         End If
 
@@ -482,7 +482,6 @@ Public Class cEPSImport
             Else
                 stylesheet = "EPS 25-26.xsl"
             End If
-            Dim XSLLink As String = "<?xml-stylesheet type=""text/xsl"" href=""" & stylesheet & """?>"
             ' FN is joined to EPSFolder by plain concatenation, so EPSFolder must already end with
             ' a path separator.
             xmlDoc.Load(EPSFolder & FN)

@@ -15,7 +15,6 @@ Partial Public Class cFPSImport : Inherits _IImport
     ''' 6.
     ''' </summary>
     Private Function CalcMonthNo(ByVal Dt As Date, ByVal P As Integer) As Integer
-        Dim TYStartDate As Date = GetTaxYrStartDate(Dt)
         Dim MonthNo As Integer = Dt.Month
         If Dt.Day < 6 Then
             MonthNo -= 4

@@ -445,10 +445,9 @@ Partial Public Class cFPSImport
             ' Time of day is dropped so a date on fDT itself is not rejected.
             E = E.Date
             Dim NowDt As Date
-            NowDt = Now
-            NowDt = CDate(fDT.Date)
+            NowDt = fDT.Date
             Dim ST As Date
-            ST = CDate(fDT.Date.AddYears(CShort(-Y)))
+            ST = fDT.Date.AddYears(-Y)
             If E <= ST Or NowDt < E Then
                 ValidateDateRngV2 = False
             End If

@@ -248,7 +248,7 @@ Partial Public Class cFPSImport
         P.EtFTDTotalTax = Format(FTD.TotalTax, "0.00")
         P.EtFTDStudentLoansTD = formatNZ(FTD.StudentLoans, "0.00", IncludeIfRefund)
         ' A negative postgraduate loan figure leaves PostGradTD as it was.
-        If CDecS(FTD.PostGradLoans) >= 0 Then
+        If FTD.PostGradLoans >= 0 Then
             P.PostGradTD = (formatNZ(FTD.PostGradLoans, "0.00", IncludeIfRefund))
         End If
 

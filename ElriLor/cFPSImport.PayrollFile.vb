@@ -125,7 +125,6 @@ Partial Public Class cFPSImport : Inherits VELROLIXBase._IImport
                 Rtn(Ix).DRIncome = PRS(Ix).DRIncome ' PWE-4270 - put the director's income here
                 ' NICs
                 Dim NI As NILettersV() = PRS(Ix).NILV
-                Dim NICHdr As EtNIliab = Nothing
                 Dim NHC As Integer = 0
                 If NI IsNot Nothing Then NHC = NI.Length
                 Dim ir As Integer = -1
@@ -285,7 +284,6 @@ Partial Public Class cFPSImport : Inherits VELROLIXBase._IImport
         End If
 
         Dim PRecsV() As PRecs = GetPaymentRecs(Datacon, prID, Empee.ID, SToB(Empee.LeavingDateSubmitted), tADoD)
-        Dim b As Boolean = HasASPP(PRecsV)
         ' Partner details are copied only when RequirePD asks for them. LoadPayrollFile stops if
         ' all five are then blank.
         R.NeedPD = RequirePD(PRecsV)

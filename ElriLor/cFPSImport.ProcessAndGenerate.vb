@@ -7,8 +7,6 @@ Imports VELROLIXBase
 Imports AlveNia
 Imports ElriLor.Misc
 Imports ElriLor.Text
-Imports ImportXML = VELROLIXSubmitter.XMLTasks
-Imports XMLData = VELROLIXSubmitter.XMLData
 
 
 Partial Public Class cFPSImport
@@ -652,12 +650,9 @@ Partial Public Class cFPSImport
     Public Function GenerateFileForMulitPayroll(ByRef PI() As String, ByRef RC As Integer, ByRef conts() As String, ByRef SubRC() As Integer, ByVal NoRC() As Long) As String()
         MoveFPS()
 
-        Dim XML As String() = Nothing
         Dim FN() As String = Nothing
 
-        XML = GenerateXML2013MultiPayrolls(Rows, RC, PI, FN, True, SubRC, NoRC)
-
-        conts = XML
+        conts = GenerateXML2013MultiPayrolls(Rows, RC, PI, FN, True, SubRC, NoRC)
         GenerateFileForMulitPayroll = FN
 
     End Function
@@ -706,7 +701,6 @@ Partial Public Class cFPSImport
 
             Pr = New TextFieldParser(N, Misc.GetFileEncoding(N))
 
-            Dim Nrows As Integer = NR
             Pr.TextFieldType = FieldType.Delimited
             Pr.SetDelimiters(Del)
             ' Quote handling is set only for CSV input. Spreadsheet text keeps the parser's
@@ -781,7 +775,7 @@ Partial Public Class cFPSImport
         For I As Long = 0 To RC - 1
             Exc_RecNumber += 1
             Try
-                If UsePR AndAlso CStr(R(I).PAYEREF) <> "" Then
+                If UsePR AndAlso R(I).PAYEREF <> "" Then
                     Call AddRef(Con, R(I).PRID, R(I).PAYEREF)
                 End If
 

@@ -17,8 +17,8 @@ Partial Public Class cFPSImport
             ' CSV headers come from CSVHeaders for the tax year, not from the file's first line.
             ' The parser only counts lines.
             Dim ss() As String = CSVHeaders(UseTaxYearEnd)
-            Dim FIdx As Integer = -1
-            Dim SIdx As Integer = -1
+            Dim ASPPIdx As Integer = -1
+            Dim OSPPIdx As Integer = -1
             For X = 0 To UBound(ss)
                 If ss(X) <> "" Then
                     Dim ColTxt As String = ss(X)
@@ -36,11 +36,11 @@ Partial Public Class cFPSImport
 
                         ' Only the first ASPPYTD and OSPPYTD headers are kept. Their SCols indices
                         ' feed set1516Cols, with OSPPYTD first.
-                        If FIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "ASPPYTD" Then
-                            FIdx = AddCol
+                        If ASPPIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "ASPPYTD" Then
+                            ASPPIdx = AddCol
                         End If
-                        If SIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "OSPPYTD" Then
-                            SIdx = AddCol
+                        If OSPPIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "OSPPYTD" Then
+                            OSPPIdx = AddCol
                         End If
                     End If
                 End If
@@ -48,7 +48,7 @@ Partial Public Class cFPSImport
 
             ' Must run after every header has been matched, because it only fills fields that are
             ' still unmatched.
-            set1516Cols(SIdx, FIdx)
+            set1516Cols(OSPPIdx, ASPPIdx)
 
             TFP.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             TFP.HasFieldsEnclosedInQuotes = DE
@@ -96,8 +96,8 @@ Partial Public Class cFPSImport
             SC = 0
             HSCol = -1
             BHCol = -1
-            Dim FIdx As Integer = -1
-            Dim SIdx As Integer = -1
+            Dim ASPPIdx As Integer = -1
+            Dim OSPPIdx As Integer = -1
 
             For Col As Integer = 1 To ExcWSh.UsedRange.Columns.Count
                 If ExcWSh.Cells(1, Col).text <> "" Then
@@ -111,11 +111,11 @@ Partial Public Class cFPSImport
                     Else
                         Dim AddCol As Integer = AddSSCol(ColTxt, Col)
 
-                        If FIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "ASPPYTD" Then
-                            FIdx = AddCol
+                        If ASPPIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "ASPPYTD" Then
+                            ASPPIdx = AddCol
                         End If
-                        If SIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "OSPPYTD" Then
-                            SIdx = AddCol
+                        If OSPPIdx < 0 AndAlso Replace(UCase(ColTxt), " ", "") = "OSPPYTD" Then
+                            OSPPIdx = AddCol
                         End If
                     End If
                 End If
@@ -124,7 +124,7 @@ Partial Public Class cFPSImport
                 SetPB(1)
             End If
 
-            set1516Cols(SIdx, FIdx)
+            set1516Cols(OSPPIdx, ASPPIdx)
 
             ' UsedRange row count includes the header row.
             NR = ExcWSh.UsedRange.Rows.Count

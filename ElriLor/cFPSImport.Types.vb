@@ -43,7 +43,7 @@ Partial Public Class cFPSImport
 									' fall back to the initials, and spaces go only between
 									' non-empty parts. Title "Dr", no forenames, initials "K" and
 									' no surname give "Dr K".
-									If SToB(.PTNI) Then
+									If .PTNI Then
 										Nm = .EDSur
 									Else
 										Dim Fn As String = .EDFore1 : If .EDFore2 <> "" Then Fn &= IIf(Fn <> "", " ", "") & .EDFore2

@@ -195,14 +195,13 @@ Partial Public Class cFPSImport
                 If b Then IncGPB()
                 IsCancelled()
                 ' Rows are matched to the payroll by comparing PRID as text with PI(i).
-                If PI(i) = CStr(RS(j).PRID) Then
+                If PI(i) = RS(j).PRID Then
                     AddRecToFPS([CObj], RS(j), fileStats)
                     Rc2 += 1
                 End If
                 IsCancelled()
             Next
             CloseFile([CObj], FN, AddPI, Ret, SubRC, Rc2, True, "", 0, FPSFolder, fileStats)
-            Dim UB = UBound(Ret)
             [CObj] = Nothing
         Next
         If b Then GenPB.Value = GenPB.Maximum
@@ -273,8 +272,8 @@ Partial Public Class cFPSImport
     Private Function GenerateXML2013OnRows(ByRef RS() As FPSRow, ByRef RC As Integer, ByRef PI As Integer, ByRef FN() As String, ByRef AddPI As Boolean, ByRef SubRC() As Integer, ByVal IsRegen As Boolean) As String()
         Dim Ret() As String = Nothing
         ' A regeneration is always compressed, whatever the record count.
-        Dim NewStr As Boolean = RC >= FPS_COMPRESS Or IsRegen
-        Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(PI, True, NewStr)
+        Dim Comp As Boolean = RC >= FPS_COMPRESS Or IsRegen
+        Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(PI, True, Comp)
         Dim rc2 As Integer = 0
         Dim fileStats As New VELROLIXSubmitter.SubmitterStats([CObj].HMRCOfficeRef, [CObj].HMRCOfficeNo)
 
@@ -300,7 +299,7 @@ Partial Public Class cFPSImport
             AddRecToFPS([CObj], RS(i), fileStats)
             rc2 += 1
             ' Marks every row as belonging to output file 0.
-            RS(i).File = CStr(0)
+            RS(i).File = "0"
             IncGPB()
         Next
         CloseFile([CObj], FN, AddPI, Ret, SubRC, rc2, False, fn2, 0, FPSFolder, fileStats)

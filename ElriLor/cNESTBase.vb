@@ -27,7 +27,7 @@ Public MustInherit Class cNESTBase
     ''' <summary>One submission: its header values and the indexes into Rows of its members (ID(0) to ID(U)).</summary>
     Public Class IDS
         Public NESTEmployerRef, NESTEmployerName, BulkUpdateToNoContributionFlag As String
-        Public EarningsPeriodEndDate, EarningsStartEndDate, PaymentSource, PaymentDueDate, Frequency As String
+        Public EarningsPeriodEndDate, EarningsPeriodStartDate, PaymentSource, PaymentDueDate, Frequency As String
         Public U As Integer = -1
         Public ID() As Integer
     End Class
@@ -189,7 +189,7 @@ Public MustInherit Class cNESTBase
                         With R(I)
                             G.NESTEmployerRef = .NESTEmployerRef : G.NESTEmployerName = .EmpName
                             G.BulkUpdateToNoContributionFlag = .BulkUpdateToNoContributionFlag
-                            G.EarningsPeriodEndDate = .EarningsPeriodEndDate : G.EarningsStartEndDate = .EarningsPeriodStartDate
+                            G.EarningsPeriodEndDate = .EarningsPeriodEndDate : G.EarningsPeriodStartDate = .EarningsPeriodStartDate
                             G.PaymentSource = .PaymentSource : G.PaymentDueDate = .PaymentDueDate : G.Frequency = .Frequency
                         End With
                         Col.Add(R(I).Key, G)

@@ -455,7 +455,7 @@ Public Class cNESTUpdContImport
                 FullPaths(FPC) = FullP
                 With New cNEST
                     .XSLFile = m_xslfile
-                    .StartDocUCR(IDL.BulkUpdateToNoContributionFlag, IDL.NESTEmployerRef, IDL.EarningsPeriodEndDate, IDL.EarningsStartEndDate, IDL.PaymentSource, IDL.PaymentDueDate, IDL.Frequency)
+                    .StartDocUCR(IDL.BulkUpdateToNoContributionFlag, IDL.NESTEmployerRef, IDL.EarningsPeriodEndDate, IDL.EarningsPeriodStartDate, IDL.PaymentSource, IDL.PaymentDueDate, IDL.Frequency)
                     Dim R As NESTAERows
                     ' Each ID entry is an index into RS, the full list of imported rows.
                     For I = 0 To IDL.U

@@ -306,7 +306,7 @@ Public Class cNVRImport
 			Dim Ret As Boolean = False
 			Dim CSVFile As String
 			Dim Form As frmColHdrs
-			Dim Frm As Boolean
+			Dim DoProcess As Boolean
 			Dim NR As Long
 			Dim Rows() As NVRRow
 			Dim Exs() As VELROLIXBase.Exceptions
@@ -325,17 +325,17 @@ Public Class cNVRImport
 			LoadSSColsHdr(File, CSVFile, NR)
 			IncPB()
 
-			Frm = True
+			DoProcess = True
 			If Not PerfectMatch() Then
 				PopLists(Form)
 				Form.Ref = Me
 
 				Form.ShowDialog()
-				Frm = Form.IsOK
+				DoProcess = Form.IsOK
 			End If
 			IncPB()
 
-			If Frm Then
+			If DoProcess Then
 				Dim NOBR As Integer = 0
 				Call GetData2013(CSVFile, Rows, RC, Exs, EC, NR, NOBR)
 				IncPB()
@@ -369,21 +369,17 @@ Public Class cNVRImport
 		MoveNVR()
 
 		Dim FileNames() As String = Nothing
-		Dim XMLConts() As String
 
 		Conts = Nothing
 
-		XMLConts = GenerateXML2013(Rows, RC, PI, FileNames)
-		Conts = XMLConts
+		Conts = GenerateXML2013(Rows, RC, PI, FileNames)
 		IncPB()
 		Return FileNames
 	End Function
 	Public Function GenerateFileForMulitPayroll(ByRef PI() As String, ByRef RC As Integer, ByRef conts() As String, ByRef SubRC() As Integer, ByVal NoRC() As Long) As String()
 		MoveNVR()
 		Dim FileNames() As String = Nothing
-		Dim XMLConts() As String = Nothing
-		XMLConts = GenerateXML2013MultiPayrolls(Rows, RC, PI, FileNames, True, SubRC, NoRC)
-		conts = XMLConts
+		conts = GenerateXML2013MultiPayrolls(Rows, RC, PI, FileNames, True, SubRC, NoRC)
 		Return FileNames
 
 	End Function
@@ -415,10 +411,10 @@ Public Class cNVRImport
 	End Function
 
 	Public Sub ProcessFile2013(ByRef PI As Integer, Optional ByRef RF() As String = Nothing)
-		Dim CSVFile, CDGFile As String()
+		Dim XMLConts, FileNames As String()
 		Dim CSVF As String
 		Dim Form As frmColHdrs
-		Dim Frm As Boolean
+		Dim DoProcess As Boolean
 		Dim NR As Long
 		' The local Rows and RC hide the members, so this path submits directly and never updates
 		' Me.Rows or Me.RC.
@@ -429,11 +425,11 @@ Public Class cNVRImport
 
 		InitPB(False)
 		RF = Nothing
-		ReDim CSVFile(0)
-		ReDim CDGFile(0)
+		ReDim XMLConts(0)
+		ReDim FileNames(0)
 		CSVF = ""
-		CSVFile(0) = ""
-		CDGFile(0) = ""
+		XMLConts(0) = ""
+		FileNames(0) = ""
 		Rows = Nothing
 		Exs = Nothing
 		Form = New frmColHdrs
@@ -451,17 +447,17 @@ Public Class cNVRImport
 				LoadSSColsHdr(.FileName, CSVF, NR)
 				IncPB()
 
-				Frm = True
+				DoProcess = True
 				If Not PerfectMatch() Then
 					PopLists(Form)
 					Form.Ref = Me
 
 					Form.ShowDialog()
-					Frm = Form.IsOK
+					DoProcess = Form.IsOK
 				End If
 				IncPB()
 
-				If Frm Then
+				If DoProcess Then
 					Dim NOBR As Integer = 0
 					Call GetData2013(CSVF, Rows, RC, Exs, EC, NR, NOBR)
 
@@ -486,11 +482,11 @@ Public Class cNVRImport
 						ExcScrn.ShowDialog()
 					Else
 						MoveNVR()
-						CSVFile = GenerateXML2013(Rows, RC, PI, CDGFile)
+						XMLConts = GenerateXML2013(Rows, RC, PI, FileNames)
 
 						IncPB()
 
-						SubmitXML(CSVFile, CDGFile, RC, RF)
+						SubmitXML(XMLConts, FileNames, RC, RF)
 
 						IncPB()
 					End If
@@ -590,7 +586,7 @@ Public Class cNVRImport
 
 		Lbl.Text = "Loading: NINO Verification Request"
 		Lbl.Refresh()
-		Dim a As Boolean = False
+		Dim foundOneLine As Boolean = False
 		NOBR = 0
 		Do While Not F.EndOfData
 			Lbl.Refresh()
@@ -598,7 +594,7 @@ Public Class cNVRImport
 			Flds = F.ReadFields
 
 			If ValidRow(Flds) Then
-				a = True
+				foundOneLine = True
 				Rw = GetRow(Flds)
 
 				Lbl.Refresh()
@@ -611,7 +607,7 @@ Public Class cNVRImport
 
 				IncPB()
 			Else
-				If a = False Then
+				If foundOneLine = False Then
 					NOBR += 1
 				End If
 				' A skipped row takes both of its progress steps here, because it never reaches
@@ -1094,7 +1090,7 @@ L0:
 	''' </summary>
 	Public Sub SetRTY(ByRef retDate As String)
 		Dim YE As Date
-		Dim m_YE As String
+		Dim YEStr As String
 		Dim StrtDate As Date
 		mretDate = retDate
 
@@ -1108,7 +1104,7 @@ L0:
 			StrtDate = DateAdd(DateInterval.Year, 1, StrtDate)
 		End If
 
-		m_YE = Format(StrtDate, "dd/MM/yyyy")
+		YEStr = Format(StrtDate, "dd/MM/yyyy")
 
 		YE = StrtDate
 
@@ -1117,7 +1113,7 @@ L0:
 		' RTY and PerEnd are read by GenBody2013, so SetRTY must run before any XML is generated.
 		RTY = Format(StrtDate, "yy") & "-" & Format(YE, "yy")
 		PerEnd = Format(YE, "dd/M/yyyy")
-		relatedTaxYear = m_YE
+		relatedTaxYear = YEStr
 	End Sub
 
 	Public Overrides Sub GetResData(ByRef lv As System.Windows.Forms.ListView)

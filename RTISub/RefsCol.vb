@@ -1062,7 +1062,7 @@ Public Class RefsCol
         NVR.DataCon = My.Application.DataCon
         NVR.ValidSenderDetails = AddressOf RTI.ValidSenderDetails
         NVR.MoveNVR = AddressOf MoveXSL.MoveNVR
-        NVR.SubmitStatisticsAlt = AddressOf SubStats.SubmitStatistics
+        NVR.SubmitStatistics = AddressOf SubStats.SubmitStatistics
         NVR.MoveReceipt = AddressOf MoveXSL.MoveReceipt
         NVR.NextFileName = AddressOf Properties.NextFileName
         NVR.LoadPRData = AddressOf PayrollsData.LoadPRData
