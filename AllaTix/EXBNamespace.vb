@@ -7,7 +7,7 @@ Public Class EXBNamespace
     Private Sub EXBNamespace_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim valid As Boolean = False
 
-        If Not ValidDateString(EXBNameSpace.Text) Then
+        If Not ValidNamespace(EXBNameSpace.Text) Then
             MsgBox("Please enter a valid namespace", MsgBoxStyle.Information, "   Invalid Option")
             EXBNameSpace.Focus()
         Else
@@ -29,12 +29,12 @@ Public Class EXBNamespace
         Me.Close()
     End Sub
 
-    Private Function ValidDateString(s As String) As Boolean
-        ValidDateString = False
+    Private Function ValidNamespace(s As String) As Boolean
+        ValidNamespace = False
 
         If s <> "" Then
             If Regex.IsMatch(s, "^http[s]?://.*$", RegexOptions.IgnoreCase) Then
-                ValidDateString = True
+                ValidNamespace = True
             End If
         End If
     End Function

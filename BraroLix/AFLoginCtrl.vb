@@ -37,8 +37,7 @@ Public Class AFLoginCtrl
     Public Shadows Function ShowDialog(LoginMsg As String) As Boolean
         lblMsg.Text = LoginMsg
 
-        Dim res As Boolean = ShowDialog()
-        Return res
+        Return ShowDialog()
     End Function
 
     ''' <summary>

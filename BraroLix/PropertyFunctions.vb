@@ -359,8 +359,8 @@ Module PropertyFunctions
                 If System.Environment.OSVersion.Version.Major = 6 Then
                     If System.Environment.OSVersion.Version.Minor = 0 Then
                         '* Win Vista - NOT TESTED
-                        Dim Val As Long
-                        GetProductInfo(6, 0, 0, 0, Val)
+                        Dim ProductType As Long
+                        GetProductInfo(6, 0, 0, 0, ProductType)
                         '* PRODUCT_BUSINESS        0x00000006
                         '* PRODUCT_BUSINESS_N      0x00000010
                         '* PRODUCT_CLUSTER_SERVER 0x00000012
@@ -368,11 +368,11 @@ Module PropertyFunctions
                         '* PRODUCT_DATACENTER_SERVER_CORE 0x0000000C
                         '* PRODUCT_DATACENTER_SERVER_CORE_V 0x00000027
                         '* PRODUCT_DATACENTER_SERVER_V 0x00000025
-                        Select Case Val
-                            Case 1, 2, 3, 4, 5, 6, 11
+                        Select Case ProductType
+                            Case OS_ULTIMATE, OS_HBASIC, OS_HPREM, OS_ENT, OS_HBASICN, OS_BUSI, OS_STARTER
                                 '* VISTA Starter - HOME Basic - Home Basic N - Home Premium - HOME Premium - N Business - N Business
                                 Return True
-                            Case 16, 26, 27, 28
+                            Case OS_BUSIN, OS_HPREMN, OS_ENTN, OS_ULTIMATEN
                                 '* VISTA Business - Business N - Enterprise - Ultimate - Enterprise N - Ultimate N
                                 Return True
                             Case Else
@@ -641,7 +641,7 @@ Module PropertyFunctions
     ''' name without the folder.
     ''' </summary>
     Public Function NextFileName(Typ As String, PN As String, Optional ByRef FN As String = "") As String
-        Dim res As String, Rt As String, f1 As String, RN As Integer, I As Integer, F As String
+        Dim Rt As String, f1 As String, RN As Integer, I As Integer, F As String
         FN = Typ & "-" & PN & "-" & Format(Today, "yyyyMMdd")
         Rt = Folder(Typ)
         ' The trailing * also matches names with more text after ".xml", so any such file counts
@@ -666,8 +666,7 @@ Module PropertyFunctions
             End While
             FN = FN & "-" & Format(RN + 1, "000") & ".xml"
         End If
-        res = Rt & FN
-        Return res
+        Return Rt & FN
     End Function
 #End Region
 

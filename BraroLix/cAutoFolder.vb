@@ -242,7 +242,7 @@ Public Class cAutoFolder
             ' One timestamp per run names both the log file and the per-run subfolders files are
             ' moved into; two runs started in the same second share it.
             ProcessObj.FldrName = Format(Now, "yyyyMMdd_HHmmss")
-            ProcessObj.LogFolder = RD & "\Logs\" & ProcessObj.FldrName & " progress.log"
+            ProcessObj.LogFile = RD & "\Logs\" & ProcessObj.FldrName & " progress.log"
 
             ProcessObj.ProcessingFolder = FldrToProcess
             ProcessObj.CompletedFolder = FldrProcessed

@@ -5,7 +5,7 @@ Imports ElriLor
 
 Public Class frmProcess
     Public SettingObj As cAutoFolder
-    Public LogFolder As String
+    Public LogFile As String
     Public ProcessingFolder As String
     Public CompletedFolder As String
     Public FldrName As String
@@ -226,27 +226,27 @@ Public Class frmProcess
     ''' </summary>
     Public Sub InitLog(Msg As String)
         LogToScreen(Msg, True)
-        Logging.CreateLog(LogFolder, Msg)
+        Logging.CreateLog(LogFile, Msg)
     End Sub
 
     Public Sub CloseLog(Errors As Boolean)
         Dim Msg As String = "Complete - No Errors"
         If Errors Then Msg = "Complete - With Errors"
         LogToScreen(Msg, False)
-        Logging.AddToLog(LogFolder, Msg)
-        Logging.CloseLog(LogFolder, Msg)
+        Logging.AddToLog(LogFile, Msg)
+        Logging.CloseLog(LogFile, Msg)
     End Sub
 
     Private Sub LogMessageNoFile(Msg As String)
         LogToScreen(Msg, False)
-        Logging.AddToLog(LogFolder, Msg)
+        Logging.AddToLog(LogFile, Msg)
     End Sub
     Private Sub LogMessageFile(File As String, Msg As String)
         ' The file name and message are comma-joined. Validation messages add the exceptions file
         ' as a third field.
         Dim NewMsg As String = File & "," & Msg
         LogToScreen(NewMsg, False)
-        Logging.AddToLog(LogFolder, NewMsg)
+        Logging.AddToLog(LogFile, NewMsg)
     End Sub
 
     Private Sub LogToScreen(Msg As String, NewRec As Boolean)
@@ -282,7 +282,7 @@ Public Class frmProcess
         Dim FPS20182019File As String = ""
         Dim FPS20192020File As String = ""
         Dim EPSFile As String = ""
-        Dim FPS20172018File As String = ""
+        Dim FPS2021File As String = ""
         Dim FPS2021TY As Integer = 0
 
         Dim EPS As cEPSBulkImport = Nothing
@@ -340,7 +340,7 @@ Public Class frmProcess
                                         ' into the FPS2021 group.
                                         MergeFPS(FPS2021, f, Wrpr)
                                         PrevFPSFldr = f.SubFolder
-                                        If FPS20172018File = "" Then FPS20172018File = f.Path : FPS2021TY = f.TaxYear
+                                        If FPS2021File = "" Then FPS2021File = f.Path : FPS2021TY = f.TaxYear
                                     End If
                                 Else
                                     If Not ProcessFPS(f, Wrpr) Then
@@ -402,7 +402,7 @@ Public Class frmProcess
                 End If
                 If MergeFPSFlag Then
                     If FPS2021 IsNot Nothing Then
-                        If Not SendMergedFPS(FPS2021, Wrpr, FPS2021TY, PrevFPSFldr, Files, FPS20172018File) Then
+                        If Not SendMergedFPS(FPS2021, Wrpr, FPS2021TY, PrevFPSFldr, Files, FPS2021File) Then
                             ErrorsFlag = True
                         End If
                     End If

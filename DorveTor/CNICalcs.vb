@@ -38,23 +38,23 @@ Public Class CNICalcs
 
     Private Function GetTaxMonth(ByVal dtTaxDate As Date) As Int16
 
-        Dim iDayNo As Int16, iTaxMonth As Int16
+        Dim iMonth As Int16, iDay As Int16
 
-        ' iDayNo holds the month and iTaxMonth the day of the month. Tax month 1 runs from 6 April
-        ' to 5 May: 5 May gives 5 - 4 = 1, 6 May gives 5 - 3 = 2, and 3 January gives 1 + 8 = 9.
-        iDayNo = Month(dtTaxDate)
-        iTaxMonth = Day(dtTaxDate)
-        If iTaxMonth < 6 Then
-            If iDayNo < 5 Then
-                GetTaxMonth = iDayNo + 8
+        ' Tax month 1 runs from 6 April to 5 May: 5 May gives 5 - 4 = 1, 6 May gives 5 - 3 = 2,
+        ' and 3 January gives 1 + 8 = 9.
+        iMonth = Month(dtTaxDate)
+        iDay = Day(dtTaxDate)
+        If iDay < 6 Then
+            If iMonth < 5 Then
+                GetTaxMonth = iMonth + 8
             Else
-                GetTaxMonth = iDayNo - 4
+                GetTaxMonth = iMonth - 4
             End If
         Else
-            If iDayNo < 4 Then
-                GetTaxMonth = iDayNo + 9
+            If iMonth < 4 Then
+                GetTaxMonth = iMonth + 9
             Else
-                GetTaxMonth = iDayNo - 3
+                GetTaxMonth = iMonth - 3
             End If
         End If
 

@@ -90,13 +90,11 @@ Module Properties
 
     Public ReadOnly Property AppPath() As String
         Get
-            Dim Result As String
             Dim P As String = My.Application.Info.DirectoryPath
             If Right(P, 1) <> "\" Then
                 P &= "\"
             End If
-            Result = P
-            Return Result
+            Return P
         End Get
     End Property
 
@@ -125,15 +123,13 @@ Module Properties
 
     Public ReadOnly Property UserSettingsFile() As String
         Get
-            Dim Result As String = xmlPath & "UserSettings.xml"
-            Return Result
+            Return xmlPath & "UserSettings.xml"
         End Get
     End Property
 
     Public ReadOnly Property SettingsFile() As String
         Get
-            Dim Result As String = xmlPath & "Settings.xml"
-            Return Result
+            Return xmlPath & "Settings.xml"
         End Get
     End Property
 
@@ -156,8 +152,7 @@ Module Properties
 
     Public ReadOnly Property StdPayrollsFile() As String
         Get
-            Dim Result As String = DBPath & "Payrolls.mdb"
-            Return Result
+            Return DBPath & "Payrolls.mdb"
         End Get
     End Property
 
@@ -211,8 +206,7 @@ Module Properties
 
     Public ReadOnly Property RegExpFile() As String
         Get
-            Dim Result As String = xmlPath & "RegExps.xml"
-            Return Result
+            Return xmlPath & "RegExps.xml"
         End Get
     End Property
 
@@ -467,22 +461,19 @@ Module Properties
 
     Public ReadOnly Property VENDORID() As String
         Get
-            Dim Result As String = Settings("HSDRTI/ProductDetails/VendorID")
-            Return Result
+            Return Settings("HSDRTI/ProductDetails/VendorID")
         End Get
     End Property
 
     Public ReadOnly Property PRODNM() As String
         Get
-            Dim Result As String = Licensing.AppName
-            Return Result
+            Return Licensing.AppName
         End Get
     End Property
 
     Public ReadOnly Property PRODVER() As String
         Get
-            Dim Result As String = My.Application.Info.Version.ToString()
-            Return Result
+            Return My.Application.Info.Version.ToString()
         End Get
     End Property
 
@@ -540,8 +531,7 @@ Module Properties
 
     Public Property TESTINLIVE() As String
         Get
-            Dim Result As String = UserSettings("HSDRTI/TestSettings/TestInLive")
-            Return Result
+            Return UserSettings("HSDRTI/TestSettings/TestInLive")
         End Get
         Set(value As String)
             UserSettings("HSDRTI/TestSettings/TestInLive") = value
@@ -550,8 +540,7 @@ Module Properties
 
     Public ReadOnly Property TIMESTAMP() As String
         Get
-            Dim Result As String = UserSettings("HSDRTI/TestSettings/TimeStamp")
-            Return Result
+            Return UserSettings("HSDRTI/TestSettings/TimeStamp")
         End Get
     End Property
 
@@ -579,15 +568,13 @@ Module Properties
 
     Public ReadOnly Property StatServer() As String
         Get
-            Dim Result As String = Settings("HSDRTI/Servers/Stat")
-            Return Result
+            Return Settings("HSDRTI/Servers/Stat")
         End Get
     End Property
 
     Public ReadOnly Property UpdStatServer() As String
         Get
-            Dim Result As String = Settings("HSDRTI/Servers/UpdStat")
-            Return Result
+            Return Settings("HSDRTI/Servers/UpdStat")
         End Get
     End Property
 
@@ -748,8 +735,7 @@ Module Properties
 
     Public ReadOnly Property RE_NINO() As String
         Get
-            Dim Result As String = RegExps("RegExps/NINO")
-            Return Result
+            Return RegExps("RegExps/NINO")
         End Get
     End Property
 
@@ -770,78 +756,67 @@ Module Properties
 
     Public ReadOnly Property RE_String() As String
         Get
-            Dim Result As String = RegExps("RegExps/String")
-            Return Result
+            Return RegExps("RegExps/String")
         End Get
     End Property
 
     Public ReadOnly Property RE_ANString() As String
         Get
-            Dim Result As String = RegExps("RegExps/ANString")
-            Return Result
+            Return RegExps("RegExps/ANString")
         End Get
     End Property
 
     Public ReadOnly Property RE_PCString() As String
         Get
-            Dim Result As String = RegExps("RegExps/PCString")
-            Return Result
+            Return RegExps("RegExps/PCString")
         End Get
     End Property
 
     Public ReadOnly Property RE_InitString() As String
         Get
-            Dim Result As String = RegExps("RegExps/InitString")
-            Return Result
+            Return RegExps("RegExps/InitString")
         End Get
     End Property
 
     Public ReadOnly Property RE_StdString() As String
         Get
-            Dim Result As String = ""
-            Return Result
+            Return ""
         End Get
     End Property
 
     Public ReadOnly Property RE_WeekNo() As String
         Get
-            Dim Result As String = RegExps("RegExps/WeekNo")
-            Return Result
+            Return RegExps("RegExps/WeekNo")
         End Get
     End Property
 
     Public ReadOnly Property RE_MonthNo() As String
         Get
-            Dim Result As String = RegExps("RegExps/MonthNo")
-            Return Result
+            Return RegExps("RegExps/MonthNo")
         End Get
     End Property
 
     Public ReadOnly Property RE_PerCov() As String
         Get
-            Dim Result As String = RegExps("RegExps/PerCov")
-            Return Result
+            Return RegExps("RegExps/PerCov")
         End Get
     End Property
 
     Public ReadOnly Property RE_NILetters() As String
         Get
-            Dim Result As String = RegExps("RegExps/NILetters")
-            Return Result
+            Return RegExps("RegExps/NILetters")
         End Get
     End Property
 
     Public ReadOnly Property RE_ECON() As String
         Get
-            Dim Result As String = RegExps("RegExps/ECON")
-            Return Result
+            Return RegExps("RegExps/ECON")
         End Get
     End Property
 
     Public ReadOnly Property RE_SCON() As String
         Get
-            Dim Result As String = RegExps("RegExps/SCON")
-            Return Result
+            Return RegExps("RegExps/SCON")
         End Get
     End Property
 
@@ -874,7 +849,7 @@ Module Properties
     ''' </summary>
     Public Function NextFileName(Typ As String, PN As String, Optional ByRef FN As String = "") As String
         FN = Typ & "-" & PN & "-" & Format(Today, "yyyyMMdd")
-        Dim Result, Found As String
+        Dim Found As String
         Dim Fldr As String = Folder(Typ)
         If Dir(Fldr & FN & ".xml*", FileAttribute.Normal) = "" Then
             FN = FN & ".xml"
@@ -899,8 +874,7 @@ Module Properties
             ' wider.
             FN = FN & "-" & Format(MaxNo + 1, "000") & ".xml"
         End If
-        Result = Fldr & FN
-        Return Result
+        Return Fldr & FN
     End Function
 
     ''' <summary>
@@ -914,7 +888,7 @@ Module Properties
         Else
             FN = Typ & "-" & Format(Today, "yyyyMMdd")
         End If
-        Dim Result, Found As String
+        Dim Found As String
         Dim Dest As String = Fldr
         ' An empty Fldr is left empty, so the result is a bare file name resolved against the
         ' current directory.
@@ -939,13 +913,12 @@ Module Properties
             Loop
             FN = FN & "-" & Format(MaxNo + 1, "000") & "." & ext
         End If
-        Result = Dest & FN
-        Return Result
+        Return Dest & FN
     End Function
 
     Public Function NextDSSFileName(Typ As String, Optional ByRef FN As String = "") As String
         FN = Typ & "-" & Format(Today, "yyyyMMdd")
-        Dim Result, Found As String
+        Dim Found As String
         Dim Fldr As String = Folder(Typ)
         If Dir(Fldr & FN & ".xls", FileAttribute.Normal) = "" Then
             FN = FN & ".xls"
@@ -965,8 +938,7 @@ Module Properties
             Loop
             FN = FN & "-" & Format(MaxNo + 1, "000") & ".xls"
         End If
-        Result = Fldr & FN
-        Return Result
+        Return Fldr & FN
     End Function
 
     ''' <summary>
@@ -1000,7 +972,7 @@ Module Properties
 
     Public Function NextSSFileName(Typ As String, Optional ByRef FN As String = "") As String
         FN = Typ & "-" & Format(Today, "yyyyMMdd")
-        Dim Result, Found As String
+        Dim Found As String
         Dim Fldr As String = Folder(Typ)
         If Dir(Fldr & FN & ".xls", FileAttribute.Normal) = "" Then
             FN = FN & ".xls"
@@ -1020,8 +992,7 @@ Module Properties
             Loop
             FN = FN & "-" & Format(MaxNo + 1, "000") & ".xls"
         End If
-        Result = Fldr & FN
-        Return Result
+        Return Fldr & FN
     End Function
 
     Public Property PGL1NOTFolder() As String
@@ -1099,7 +1070,7 @@ Module Properties
     ''' </summary>
     Public ReadOnly Property ComsFldr(Optional Typ As String = "") As String
         Get
-            Dim Result, Fldr As String
+            Dim Fldr As String
             If Typ <> "" Then
                 Fldr = Folder(Typ)
             Else
@@ -1112,8 +1083,7 @@ Module Properties
             If Dir(Fldr, FileAttribute.Directory) = "" Then
                 MkDir(Fldr)
             End If
-            Result = Fldr
-            Return Result
+            Return Fldr
         End Get
     End Property
 
@@ -1134,7 +1104,6 @@ Module Properties
     ''' XmlDocument holds only one root element.
     ''' </summary>
     Private Function GetNode(ByRef Doc As XmlDocument, ByRef N As String) As XmlElement
-        Dim Result As XmlElement
         Dim Nd As XmlElement = Nothing
         Dim Parent As XmlElement = Nothing
         Nd = CType(Doc.SelectSingleNode(N), XmlElement)
@@ -1162,8 +1131,7 @@ Module Properties
             Next
             Parent = Nothing
         End If
-        Result = Nd
-        Return Result
+        Return Nd
     End Function
 
     Public Function GetValue(ByRef D As XmlDocument, ByRef N As String) As String

@@ -454,7 +454,7 @@ Public Class EmployerPaymentSummary
             End If
             ' Aid is written only when the period-end year is exactly 2021. In later years a
             ' sector flag still produces the block but never the Aid element.
-            If UseTaxYearEnd = 2021L AndAlso (DeMinimisStateAid_Aid <> "" Or blnEntered) Then
+            If UseTaxYearEnd = lVTYEDATE_2021 AndAlso (DeMinimisStateAid_Aid <> "" Or blnEntered) Then
                 Dim strDeMinimisStateAid_Aid As String = DeMinimisStateAid_Aid
                 ' A ticked sector with no amount still sends Aid, as 0.00.
                 If strDeMinimisStateAid_Aid = "" Then strDeMinimisStateAid_Aid = "0.00"

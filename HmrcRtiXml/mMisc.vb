@@ -138,8 +138,7 @@ Module mMisc
             trans.LoadInput(ms)
             sha = Security.Cryptography.SHA1.Create()
             hash = trans.GetDigestedOutput(sha)
-            Dim h As String = Convert.ToBase64String(hash)
-            Return h
+            Return Convert.ToBase64String(hash)
         Else
             Return ""
         End If

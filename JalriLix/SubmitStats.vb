@@ -159,7 +159,7 @@ Public Class SubmitStats
             Dim FXml As String
             ' The record is queued before any send, so the return value only says whether the
             ' whole queue went out this time; on False the record stays in the file.
-            FXml = "<VELROLIX>" & DecryptFunctions.StringEnc(Xml) & "</VELROLIX>"
+            FXml = "<VELROLIX>" & EncryptFunctions.StringEnc(Xml) & "</VELROLIX>"
             AppendToPayload(FPath, FXml)
             Succ = SubmitPayload(LicURL, FPath, USF)
         End If
@@ -381,7 +381,7 @@ Public Class SubmitStats
         Dim XD As New XmlDocument
         Dim XD2 As New XmlDocument
         Dim E As XmlElement
-        Dim SCorrStr As String
+        Dim SuccStr As String
         E = AppendRNode(XD, "SubStat", "")
         AppendNode(E, "AppName", AppName)
         AppendNode(E, "AppVers", AppVers)
@@ -402,13 +402,13 @@ Public Class SubmitStats
         AppendNode(E, "MACount", MAC)
         AppendNode(E, "IOCount", IOC)
         AppendNode(E, "IRCount", IRC)
-        SCorrStr = ""
+        SuccStr = ""
         If Succ Then
-            SCorrStr = "yes"
+            SuccStr = "yes"
         Else
-            SCorrStr = "no"
+            SuccStr = "no"
         End If
-        AppendNode(E, "Success", SCorrStr)
+        AppendNode(E, "Success", SuccStr)
         ' Local time with four fractional-second digits and the UTC offset, so records from
         ' different time zones can be ordered.
         AppendNode(E, "Time", Format(Date.Now, "yyyy-MM-dd HH:mm:ss.ffffzzz"))
@@ -479,7 +479,7 @@ Public Class SubmitStats
     Protected Shared Function AppendNode(ByRef E As XmlElement, ByRef N As String, ByRef T As String) As XmlElement
         Dim R As XmlElement
         ' Setting InnerText escapes the markup characters in T, so values cannot add elements.
-        R = CType(E.OwnerDocument.CreateElement(N), XmlElement)
+        R = E.OwnerDocument.CreateElement(N)
         R.InnerText = T
         E.AppendChild(R)
         Return R
@@ -632,9 +632,7 @@ Public Class SubmitStats
     ''' <param name="AppDataPath">app data path</param>
     Protected Shared ReadOnly Property UserSettingsFile(ByVal AppDataPath As String) As String
         Get
-            Dim FStr As String
-            FStr = xmlPathForDP(AppDataPath) & "UserSettings.xml"
-            Return FStr
+            Return xmlPathForDP(AppDataPath) & "UserSettings.xml"
         End Get
     End Property
 End Class

@@ -384,9 +384,7 @@ Public Class Converter
     End Function
 
     Protected Function GetRecordset(ByVal Con As OleDbConnection, ByVal Q As String, ByVal ParamArray P() As Object) As OleDbDataReader
-        Dim DR As OleDbDataReader
-        DR = GetCommandA(Con, Q, P).ExecuteReader
-        GetRecordset = DR
+        GetRecordset = GetCommandA(Con, Q, P).ExecuteReader
     End Function
 
     Protected Function GetString(ByVal DR As OleDbDataReader, ByVal Nm As String) As String

@@ -30,7 +30,6 @@ Public Module Misc
     ''' and returns c.
     ''' </summary>
     Public Function GetNode(ByRef Doc As XmlDocument, ByRef N As String) As Xml.XmlElement
-        Dim X As Xml.XmlElement
         Dim Rt As Xml.XmlElement = Nothing
         Dim NdP As Xml.XmlElement = Nothing
         Rt = Doc.SelectSingleNode(N)
@@ -57,8 +56,7 @@ Public Module Misc
             NdP = Nothing
 
         End If
-        X = Rt
-        Return X
+        Return Rt
 
     End Function
 

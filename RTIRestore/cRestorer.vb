@@ -183,11 +183,11 @@ Friend Class cRestorer
     Protected ReadOnly Property AppDataPath As String
         Get
             ' The result has no trailing backslash, so callers add "\" themselves.
-            Dim TeSt As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-            If TeSt.EndsWith("\") = False Then TeSt &= "\"
-            TeSt &= My.Application.Info.CompanyName
-            TeSt &= "\" & AppName
-            Return TeSt
+            Dim strPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+            If strPath.EndsWith("\") = False Then strPath &= "\"
+            strPath &= My.Application.Info.CompanyName
+            strPath &= "\" & AppName
+            Return strPath
         End Get
     End Property
 
@@ -547,13 +547,13 @@ Friend Class cRestorer
         End If
 
 
-        Dim DBLoctoRestoreldLoc As String = ""
+        Dim CurrentDBLoc As String = ""
         'get database location only if settings file is also found
-        If RestoreDatabase = True And IsDefaultDatabaseLoc(VP, DBLoctoRestoreldLoc) = False Then
-            If My.Computer.FileSystem.FileExists(DBLoctoRestoreldLoc) = True Then
+        If RestoreDatabase = True And IsDefaultDatabaseLoc(VP, CurrentDBLoc) = False Then
+            If My.Computer.FileSystem.FileExists(CurrentDBLoc) = True Then
                 'Notifies if the database file is not in the default location
                 Dim strData As New StringBuilder
-                strData.AppendFormat("Restoring the database will overwrite the current version of the database in location [{0}] with the backup copy.  Are you sure that you wish to restore the database?  If you select ""no"" the software will use the current version of the database in location [{0}] instead of overwriting it.", DBLoctoRestoreldLoc)
+                strData.AppendFormat("Restoring the database will overwrite the current version of the database in location [{0}] with the backup copy.  Are you sure that you wish to restore the database?  If you select ""no"" the software will use the current version of the database in location [{0}] instead of overwriting it.", CurrentDBLoc)
                 ' No is the default button. Answering No clears RestoreDatabase, which skips the
                 ' version check and the database step, and the other parts are still restored.
                 If MsgBox(strData.ToString, vbYesNo + vbQuestion + vbDefaultButton2, "   Restore Database") = vbNo Then
@@ -681,13 +681,13 @@ Friend Class cRestorer
     End Function
 
     Protected Function ChangeExt(ByVal Filename As String, ByVal Ext As String) As String
-        Dim TeSt As String = Filename
-        Dim lngPos As Integer = InStrRev(TeSt, ".", , CompareMethod.Text)
+        Dim strBase As String = Filename
+        Dim lngPos As Integer = InStrRev(strBase, ".", , CompareMethod.Text)
         ' For example, "C:\Data\Run.mdb" with "xml" becomes "C:\Data\Run.xml".
-        If lngPos > 0 Then TeSt = Mid(TeSt, 1, lngPos - 1)
+        If lngPos > 0 Then strBase = Mid(strBase, 1, lngPos - 1)
         Dim strExt As String = Ext
         If strExt.StartsWith(".") = False Then strExt = "." & strExt
-        Return TeSt & strExt
+        Return strBase & strExt
     End Function
 
     ''' <summary>
@@ -790,9 +790,9 @@ Friend Class cRestorer
     Protected ReadOnly Property FileLocAtt(ByVal VP As Boolean) As String
         Get
             If VP = True Then
-                Return PRTypeAtt
-            Else
                 Return VPTypeAtt
+            Else
+                Return PRTypeAtt
             End If
         End Get
     End Property

@@ -142,7 +142,7 @@ L0:
         DispErr()
     End Sub
 
-    Private Sub lvPayrolls_ItemClick(ByVal Item As ListViewItem)
+    Private Sub lvEmps_ItemClick(ByVal Item As ListViewItem)
         ' Runs only when the clicked row is a different employer and no reload is in progress. If
         ' the current record cannot be autosaved, the previous row is selected again, with loading
         ' off so that reselection does not recurse.
@@ -151,10 +151,10 @@ L0:
 
 
                 LoadData(Val(Item.Tag))
-                Last_EmpID = Val(CStr(EmpObj.NESTEmployerID))
+                Last_EmpID = EmpObj.NESTEmployerID
             ElseIf EmpObj.NESTEmployerID > 0 Then
                 AllowLoading = False
-                setLVByData(lvEmps, Val(CStr(EmpObj.NESTEmployerID)))
+                setLVByData(lvEmps, EmpObj.NESTEmployerID)
                 AllowLoading = True
             End If
         End If
@@ -171,10 +171,10 @@ L0:
         End Try
     End Function
     Private Sub lvEmps_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lvEmps.Click
-        If lvEmps.SelectedItems.Count > 0 Then lvPayrolls_ItemClick(lvEmps.SelectedItems(0))
+        If lvEmps.SelectedItems.Count > 0 Then lvEmps_ItemClick(lvEmps.SelectedItems(0))
     End Sub
 
-    Private Sub lvPayrolls_ColumnClick(ByVal sender As Object, ByVal e As ColumnClickEventArgs) Handles lvEmps.ColumnClick
+    Private Sub lvEmps_ColumnClick(ByVal sender As Object, ByVal e As ColumnClickEventArgs) Handles lvEmps.ColumnClick
         ' Determine if clicked column is already the column that is being sorted.
         If (e.Column = lvwColumnSorter.SortColumn) Then
             ' Reverse the current sort direction for this column.
@@ -193,7 +193,7 @@ L0:
         Me.lvEmps.Sort()
     End Sub
 
-    Private Sub Payrolls_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub NESTEmployers_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' A form holding entered data cannot close until an organisation name is given, because
         ' AutoSave refuses to save without one.
@@ -305,7 +305,7 @@ L0:
         Upd = SavePRRec()
         If Not PopLVR(False) Then Exit Function
 
-        Last_EmpID = Val(EmpObj.NESTEmployerID)
+        Last_EmpID = EmpObj.NESTEmployerID
         If Upd Then
             LoadData(Last_EmpID)
         ElseIf lvEmps.Items.Count <> 1 Then
@@ -392,7 +392,7 @@ L0:
     ''' </summary>
     Private Function ChkTouched() As Boolean
 
-        ' While Save runs, PopLVR can reselect a row and call lvPayrolls_ItemClick. Returning True
+        ' While Save runs, PopLVR can reselect a row and call lvEmps_ItemClick. Returning True
         ' here stops that from starting a second AutoSave inside the first.
         If m_IsSaving Then Return True
 
@@ -474,7 +474,7 @@ L0:
         ' and does nothing.
         LoadData(ID)
         If lvEmps.SelectedItems.Count > 0 Then
-            lvPayrolls_ItemClick(lvEmps.SelectedItems(0))
+            lvEmps_ItemClick(lvEmps.SelectedItems(0))
         End If
     End Sub
 
@@ -489,7 +489,7 @@ L0:
 
         If lvEmps.Items.Count > 0 Then
             lvEmps.Items(0).Selected = True
-            lvPayrolls_ItemClick(lvEmps.Items(0))
+            lvEmps_ItemClick(lvEmps.Items(0))
         Else
             ClearForm(Me)
             InitNew()
@@ -502,7 +502,7 @@ L0:
 
         If lvEmps.Items.Count = 1 Then
             lvEmps.Items(0).Selected = True
-            lvPayrolls_ItemClick(lvEmps.Items(0))
+            lvEmps_ItemClick(lvEmps.Items(0))
         Else
             InitNew()
         End If
@@ -662,7 +662,7 @@ L0:
         Dim LI As ListViewItem
 
         If DoReload Then
-            ' PopLVR calls ShowEmployerIfOneRec, which reaches lvPayrolls_ItemClick. With loading
+            ' PopLVR calls ShowEmployerIfOneRec, which reaches lvEmps_ItemClick. With loading
             ' off, only the row chosen below is loaded, and DoEvents drains pending events before
             ' loading is turned back on.
             AllowLoading = False
@@ -726,7 +726,7 @@ L0:
     End Function
 
     Private Sub Search_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles findOrgName.KeyPress, findEmpRef.KeyPress
-        If Asc(e.KeyChar) = 13 Then
+        If e.KeyChar = ControlChars.Cr Then
             PopLVR(True)
         End If
     End Sub

@@ -46,7 +46,7 @@ Public Class cNestImport
         Public MatchToID As Long
     End Structure
 
-    Public Sub New(ByVal fAdvSettings As VELROLIXAdvancedSettings.AdvSettings, ByVal fDataCon As DataConnection, ByVal fxmlPath As String, ByVal fAppRef As String, ByVal o As String)
+    Public Sub New(ByVal fAdvSettings As VELROLIXAdvancedSettings.AdvSettings, ByVal fDataCon As DataConnection, ByVal fxmlPath As String, ByVal fAppRef As String, ByVal fFolder As String)
         AdvSettings = fAdvSettings
         DataCon = fDataCon
         xmlPath = fxmlPath
@@ -126,7 +126,7 @@ Public Class cNestImport
 
     Private Sub LoadCSVColsHdr(ByRef F As String, ByRef CF As String, ByRef NR As Long, ByVal Del As String, ByVal Enc As Boolean)
         Try
-            Dim IO As Integer
+            Dim Col As Integer
             Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
             SC = 0
             HSCol = -1
@@ -136,13 +136,13 @@ Public Class cNestImport
             Dim CurrentRow As String()
             If Not MyReader.EndOfData Then
                 CurrentRow = MyReader.ReadFields()
-                For IO = 0 To UBound(CurrentRow)
-                    If CurrentRow(IO) <> "" Then
-                        Dim CHdr As String = CurrentRow(IO)
+                For Col = 0 To UBound(CurrentRow)
+                    If CurrentRow(Col) <> "" Then
+                        Dim CHdr As String = CurrentRow(Col)
                         If HSCol < 0 AndAlso Replace(UCase(CHdr), " ", "") = UCheckIncludeCol Then
-                            HSCol = IO
+                            HSCol = Col
                         Else
-                            AddSSCol(CHdr, IO + 1)
+                            AddSSCol(CHdr, Col + 1)
                         End If
                     End If
                 Next
@@ -396,7 +396,7 @@ L0:
         Err.Raise(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext)
     End Sub
 
-    Public Sub Validation(ByVal R() As NestEmpRow, ByVal RC As Long, ByRef E() As Exceptions, ByRef EC As Integer, ByVal IsXML As Boolean, IDDict As Dictionary(Of String, String))
+    Public Sub Validation(ByVal R() As NestEmpRow, ByVal RC As Long, ByRef E() As Exceptions, ByRef EC As Integer, ByVal HasNoHeaderRow As Boolean, IDDict As Dictionary(Of String, String))
         Dim myCursor As Cursor
         Dim Row As Long
 
@@ -405,7 +405,7 @@ L0:
 
         For Row = 0 To RC - 1
             Dim Ri As Integer
-            Ri = CInt(Row + GlobalProcs.IIf(IsXML, 1, 2))
+            Ri = CInt(Row + GlobalProcs.IIf(HasNoHeaderRow, 1, 2))
 
             Validate(R(Row), Ri, E, EC, IDDict)
             Lbl.Text = "Validation: Import NEST Employer Details: Record - " & CStr(RC)
@@ -595,7 +595,7 @@ L0:
             If lv.Items(I).SubItems.Count > 0 AndAlso lv.Items(I).SubItems(1).Text <> "" Then
                 FI = CInt(Val(lv.Items(I).SubItems(1).Tag))
             End If
-            DCols(CN).SrcName = CStr(lv.Items(I).SubItems(1).Text)
+            DCols(CN).SrcName = lv.Items(I).SubItems(1).Text
             DCols(CN).SrcCol = FI
         Next
     End Sub
@@ -671,7 +671,7 @@ L0:
                 InitPB(CBool(RC))
 
                 For I = 0 To RC - 1
-                    Dim NewData As VELROLIXDataClasses.NestEmployer = DataCon.GetNestEmployer(CLng(Val(Rows(I).MatchToID)), con)
+                    Dim NewData As VELROLIXDataClasses.NestEmployer = DataCon.GetNestEmployer(Rows(I).MatchToID, con)
 
                     ' Blank cells never overwrite stored values.
                     If Trim(Rows(I).NESTEmployerRefNo) <> "" Then NewData.NESTEmployerReferenceNumber = Rows(I).NESTEmployerRefNo

@@ -11,7 +11,7 @@ Imports System.Net
 
 Public Module StatsServer
     Public Const DefPrefix As String = "http://127.0.0.1:8733/"
-    ' The password the client's DecryptFunctions.StringEnc encrypts each queued record with.
+    ' The password the client's EncryptFunctions.StringEnc encrypts each queued record with.
     Private Const Stats_PWD As String = "<STATS_PASSWORD>"
     Private Listener As HttpListener
     Public ReadOnly Records As New List(Of String)
