@@ -1180,7 +1180,7 @@ Public Class EYUWizard
   ''' reference only and are not saved back by this step.
   ''' </summary>
   Private Sub LoadWizPnDDetails(frm As WizPayAndDeds)
-    frm.empName.Text = m_Data.Employer
+    frm.empName.Text = m_Data.EmployeeName
     frm.workNo.Text = m_Data.EtPayId
     frm.taxCode.Text = m_Data.EtPymtTaxCode
     frm.W1M1 = m_Data.EtPymtTaxCodeBasisNonCumulative
@@ -1728,7 +1728,7 @@ Public Class EYUWizard
   Private Sub LoadWizNICDetails(frm As WizNIC)
     ' Add a default entry
     m_Data.ChekcNIL()
-    frm.empName.Text = m_Data.Employer
+    frm.empName.Text = m_Data.EmployeeName
     frm.workNo.Text = m_Data.EtPayId
     frm.lblNote.Text = NICPage & " of " & m_Data.NILCount & " NI Letters"
     If UseTaxYearEnd >= 2017 Then
@@ -2015,7 +2015,7 @@ Public Class EYUWizard
   End Function
 
   Private Sub LoadWizStatDetails(frm As WizStat)
-    frm.empName.Text = m_Data.Employer
+    frm.empName.Text = m_Data.EmployeeName
     frm.workNo.Text = m_Data.EtPayId
 
     frm.ASMP.Text = Converters.FormatC(m_Data.EtPymtSMPYTD)
@@ -2292,7 +2292,7 @@ Public Class EYUWizard
   ''' Non-pension data shows none of these controls and loads none of their values.
   ''' </summary>
   Private Sub LoadWizLeaveDetails(frm As WizLeave)
-    frm.empName.Text = m_Data.Employer
+    frm.empName.Text = m_Data.EmployeeName
     frm.workNo.Text = m_Data.EtPayId
 
     frm.TCP1.Visible = IsPensionData
@@ -2378,7 +2378,7 @@ Public Class EYUWizard
   End Sub
 
   Private Sub LoadWizStarterDetails(frm As WizStarter)
-    frm.empName.Text = m_Data.Employer
+    frm.empName.Text = m_Data.EmployeeName
     frm.workNo.Text = m_Data.EtPayId
     frm(IsPensionData) = m_Data.StarterTyp
     frm.StartDateTxt = m_Data.EtStrStartDate

@@ -2257,7 +2257,7 @@ Public Class cEYUData
     ''' A display name built from the current values, not the baselines, so it changes as soon as a
     ''' name field is edited. It has no stored value and no Touched_ counterpart.
     ''' </summary>
-    Public ReadOnly Property Employer As String
+    Public ReadOnly Property EmployeeName As String
         Get
             ' When the non-individual flag converts to True, only EDSur is shown, with forenames
             ' and initials ignored. Any other value of the flag takes the personal-name path
@@ -2267,7 +2267,7 @@ Public Class cEYUData
             Else
                 ' Personal names come out as "Surname, Forenames". For example, EDSur "Surname",
                 ' EDFore1 "First" and EDFore2 "Second" give "Surname, First Second".
-                Dim thisEmployer As String = m_EDSur
+                Dim thisName As String = m_EDSur
                 Dim first As String = m_EDFore1
                 ' The second forename is used even without a first one. EDFore1 "" with EDFore2
                 ' "Second" gives "Surname, Second", with no leading space.
@@ -2287,16 +2287,16 @@ Public Class cEYUData
                 ' The comma is added only when both parts are present. Surname alone gives
                 ' "Surname", forenames alone give "First Second", and all blank gives "".
                 If first <> "" Then
-                    If thisEmployer <> "" Then
-                        thisEmployer = thisEmployer & ", " & first
+                    If thisName <> "" Then
+                        thisName = thisName & ", " & first
                     Else
-                        thisEmployer = first
+                        thisName = first
                     End If
                 End If
 
                 ' Nothing in a name field behaves as "" in the tests and joins above, so the
                 ' result is never Nothing for this path.
-                Return thisEmployer
+                Return thisName
             End If
         End Get
     End Property
