@@ -179,9 +179,7 @@ Partial Public Class DataConnection
                     .AddB("LeaveDateSubmitted", Emp.LeavingDateSubmitted, Emp.Touched_LeavingDateSubmitted Or isInsert)
                     .AddD("LeaveDate", Emp.LeavingDate, Emp.Touched_LeavingDate Or isInsert)
                     .AddB("OccPensionBereaved", Emp.Bereaved, Emp.Touched_Bereaved Or isInsert)
-                    ' The amount column is paired with Touched_Amount, not a flag named after
-                    ' occPenAmount.
-                    .AddN("OccPensionAmount", Emp.occPenAmount, Emp.Touched_Amount Or isInsert)
+                    .AddN("OccPensionAmount", Emp.occPenAmount, Emp.Touched_occPenAmount Or isInsert)
                     .Add("Notes", Emp.Notes, Emp.Touched_Notes Or isInsert)
                     .AddB("OccPenInd", Emp.OccPenInd, Emp.Touched_OccPenInd Or isInsert)
                     .Add("P45TaxCode", Emp.P45TaxCode, Emp.Touched_P45TaxCode Or isInsert)

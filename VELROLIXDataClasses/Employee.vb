@@ -1,7 +1,7 @@
 ''' <summary>
 ''' One employee as the Employees table holds it; every value is text except the two keys.
 ''' Touched_X is True while X differs from its value at the last SetOrigs, so a save can write
-''' only what changed. occPenAmount reports through Touched_Amount.
+''' only what changed.
 ''' </summary>
 Public Class Employee
 
@@ -176,7 +176,7 @@ Public Class Employee
             Return Not (o_Bereaved = Bereaved)
         End Get
     End Property
-    Public ReadOnly Property Touched_Amount As Boolean
+    Public ReadOnly Property Touched_occPenAmount As Boolean
         Get
             Return Not (o_occPenAmount = occPenAmount)
         End Get
