@@ -172,6 +172,8 @@ Public Class frmSetup
         If Pro Then fldrP6NOT.SetFolder(DOC, "P6NOT")
         If Pro Then fldrSL1NOT.SetFolder(DOC, "SL1NOT")
         If Pro Then fldrSL2NOT.SetFolder(DOC, "SL2NOT")
+        If Pro Then fldrPGL1NOT.SetFolder(DOC, "PGL1NOT")
+        If Pro Then fldrPGL2NOT.SetFolder(DOC, "PGL2NOT")
         If Pro Or Prt Then Properties.P45Folder = DOC & IIf(DOC.EndsWith("\"), "", "\") & "P45" : CreateFolder(Properties.P45Folder)
         If Pro Or Prt Then Properties.P60Folder = DOC & IIf(DOC.EndsWith("\"), "", "\") & "P60" : CreateFolder(Properties.P60Folder)
         If Pro Or Lite Then Properties.PAYROLLFolder = DOC & IIf(DOC.EndsWith("\"), "", "\") & "Payroll"
@@ -283,7 +285,7 @@ Public Class frmSetup
             Dim S() As String = Split(FN, "\")
             Dim X As String = S(UBound(S))
             Dim L As Integer = Len(X)
-            Dim XFN As Long = Val(Trim(Mid(X, L4, L - L4)))
+            Dim XFN As Long = Val(Trim(Mid(X, L3, L - L2 - L3 + 1)))
             If XFN > FNX Then FNX = XFN
             FN = Dir()
         Loop
