@@ -270,8 +270,10 @@ Public Class SubmitStats
         Dim FAc As FileAccess
         Failed = False
         FStrm = Nothing
-        ' Retries with no delay and no limit until the exclusive open succeeds, so callers wait
-        ' for as long as another process or thread holds the file.
+        Dim tries As Integer
+        tries = 0
+        ' Up to 20 attempts with random 1 to 20 ms pauses while another process or thread holds
+        ' the file; if all fail, Nothing is returned.
         Do Until Failed
             Try
                 FMd = FileMode.OpenOrCreate
@@ -283,7 +285,13 @@ Public Class SubmitStats
                 FStrm = New FileStream(Pth, FMd, FAc, FileShare.None)
                 Failed = True
             Catch ex As Exception
-
+                FStrm = Nothing
+                Randomize()
+                Threading.Thread.Sleep(Int(Rnd() * 20) + 1)
+                tries += 1
+                If tries >= 20 Then
+                    Exit Do
+                End If
             End Try
         Loop
         Return FStrm
@@ -348,6 +356,9 @@ Public Class SubmitStats
             If Not (RqWStr Is Nothing) Then
                 RqWStr.Close()
                 RqWStr = Nothing
+            End If
+            If WEx.Response IsNot Nothing Then
+                WEx.Response.Close()
             End If
         Catch ex As Exception
             If Not (RqWStr Is Nothing) Then
