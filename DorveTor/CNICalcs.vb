@@ -524,6 +524,7 @@ ByRef LELtoST As Decimal, ByRef LELtoPT As Decimal, ByRef PTtoUEL As Decimal, By
                     curAboveUEL = 0
                 End If
                 curFUSTtoUEL = curAboveFUST - curAboveUEL
+                curPTtoUEL = curAbovePT - curAboveUEL
                 ' The employee pays rate E on PT-to-UEL as one amount and F above the UEL. The
                 ' employer line rounds once over ST-to-UEL with D and E together, so it can differ
                 ' by a penny from rounding each band separately.
