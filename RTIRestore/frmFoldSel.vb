@@ -3,6 +3,7 @@
 ''' path SetPath gives, with a New Folder button unless NewFolderBtn is hidden.
 ''' </summary>
 Public Class frmFoldSel
+    Implements IDisposable
     Friend NewFolderBtn As New Button
     Protected m_Dialog As New FolderBrowserDialog
     Protected m_IsOK As Boolean = False
@@ -24,5 +25,10 @@ Public Class frmFoldSel
     Public Sub ShowDialog()
         m_Dialog.ShowNewFolderButton = NewFolderBtn.Visible
         m_IsOK = (m_Dialog.ShowDialog() = DialogResult.OK)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Dialog.Dispose()
+        NewFolderBtn.Dispose()
     End Sub
 End Class

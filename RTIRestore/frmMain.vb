@@ -93,6 +93,7 @@ Public Class frmMain
     If fs.IsOK Then
       RestoreLoc.Text = fs.Path()
     End If
+    fs.Dispose()
     fs = Nothing
   End Sub
 
