@@ -156,7 +156,7 @@ Partial Public Class EarlierYearUpdateBuilder
         If Yr = 0 Then
             Dim TY As New Date(Now.Year, 4, 5)
             If TY > Now.Date Then
-                TY.AddYears(-1)
+                TY = TY.AddYears(-1)
             End If
             Yr = TY.Year
         End If
@@ -503,8 +503,8 @@ Partial Public Class EarlierYearUpdateBuilder
     Protected Sub AddSeconded2013(ByRef Obj As XmlNode, ByRef O6M As String, ByRef LT6M As String, ByRef IOUK As String, ByRef EEACC As String, ByRef EPM6 As String)
         Dim ObjSec As XmlNode = Nothing
         Dim ObjStr As XmlNode = Nothing
-        If O6M <> "" Or LT6M <> "" Or IOUK <> "" Or EEACC <> "" Or _
-                    EPM6 <> "" Then
+        If StringToBool(O6M) Or StringToBool(LT6M) Or StringToBool(IOUK) Or StringToBool(EEACC) Or _
+                    StringToBool(EPM6) Then
             ObjStr = Obj.SelectSingleNode("Starter")
             If ObjStr Is Nothing Then ObjStr = GenNode(Obj, "Starter", "")
             ' The three stay options are exclusive: only the first true one in the order 183
@@ -560,7 +560,7 @@ Partial Public Class EarlierYearUpdateBuilder
 
     Protected Sub AddEYUEmpStart(ByRef Obj As XmlNode, ByRef StDt As String, ByRef StDec As String, ByRef SL As String, Optional ByVal PGL As String = "")
         ' No Starter is written when every start value is empty.
-        If StDt <> "" Or StDec <> "" Or SL <> "" Or PGL <> "" Then
+        If StDt <> "" Or StDec <> "" Or StringToBool(SL) Or StringToBool(PGL) Then
             Dim ObjSt As XmlNode
             ' This always creates a new Starter, so it must run before AddSeconded2013 and
             ' AddPension. Those two reuse the first Starter they find, and only create one
