@@ -129,7 +129,7 @@ Partial Public Class EarlierYearUpdateBuilder
                 Or EDPtnrInitials <> "" Or EDPtnrSur <> "" Then
             Dim PartnerNode As XmlNode
             PartnerNode = GenNode(DetailsNode, "PartnerDetails", "")
-            AddNINode(PartnerNode, "NINO", EDPtnrNINO)
+            AddNINode(PartnerNode, "NINO", UCase(EDPtnrNINO))
             AddNameV2(PartnerNode, "", EDPtnrFore1, EDPtnrFore2, EDPtnrSur, EDPtnrInitials)
             PartnerNode = Nothing
         End If

@@ -249,7 +249,7 @@ Public Class cFPS
                 EDPtnrInitials <> "" Or EDPtnrSur <> "" Then
             Dim x As Xml.XmlNode
             x = GenNode(p, "PartnerDetails", "")
-            AddNINode(x, "NINO", EDPtnrNINO)
+            AddNINode(x, "NINO", UCase(EDPtnrNINO))
             AddNameV2(x, "", EDPtnrFore1, EDPtnrFore2, EDPtnrSur, EDPtnrInitials)
             x = Nothing
         End If
