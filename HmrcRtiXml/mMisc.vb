@@ -88,10 +88,10 @@ Module mMisc
     End Sub
     Public Sub AddIRMark(ByRef objXML As XmlDocument, ByRef fIRMark As String, ByVal maxSL As Long)
         Dim sTFName As String, lSize As Long, oXMLNode As XmlNode, sNS As String, sTR As String, IRM As String, Anode As XmlNode
-        sTFName = My.Computer.FileSystem.GetTempFileName()
         lSize = 0
         'If maxSL > 0 then we need to check the size of the file to see if it is ok to send
         If maxSL > 0 Then
+            sTFName = My.Computer.FileSystem.GetTempFileName()
             Try
                 objXML.Save(sTFName)
                 If My.Computer.FileSystem.FileExists(sTFName) Then
