@@ -69,9 +69,9 @@ Public Class ListViewColumnSorter
                     If compareResult = 0 Then
                         compareResult = ObjectCompare.Compare(DateX2, DateY2)
                     End If
-                    ' This result is returned directly and never reaches the ascending or
-                    ' descending step below.
-                    Return compareResult
+                    ' This result is returned directly, so the ascending or descending
+                    ' step below is applied here as well.
+                    Return If(OrderOfSort = SortOrder.Ascending, compareResult, If(OrderOfSort = SortOrder.Descending, -compareResult, 0))
                 End If
             End If
             compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)
