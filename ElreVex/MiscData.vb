@@ -42,12 +42,12 @@ Module miscData
         ElseIf StrComp(N, "HMRCOfficeRef", CompareMethod.Text) = 0 And RTI.TestMode Then
             GetTextTest = OffRef
         ElseIf StrComp(N, "SenderPassword", CompareMethod.Text) = 0 Then
-            GetTextTest = SPWD
-            ' If decoding fails, On Error Resume Next keeps the placeholder set on the line above
+            If RTI.TestMode Then GetTextTest = SPWD
+            ' If decoding fails, On Error Resume Next keeps the empty string set at the top
             ' as the result.
             If Not RTI.TestMode Then GetTextTest = My.Application.AdvSetting.StringDec(Node.SelectSingleNode("EncSenderPassword").InnerText)
         ElseIf StrComp(N, "SenderID", CompareMethod.Text) = 0 Then
-            GetTextTest = sID
+            If RTI.TestMode Then GetTextTest = sID
             If Not RTI.TestMode Then GetTextTest = My.Application.AdvSetting.StringDec(Node.SelectSingleNode("EncSenderID").InnerText)
         Else
             GetTextTest = Node.SelectSingleNode(N).InnerText
