@@ -82,6 +82,7 @@ Partial Friend Class MyApplication
                 e.Cancel = True
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "   Error Occurred")
             e.Cancel = True
         End Try
         scrn.Close()
