@@ -36,7 +36,7 @@ Module Properties
     Public ReadOnly Property NoRecsPerBatch() As Integer
         Get
             Dim Result As Integer
-            Dim S As String = Settings("NoRecsPerBatch")
+            Dim S As String = Settings("HSDRTI/NoRecsPerBatch")
             If S = "" Then
                 Result = 100
             Else
