@@ -91,9 +91,10 @@ Public Class RefsCol
                     If Not R.WrkBook Is Nothing Then
                         R.WrkBook.Application.EnableEvents = False
                         R.WrkBook.Save()
-                        R.WrkBook.Application.EnableEvents = True
                     End If
                 Catch ex As Exception
+                Finally
+                    If Not R.WrkBook Is Nothing Then R.WrkBook.Application.EnableEvents = True
                 End Try
 
                 'Get the required worksheet---------------------------------------------

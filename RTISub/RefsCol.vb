@@ -533,7 +533,7 @@ Public Class RefsCol
                             ReopenWB = True
                         End If
                     Catch EX As Exception
-
+                        If R.WrkBook IsNot Nothing Then R.WrkBook.Application.EnableEvents = True
                     End Try
 
                     ' True at once for XML and CSV. For a workbook, the user picks a sheet when
@@ -836,7 +836,7 @@ Public Class RefsCol
                         FileKill = True
                     End If
                 Catch EX As Exception
-
+                    If R.WrkBook IsNot Nothing Then R.WrkBook.Application.EnableEvents = True
                 End Try
 
                 If R.SelectWorkSheet Then
