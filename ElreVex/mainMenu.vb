@@ -46,9 +46,10 @@ Friend Class mainMenu
         Me.Close()
     End Sub
     Public Sub mnuPRDets_Click(eventSender As Object, eventArgs As EventArgs) Handles mnuPRDets.Click, PayrollBtn.Click
-        ' The payroll lock is released only after the modal dialog closes, so the lock covers the
+        ' The payroll lock is held until the modal dialog closes, so the lock covers the
         ' whole editing session.
         If Locking.LockPRFile("PAYROLL") Then
+            Try
             If My.Application.AdvSetting.AllowAdminAccess() Then
                 Dim Fm As New VELROLIXPayrollUser.Payrolls
                 Fm.DataCon = My.Application.DataCon
@@ -65,8 +66,10 @@ Friend Class mainMenu
                 Fm.lblcurrTaxYearEndDate.Visible = False
                 Fm.currTaxYearEndDate.Visible = False
                 Fm.ShowDialog()
-                Locking.UnlockPRFile("PAYROLL")
             End If
+            Finally
+                Locking.UnlockPRFile("PAYROLL")
+            End Try
         End If
     End Sub
 
