@@ -157,6 +157,7 @@ Public Class cNestImport
                 NR = NR + 1
                 CurrentRow = MyReader.ReadFields()
             Loop
+            MyReader.Close()
             IncPBMax(NR * 2 - 1)
 
         Catch ex As System.Exception
@@ -204,6 +205,7 @@ Public Class cNestImport
                 NR = NR + 1
                 CurrentRow = MyReader.ReadFields()
             Loop
+            MyReader.Close()
             IncPBMax(NR * 2 - 1)
 
         Catch ex As System.Exception
@@ -309,6 +311,8 @@ Public Class cNestImport
             End If
         End If
 
+        frm.Dispose()
+        FrmExc.Dispose()
         Keys = Nothing
         If Not IsCSV Then Kill(CF)
 
