@@ -253,7 +253,7 @@ Public Module MoveXSL
 
     Public Sub MoveSL2()
         Dim F As String = SL2NOTFolder
-        MoveFile("SL2", F)
+        MoveDPSFiles("SL2", F)
     End Sub
 
     Public Sub MoveAR()
