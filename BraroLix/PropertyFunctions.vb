@@ -286,7 +286,7 @@ Module PropertyFunctions
         Dim data = r.ReadToEnd()
         r.Close()
         fs.Close()
-        Return Regex.Replace(Regex.Replace(data, " xmlns:[^=]*="".*""", ""), " xmlns=""[^""=]*""", "")
+        Return Regex.Replace(Regex.Replace(data, " xmlns:[^=]*=""[^""]*""", ""), " xmlns=""[^""=]*""", "")
     End Function
 #End Region
 
