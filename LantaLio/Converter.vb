@@ -292,7 +292,7 @@ Public Class Converter
         GetAltPayRollLoc(T, P)
         ' An Alt setting with a blank path falls back to the default database, and the
         ' fallback is saved to the settings file.
-        If T <> "STD" And Trim(P) = "" Then
+        If UCase(T) <> "STD" And Trim(P) = "" Then
             'Reset to Standard
             Dim T1 As String = "Std"
             SetAltPayRollLoc(T1, P)
@@ -603,7 +603,7 @@ Public Class Converter
         ExecuteNoErr(Con, "ALTER TABLE Payments ADD COLUMN PensionDeathBen BIT;")
         ' Both 1 and True are tested, so a flag stored as 1 or as Jet's True (-1) counts.
         ExecuteNoErr(Con, "UPDATE employees SET employees.RegPaytTyp = ""FLEXIDD"" WHERE (((employees.FlexiblyAccPensRight)=1)) OR (((employees.FlexiblyAccPensRight)=True));")
-        ExecuteNoErr(Con, "UPDATE employees SET payments.PaytTyp = ""FLEXIDD"" WHERE (((payments.FlexiblyAccPensRight)=1)) OR (((payments.FlexiblyAccPensRight)=True));")
+        ExecuteNoErr(Con, "UPDATE payments SET payments.PaytTyp = ""FLEXIDD"" WHERE (((payments.FlexiblyAccPensRight)=1)) OR (((payments.FlexiblyAccPensRight)=True));")
         ' Only positive UCFPLSNonTax values are copied; other rows keep their NonTaxOrNICPmt.
         ExecuteNoErr(Con, "UPDATE payments SET payments.NonTaxOrNICPmt = [UCFPLSNonTax] WHERE (((payments.UCFPLSNonTax)>0));")
         ' This covers False, 0 and Null, so together with the FLEXIDD update every employee
@@ -634,11 +634,14 @@ Public Class Converter
             C.ConnectionString = BuildConStr(Dest, True)
 
             C.Open()
-            Dim Cmd As New OleDbCommand
-            Cmd.Connection = C
-            Cmd.CommandText = "ALTER DATABASE PASSWORD " & m_Password & " NULL"
-            Cmd.ExecuteNonQuery()
-            C.Close()
+            Try
+                Dim Cmd As New OleDbCommand
+                Cmd.Connection = C
+                Cmd.CommandText = "ALTER DATABASE PASSWORD " & m_Password & " NULL"
+                Cmd.ExecuteNonQuery()
+            Finally
+                C.Close()
+            End Try
             Con.Open()
         End If
     End Sub
