@@ -25,7 +25,7 @@ Module Queries
     ''' saved. RegPaytTyp must already exist from Vers4to5S3.
     ''' </summary>
     Public Const Vers4to5S6 As String = "UPDATE employees SET employees.RegPaytTyp = ""FLEXIDD"" WHERE (((employees.FlexiblyAccPensRight)=1)) OR (((employees.FlexiblyAccPensRight)=True));"
-    Public Const Vers4to5S7 As String = "UPDATE employees SET payments.PaytTyp = ""FLEXIDD"" WHERE (((payments.FlexiblyAccPensRight)=1)) OR (((payments.FlexiblyAccPensRight)=True));"
+    Public Const Vers4to5S7 As String = "UPDATE payments SET payments.PaytTyp = ""FLEXIDD"" WHERE (((payments.FlexiblyAccPensRight)=1)) OR (((payments.FlexiblyAccPensRight)=True));"
     ''' <summary>
     ''' Rows whose UCFPLSNonTax is zero or Null keep their current NonTaxOrNICPmt.
     ''' </summary>
