@@ -24,6 +24,7 @@ Public Module DeleteSubmissions
             F = fldr
             ' A trailing backslash is added so that names can be appended to fldr directly.
             If Not F.EndsWith("\") Then F = F + "\"
+            Try
             For Lp = 0 To UBound(fls)
                 If fls(Lp) <> "" Then
                     If My.Computer.FileSystem.FileExists(F + fls(Lp)) Then
@@ -32,8 +33,9 @@ Public Module DeleteSubmissions
                 End If
                 Application.DoEvents()
             Next
-
+            Finally
             If Prg IsNot Nothing Then Prg.Close()
+            End Try
         End If
     End Sub
     ''' <summary>
@@ -55,6 +57,7 @@ Public Module DeleteSubmissions
 
             F = fldr
             If Not F.EndsWith("\") Then F = F + "\"
+            Try
             For Each Item As ListViewItem In lv.Items
                 fl = Item.SubItems(c).Text
                 If fl <> "" Then
@@ -64,8 +67,9 @@ Public Module DeleteSubmissions
                 End If
                 Application.DoEvents()
             Next
-
+            Finally
             Prg.Close()
+            End Try
         End If
     End Sub
 End Module
