@@ -588,7 +588,7 @@ Partial Public Class EPS
     ''' </summary>
     Private Sub MonthTB_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdMonth.Validated, NPFPFDMonth.Validated, NPFPTDMonth.Validated, PIAFDMonth.Validated, PIATDMonth.Validated
         Dim TB As TextBox = CType(sender, TextBox)
-        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^[1-9]|0[1-9]|1[0-2]$") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^([1-9]|0[1-9]|1[0-2])$") Then
             If Len(TB.Text) = 1 Then
                 TB.Text = "0" & TB.Text
             End If

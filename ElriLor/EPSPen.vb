@@ -1344,6 +1344,8 @@ Partial Public Class EPSPen
                         yy = 2020
                     ElseIf sYear = "19-20" Then
                         yy = 2019
+                    ElseIf sYear = "18-19" Then
+                        yy = 2018
                     ElseIf sYear = "17-18" Then
                         yy = 2017
                     ElseIf sYear = "16-17" Then
@@ -1537,7 +1539,7 @@ Partial Public Class EPSPen
     ''' </summary>
     Private Sub MonthTB_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdMonth.Validated, NPFPFDMonth.Validated, NPFPTDMonth.Validated, PIAFDMonth.Validated, PIATDMonth.Validated
         Dim TB As TextBox = CType(sender, TextBox)
-        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^[1-9]|0[1-9]|1[0-2]$") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^([1-9]|0[1-9]|1[0-2])$") Then
             If Len(TB.Text) = 1 Then
                 TB.Text = "0" & TB.Text
             End If
@@ -1618,7 +1620,7 @@ Partial Public Class EPSPen
     ''' </summary>
     Private Sub chkPIA_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPIA.CheckedChanged
         If chkPIA.Checked Then
-            PIAFDDate = NextTaxMonth2
+            If Not importing Then PIAFDDate = NextTaxMonth2
         Else
             PIAFDISO = ""
             PIATDISO = ""
