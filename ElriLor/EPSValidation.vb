@@ -107,7 +107,7 @@ Module EPSValidation
             End If
         Else
             'not present
-            If R.NoPaymentDateFrom <> "" Or R.NoPaymentDateTo <> "" Then AddExc(E, EC, GetID(SF, R, Ri), "Only include [No Payment Date From] and [No Payment Date To] if [No Payment For Period] Is yes.", dlg)
+            If R.NoPaymentDateFrom <> "" Or R.NoPaymentDateTo <> "" Then AddExc(E, EC, GetID(SF, R, Ri), "Only include [No Payment Date From] and [No Payment Date To] if [No Payment For Period] Is yes.", dlg) : EPSValidate2013 = False
         End If
 
         'Period Of Inactivity
