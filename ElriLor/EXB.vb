@@ -260,6 +260,8 @@ Public Class EXB
             ' Nothing means generation produced no files. View and Submit stay disabled and the
             ' previous GenIRMark and similar arrays are kept.
             If GenFiles Is Nothing Then
+                XMLFile = Nothing
+                DisableBtns()
                 Exit Sub
             Else
                 GenIRMark = ExtImporter.GenIRMark
@@ -275,6 +277,7 @@ Public Class EXB
                 ' converted with CDecL.
                 SenderID = CStr(GetItemData(lstPayroll, lstPayroll.SelectedIndex))
                 XMLFile = GenFiles
+                ReDim SubRC(UBound(GenFiles))
                 ViewFileBtn.Enabled = ViewBtnEnabled
                 SubFileBtn.Enabled = True
                 MsgBox("The Expenses and Benefits file was successfully generated and is now ready to submit.", MsgBoxStyle.Information, "Generate File")
@@ -384,9 +387,9 @@ Public Class EXB
         If Not XMLFile Is Nothing Then
             ReDim FullNames(UBound(XMLFile))
             For i As Integer = 0 To UBound(XMLFile)
-                ' EXBFldr is joined with no separator here, so the paths are right only when it
-                ' already ends with "\".
-                FullNames(i) = EXBFldr & XMLFile(i)
+                ' EXBFldr is joined with a backslash added only when it does not already end
+                ' with "\".
+                FullNames(i) = EXBFldr & IIf(Microsoft.VisualBasic.Right(EXBFldr, 1) <> "\", "\", "") & XMLFile(i)
             Next
             VELROLIXXmlViewer.HSDXMLViewer.ShowXML(FullNames, False)
         End If
