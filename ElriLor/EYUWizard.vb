@@ -132,6 +132,7 @@ Public Class EYUWizard
         ' entered figures remain for the next StartWizard call.
         ClearWiz()
       End If
+      EYU.Dispose()
     Else
       ' cancelled
     End If
@@ -211,6 +212,7 @@ Public Class EYUWizard
         If EYU.RecFile IsNot Nothing Then RecFile = EYU.RecFile(0)
         ClearWiz()
       End If
+      EYU.Dispose()
     Else
       ' cancelled
     End If
@@ -262,6 +264,7 @@ Public Class EYUWizard
             Case NextStep.Forward
               Stg = Stage.PayAndDeds
           End Select
+          inF.Dispose()
 
         Case Stage.PayAndDeds
           Dim inF As New WizPayAndDeds
@@ -286,6 +289,7 @@ Public Class EYUWizard
                 Stg = Stage.NIConts
               End If
           End Select
+          inF.Dispose()
 
         Case Stage.NIConts
           Dim inF As New WizNIC
@@ -305,6 +309,7 @@ Public Class EYUWizard
             Case NextStep.Forward
               Stg = Stage.StatPayts
           End Select
+          inF.Dispose()
 
         Case Stage.StatPayts
           Dim inF As New WizStat
@@ -331,6 +336,7 @@ Public Class EYUWizard
             Case NextStep.Forward
               Stg = Stage.PartnerDets
           End Select
+          inF.Dispose()
 
         Case Stage.PartnerDets
           ' When the ASPP/ShPP adjustment is empty, this stage shows no form and passes straight
@@ -362,6 +368,7 @@ Public Class EYUWizard
               Case NextStep.Forward
                 Stg = Stage.LeavingDets
             End Select
+            inF.Dispose()
           End If
 
         Case Stage.LeavingDets
@@ -383,6 +390,7 @@ Public Class EYUWizard
             Case NextStep.Forward
               Stg = Stage.StarterDets
           End Select
+          inF.Dispose()
 
         Case Stage.StarterDets
           Dim inF As New WizStarter
@@ -400,6 +408,7 @@ Public Class EYUWizard
             Case NextStep.Forward
               Stg = Stage.Process
           End Select
+          inF.Dispose()
 
         ' If the importer returns False or throws, the user is sent back to the starter step
         ' instead of ending, so figures can be corrected and processed again. An exception is
@@ -409,10 +418,10 @@ Public Class EYUWizard
             ' Create and process
             If Importer.ProcesssWizard(m_Data) Then
               Stg = Stage.Finished
+              ProcessWizard = True
             Else
               Stg = Stage.StarterDets
             End If
-            ProcessWizard = True
           Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Occurred")
             Stg = Stage.StarterDets
@@ -2150,7 +2159,7 @@ Public Class EYUWizard
         m_Data.FDNonTaxable = Converters.FormatC2(frm.FDNonTaxable.Text)
       Else
         m_Data.FDTaxable = ""
-        m_Data.FDTaxable = ""
+        m_Data.FDNonTaxable = ""
       End If
 
       If UseTaxYearEnd >= 2018 AndAlso frm.chkSIHLS.Checked Then
