@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Collections.Generic
 
 Public Module XMLData
     ''' <summary>
@@ -44,10 +45,24 @@ Public Module XMLData
             Streamrdr.Close()
 
             With Nd.ParentNode
+                Dim Kids As New List(Of Xml.XmlNode)
+                For Each C As Xml.XmlNode In .ChildNodes
+                    Kids.Add(C)
+                Next
                 .RemoveChild(Nd)
                 ' Setting InnerXml reparses all of the parent's content. Node references taken
                 ' from under the parent before this point no longer belong to it afterwards.
-                .InnerXml = .InnerXml + S
+                Try
+                    .InnerXml = .InnerXml + S
+                Catch
+                    While .HasChildNodes
+                        .RemoveChild(.FirstChild)
+                    End While
+                    For Each K As Xml.XmlNode In Kids
+                        .AppendChild(K)
+                    Next
+                    Throw
+                End Try
             End With
         Catch ex As Exception
 
