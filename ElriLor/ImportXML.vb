@@ -19,7 +19,7 @@ Module ImportXML
         Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(xDoc.NameTable)
         nsmgr.AddNamespace("n", tgUri)
         Dim xN As XmlNode = xDoc.SelectSingleNode("n:GovTalkMessage/n:Body", nsmgr)
-        If xN Is Nothing = False Then
+        If xN Is Nothing = False AndAlso xN.FirstChild Is Nothing = False Then
             If xN.FirstChild.LocalName = "IRenvelope" Then
                 Namespc = xN.FirstChild.NamespaceURI
                 ' The comparison ignores case.
