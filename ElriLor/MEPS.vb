@@ -388,7 +388,7 @@ Abort_Submit:
                 bXML = False
             Else
                 ReDim Preserve sXML(sCount)
-                sXML(sCount) = EPSFolder & lvFiltered.CheckedItems(iLst).SubItems(3).Text
+                sXML(sCount) = EPSFolder & If(EPSFolder.EndsWith("\"), "", "\") & lvFiltered.CheckedItems(iLst).SubItems(3).Text
 
                 ReDim Preserve eXML(sCount)
                 eXML(sCount) = lvFiltered.CheckedItems(iLst).Text & ": " & lvFiltered.CheckedItems(iLst).SubItems(1).Text
