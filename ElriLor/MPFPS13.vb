@@ -249,11 +249,13 @@ Partial Public Class MPFPS13
 
         ExtImporter.CallFileProg = New [Delegate].IncFileProg(AddressOf IncPB)
         Dim NoRC() As Long = Nothing
-        ' Passing True deletes each selected payroll's previous generated file before
-        ' regenerating. NoRC receives each payroll's record count.
-        Dim PRIDS() As String = GetSelectedPayrolls(True, NoRC)
+        ' NoRC receives each payroll's record count.
+        Dim PRIDS() As String = GetSelectedPayrolls(False, NoRC)
 
         If Not Me.ExtImporter.ValidLateReasons(SetMissingLateReason, PRIDS) Then GoTo L0
+        ' Passing True deletes each selected payroll's previous generated file before
+        ' regenerating.
+        PRIDS = GetSelectedPayrolls(True, NoRC)
 
         ' A cancel raised while deleting old files ends at L1 before generation starts.
         If CancelProcess.IsCancelled Then Throw New System.Exception("Cancelled")
@@ -497,7 +499,9 @@ L1:
                 Ok = False
             Else
                 ReDim Preserve X(XCnt)
-                X(XCnt) = Me.FPSFolder & Me.lvFiltered.CheckedItems(Pos).SubItems(3).Text
+                Dim Fldr As String = Me.FPSFolder
+                If Not Fldr.EndsWith("\") Then Fldr &= "\"
+                X(XCnt) = Fldr & Me.lvFiltered.CheckedItems(Pos).SubItems(3).Text
                 Dim Xml As String = X(XCnt)
                 If Xml.ToUpper.EndsWith("_COMP.XML") Then
                     ' Nine characters is the length of "_COMP.XML", so "X_COMP.xml" becomes
