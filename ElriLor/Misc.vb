@@ -28,7 +28,7 @@ Module Misc
         Dim Yr As Integer = TYE - 1
         Dim Yr2 As Integer = TYE Mod 100 'Two digit representation of year
 
-        Return Yr & "-" & Yr2
+        Return Yr & "-" & Yr2.ToString("00")
     End Function
     Public Function ValidateIRMarks1(DocTyp As String, ByVal ValidateIRMark As Boolean, ByVal Fldr As String, ByVal P As String, IRMark As String) As Boolean
         Dim SubDt As String = ""
@@ -85,7 +85,7 @@ Module Misc
                 SubRV(i) = True
                 ' Progress is reported once per file, before the cancel check.
                 If Inc IsNot Nothing Then Inc.Invoke(True)
-                If Canceller IsNot Nothing AndAlso Canceller.IsCancelled Then Return False
+                If Canceller IsNot Nothing AndAlso Canceller.IsCancelled Then DA.Close() : Return False
                 If DA.HasMatchingIRMark(DocTyp, df & P(i), SubDt, SubOutcome, IRMark(i)) Then
                     Dim itm As New ListViewItem
                     itm.Text = P(i)
@@ -136,7 +136,7 @@ Module Misc
                 Dim SubDt As String = ""
                 Dim SubOutcome As String = ""
                 If Inc IsNot Nothing Then Inc.Invoke(True)
-                If Canceller IsNot Nothing AndAlso Canceller.IsCancelled Then Return False
+                If Canceller IsNot Nothing AndAlso Canceller.IsCancelled Then DA.Close() : Return False
                 ' Column 3 holds the file name and column 6 the IR mark.
                 If DA.HasMatchingIRMark(DocTyp, df & itmL.SubItems(3).Text, SubDt, SubOutcome, itmL.SubItems(6).Text) Then
                     Dim itm As New ListViewItem
@@ -593,9 +593,9 @@ Module Misc
         If ((bom(0) = &HEF) And (bom(1) = &HBB) And (bom(2) = &HBF)) Then
             Enc = System.Text.Encoding.UTF8
         ElseIf ((bom(0) = &HFE) And (bom(1) = &HFF)) Then
-            Enc = System.Text.Encoding.Unicode
+            Enc = System.Text.Encoding.BigEndianUnicode
         ElseIf ((bom(0) = &H0) And (bom(1) = &H0) And (bom(2) = &HFE) And (bom(3) = &HFF)) Then
-            Enc = System.Text.Encoding.UTF32
+            Enc = New System.Text.UTF32Encoding(True, True)
         ElseIf ((bom(0) = &H2B) And (bom(1) = &H2F) And (bom(2) = &H76)) Then
             Enc = System.Text.Encoding.UTF7
         End If
