@@ -286,9 +286,10 @@ Local_Error:
             If Not PayrollValidation.ValidatePayroll(DataCon, VB6.GetItemData(lstPayroll, lstPayroll.SelectedIndex), ReqSndrID, ReqPwd, "") Then Exit Sub
 
             ExtImporter.PB = Prog
-            ' Files from the previous generation are deleted before new ones are made. XMLFile
-            ' keeps the old names until the assignment below replaces them.
+            ' Files from the previous generation are deleted before new ones are made, and
+            ' XMLFile no longer names them.
             Call DeleteSubmissions.DeleteFile(EYUFolder, XMLFile)
+            XMLFile = Nothing
 
             ExtImporter.SetPerEnd(retDate.Text)
             ExtImporter.SenderID = VB6.GetItemData(lstPayroll, lstPayroll.SelectedIndex)
@@ -359,6 +360,7 @@ Local_Error:
         GFileBtn.Enabled = False
         Dim Oldvfb As Boolean = ViewFileBtn.Enabled
         Dim Oldsfb As Boolean = SubFileBtn.Enabled
+        Dim OldFile As String() = XMLFile
         ViewFileBtn.Enabled = False
         SubFileBtn.Enabled = False
         Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -367,12 +369,13 @@ Local_Error:
         End If
         Cursor = SaveCursor
         GFileBtn.Enabled = True
-        ' Only states that generation did not set are restored. A failed regeneration leaves View
+        ' Only states that generation did not set are restored, Submit only while XMLFile still
+        ' names the same files. A regeneration that stopped before deleting the files leaves View
         ' and Submit as they were before the click, and a successful one keeps its own settings.
         If ViewFileBtn.Enabled = False Then
             ViewFileBtn.Enabled = Oldvfb
         End If
-        If SubFileBtn.Enabled = False Then
+        If SubFileBtn.Enabled = False AndAlso XMLFile Is OldFile Then
             SubFileBtn.Enabled = Oldsfb
         End If
     End Sub

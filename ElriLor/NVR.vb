@@ -154,6 +154,7 @@ Partial Public Class NVR
         ' Files from an earlier generation are removed and RecFile cleared first, so stale files
         ' and receipts are never mixed with the new run.
         Call DeleteSubmissions.DeleteFile(NVRFolder, XMLFile)
+        XMLFile = Nothing
         RecFile = Nothing
         ExtImporter.SenderID = CStr(GetItemData(lstPayroll, lstPayroll.SelectedIndex))
         Dim File As String() = ExtImporter.GenerateFile(GetItemData(lstPayroll, lstPayroll.SelectedIndex), XMLConts)
@@ -197,10 +198,11 @@ L0:
     Private Sub GFileBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GFileBtn.Click
         Dim Saved_Cursor As System.Windows.Forms.Cursor = Me.Cursor
         GFileBtn.Enabled = False
-        ' Button states are saved so a failed or skipped generation restores them. A successful
-        ' run enables the buttons itself, and those states are kept.
+        ' Button states are saved so a generation that stops before touching the files restores
+        ' them. A successful run enables the buttons itself, and those states are kept.
         Dim Sav1 As Boolean = ViewFileBtn.Enabled
         Dim Sav2 As Boolean = SubFileBtn.Enabled
+        Dim SavFile As String() = XMLFile
         ViewFileBtn.Enabled = False
         SubFileBtn.Enabled = False
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -211,7 +213,7 @@ L0:
         Me.Cursor = Saved_Cursor
         GFileBtn.Enabled = True
         If Not ViewFileBtn.Enabled Then ViewFileBtn.Enabled = Sav1
-        If Not SubFileBtn.Enabled Then SubFileBtn.Enabled = Sav2
+        If Not SubFileBtn.Enabled AndAlso XMLFile Is SavFile Then SubFileBtn.Enabled = Sav2
     End Sub
 
     Private Sub ViewFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewFileBtn.Click

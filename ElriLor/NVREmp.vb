@@ -196,9 +196,9 @@ Partial Public Class NVREmp
             Exit Sub
         End If
 
-        ' Earlier output is deleted before regenerating. Me.XMLFile keeps the old names until a
-        ' new generation succeeds.
+        ' Earlier output is deleted before regenerating, and Me.XMLFile no longer names it.
         DeleteFile(Me.NVRFolder, Me.XMLFile)
+        Me.XMLFile = Nothing
 
         Importer = New cNVRImport
         Me.SetImporter(Importer)
@@ -259,10 +259,12 @@ L0:
         Dim SavSub As Boolean
 
         ' View and Submit are disabled during generation. Afterwards, any button that generation
-        ' did not enable gets its earlier state back.
+        ' did not enable gets its earlier state back, Submit only while Me.XMLFile still names the
+        ' same files.
         Me.GFileBtn.Enabled = False
         SavView = Me.ViewFileBtn.Enabled
         SavSub = Me.SubFileBtn.Enabled
+        Dim SavFile As String() = Me.XMLFile
         Me.ViewFileBtn.Enabled = False
         Me.SubFileBtn.Enabled = False
 
@@ -274,7 +276,7 @@ L0:
         Me.Cursor = Curs
 
         If Me.ViewFileBtn.Enabled = False Then Me.ViewFileBtn.Enabled = SavView
-        If Me.SubFileBtn.Enabled = False Then Me.SubFileBtn.Enabled = SavSub
+        If Me.SubFileBtn.Enabled = False AndAlso Me.XMLFile Is SavFile Then Me.SubFileBtn.Enabled = SavSub
     End Sub
 
     Private Sub ViewFileBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewFileBtn.Click
