@@ -110,7 +110,7 @@ Module Properties
                     Dim nsmgr As New XmlNamespaceManager(xDoc.NameTable)
                     nsmgr.AddNamespace("n", "TaxRates.xsd")
 
-                    Dim Nalist As XmlNodeList = xDoc.SelectNodes("VELROLIXTaxRates/Rates/ALPercent", nsmgr)
+                    Dim Nalist As XmlNodeList = xDoc.SelectNodes("n:VELROLIXTaxRates/n:Rates/n:ALPercent", nsmgr)
                     Dim StartDate As String
                     Dim EndDate As String
                     Dim InRange As Boolean
