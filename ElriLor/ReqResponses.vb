@@ -24,7 +24,7 @@ Module ReqResponses
             ' Add throws if two combo items share an item data value.
             LN.Add(D, S)
         Next
-        Dim SD As VELROLIXSubmissions.cDataAccess = VELROLIXSubmissions.SubmissionRecs.GetDataAccessComp(APP_REF, AppDataPath)
+        Dim SD As VELROLIXSubmissions.cDataAccess = VELROLIXSubmissions.SubmissionRecs.GetDataAccessComp(fAPP_REF, fAppDataPath)
         Dim LVI As List(Of ListViewItem)
         LVI = SD.GetAwaitingResponseLVI(LN, prID)
         If LVI.Count > 0 Then
@@ -36,6 +36,7 @@ Module ReqResponses
             reqResp.ListView1.Items.Clear()
             reqResp.ListView1.Items.AddRange(LVI.ToArray())
             reqResp.ShowDialog()
+            reqResp.Dispose()
         End If
         ' Runs after the modal dialog closes, whether or not it was shown.
         SD.Close()
