@@ -113,7 +113,7 @@ Module Validation
                 UseTaxYearEnd >= 2020 AndAlso UCase(Left(S, 1)) = "C" Then
             R = Mid(R, 2)
         End If
-        If UCase(Left(S, 1)) = "S" _
+        If (UseTaxYearEnd < 2017 AndAlso UCase(Left(S, 1)) = "S") _
                 Or (UCase(TaxRegime) = "S" AndAlso (UCase(R) = "D2" Or UCase(R) = "D3") _
                     ) Then
             B = True
@@ -681,7 +681,7 @@ Module Validation
                     End If
                 End If
             Else
-                ValidString = True
+                ValidString = (S <> "")
             End If
         End If
     End Function
@@ -704,6 +704,11 @@ Module Validation
 
         TD = TYED.AddYears(-1) : TD = TD.AddDays(1)
         Y1 = TD.Year : Y2 = TYED.Year
+
+        If Not IsNumeric(MonthNo) Then
+            Msg = "Tax month must be numeric. Please check."
+            Exit Function
+        End If
 
         '1 only reportable between 6 March and 19 May
         If CInt(MonthNo) = 1 And (Now.Date < DateSerial(Y1, 3, 6) Or Now.Date > DateSerial(Y1, 5, 19)) Then
