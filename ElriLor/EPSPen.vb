@@ -1455,7 +1455,7 @@ Partial Public Class EPSPen
                 DPD = "0"
             End If
             If IsNumericString(SPD, N) And IsNumericString(DPD, 2, True) Then
-                RV = SPD & "." & Mid(IIf(DPD.Length = 1, "0" & DPD, DPD), 1, 2) ' Saftey net
+                RV = SPD & "." & Mid(IIf(DPD.Length = 1, DPD & "0", DPD), 1, 2) ' Saftey net
             Else
                 RV = ""
             End If

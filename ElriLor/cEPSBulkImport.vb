@@ -327,6 +327,7 @@ Public Class cEPSBulkImport
                 NR += 1
                 Dim Fls() As String = P.ReadFields()
             End While
+            P.Close()
 
             ' Each data row advances the progress bar twice, once when loaded and once when
             ' validated, which gives this maximum.
@@ -374,6 +375,7 @@ Public Class cEPSBulkImport
                 NR += 1
                 Dim Fls() As String = P.ReadFields()
             End While
+            P.Close()
 
             Call IncPBMax(CInt(NR * 2 - 1))
 
@@ -735,6 +737,10 @@ ErrHandler:
         If FParser IsNot Nothing Then
             FParser.Close()
             FParser = Nothing
+        End If
+        If ConObj IsNot Nothing AndAlso ConObj.Con IsNot Nothing Then
+            ConObj.Close()
+            ConObj = Nothing
         End If
 
 
@@ -1836,7 +1842,7 @@ ErrHandler:
 
             If IsNumericString(F1, N) And IsNumericString(F2, 2, True) Then
                 ' Pads a one-digit pence part on the right, so "5" becomes "50", not "05".
-                ValidateTxtSt = F1 & "." & Mid(IIf(F2.Length = 1, "0" & F2, F2), 1, 2)
+                ValidateTxtSt = F1 & "." & Mid(IIf(F2.Length = 1, F2 & "0", F2), 1, 2)
             Else
                 ValidateTxtSt = ""
             End If
