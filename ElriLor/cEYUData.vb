@@ -2627,6 +2627,7 @@ Public Class cEYUData
         m_EtPymtTrivialCommutationPaymentType2 = ""
         m_EtPymtTrivialCommutationPayment3 = ""
         m_EtPymtTrivialCommutationPaymentType3 = ""
+        m_StarterTyp = ""
         ' Setting the array to Nothing rather than emptying it makes NILCount 0 and every NIL(i)
         ' return Nothing. AddNIL or ChekcNIL must run before any line can be read.
         m_NILs = Nothing
@@ -2725,6 +2726,7 @@ Public Class cEYUData
         o_EtPymtTrivialCommutationPaymentType2 = m_EtPymtTrivialCommutationPaymentType2
         o_EtPymtTrivialCommutationPayment3 = m_EtPymtTrivialCommutationPayment3
         o_EtPymtTrivialCommutationPaymentType3 = m_EtPymtTrivialCommutationPaymentType3
+        o_StarterTyp = m_StarterTyp
         o_FlexiblyAccessingPensionRights = m_FlexiblyAccessingPensionRights
         o_TaxRegime = m_TaxRegime
         o_PensionDeathBenefits = m_PensionDeathBenefits
