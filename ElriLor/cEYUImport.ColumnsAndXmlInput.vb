@@ -17,7 +17,7 @@ Partial Public Class cEYUImport
                                       ByVal Del As String, ByVal Enc As Boolean)
         Dim I As Integer
         Try
-            Dim parser As New FileIO.TextFieldParser(F)
+            Using parser As New FileIO.TextFieldParser(F)
             Dim s() As String
 
             'Set flags at first off we havent found anything
@@ -52,6 +52,7 @@ Partial Public Class cEYUImport
             Loop
 
             IncPBMax(NR * 2 - 1)
+            End Using
 
         Catch ex As Exception
             ' Rethrown with the same message, with the original kept as the inner exception.
@@ -265,7 +266,7 @@ Partial Public Class cEYUImport
         Dim I As Integer
         Try
 
-            Dim parser As New FileIO.TextFieldParser(F)
+            Using parser As New FileIO.TextFieldParser(F)
             Dim s() As String
 
             'Set flags at first off we havent found anything
@@ -295,6 +296,7 @@ Partial Public Class cEYUImport
                 s = parser.ReadFields()
             Loop
             IncPBMax(NR * 2 - 1)
+            End Using
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try
@@ -325,14 +327,15 @@ Partial Public Class cEYUImport
 
             'Set flags at first off we havent found anything
             SC = 0
+            HSCol = -1
 
             For C = 1 To ws.UsedRange.Columns.Count
                 If ws.Cells(1, C).text <> "" Then
                     Dim N As String
                     N = ws.Cells(1, C).text
                     ' Only the first matching column becomes HSCol while it is still negative;
-                    ' later matches are added as ordinary columns. HSCol is not reset in this
-                    ' method, so a value left from an earlier load stops any match here.
+                    ' later matches are added as ordinary columns. HSCol is reset before the
+                    ' loop, so a value left from an earlier load does not affect matching.
                     If HSCol < 0 Then
                         ' The header is uppercased and its spaces removed before comparing, so the
                         ' property value must be in that form to match. A header "Include Col"
@@ -573,6 +576,7 @@ Partial Public Class cEYUImport
                 itmx.SubItems.Add(Exc(I).Msg)
             Next
             frmE.ShowDialog()
+            frmE.Dispose()
         Else
             Rows = ImportData
             RVal = True
