@@ -100,7 +100,7 @@ Partial Public Class cEYUImport
         If Not ValidNINO(R.EDPtnrNINO) Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner NI Number] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrFore1, 0, 35, "D", "^[A-Za-z].*$") Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Forename 1] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrFore2, 0, 35, "D", "^[A-Za-z].*$") Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Forename 2] field.") : Validate2013 = False
-        If Not ValidString(R.EDPtnrInitials, 0, 5, "", "^[A-Za-z][A-Za-z ]*") Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Initials] field.") : Validate2013 = False
+        If Not ValidString(R.EDPtnrInitials, 0, 5, "", "^[A-Za-z][A-Za-z ]*$") Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Initials] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrSur, 0, 35, "D", "^[A-Za-z].*$") Then Call AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Surname] field.") : Validate2013 = False
         ' The partner name rules work both ways. A partner surname needs a partner forename or
         ' initials, and a partner forename or initials needs a surname. If all partner name fields
@@ -115,9 +115,9 @@ Partial Public Class cEYUImport
         ' with no employment array does not throw. The loop runs only when there are between 1 and
         ' 15 employments.
         If R.Payts Is Nothing OrElse R.Payts.Length = 0 Then
-            Call AddExc(E, EC, GetID(SF, R, Ri), "There are no employment details on the file.")
+            Call AddExc(E, EC, GetID(SF, R, Ri), "There are no employment details on the file.") : Validate2013 = False
         ElseIf R.Payts.Length > 15 Then
-            Call AddExc(E, EC, GetID(SF, R, Ri), "The maximum number of employment details has been exceeded.")
+            Call AddExc(E, EC, GetID(SF, R, Ri), "The maximum number of employment details has been exceeded.") : Validate2013 = False
         Else
             ' GetID with X attaches the error to that employment. Without X, the error is attached
             ' to the record as a whole.
@@ -126,7 +126,7 @@ Partial Public Class cEYUImport
                 ' The value and range checks run only after the format check passes, so malformed
                 ' date text gives one error, not three.
                 If Not ValidateDateString(R.Payts(X).EtStrStartDate, False) Then
-                    Call AddExc(E, EC, GetID(SF, R, Ri), "[Start Date] is not in correct date format")
+                    Call AddExc(E, EC, GetID(SF, R, Ri, X), "[Start Date] is not in correct date format")
                     Validate2013 = False
                 Else
                     If Not ValidateDate(R.Payts(X).EtStrStartDate, False) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invaild [Start Date] field.") : Validate2013 = False
@@ -153,12 +153,12 @@ Partial Public Class cEYUImport
                 If Not validYesNo(R.Payts(X).EtStrSecondedInOutUK) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Seconded (In Out)] field must be yes, no, or blank.") : Validate2013 = False
                 If Not validYesNo(R.Payts(X).EtStrSecondedEEACommCit) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [EEA Citizen] field must be yes, no, or blank.") : Validate2013 = False
                 If Not validYesNo(R.Payts(X).EtStrSecondedEPM6) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invalid [EPM6] field.") : Validate2013 = False
-                If Not ValidSecOpt(R.Payts(X).EtStrSecondedStayOver6Months, R.Payts(X).EtStrSecondedStayLessThan6Months, R.Payts(X).EtStrSecondedInOutUK) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "An invalid combination of seconded options has been selected.")
+                If Not ValidSecOpt(R.Payts(X).EtStrSecondedStayOver6Months, R.Payts(X).EtStrSecondedStayLessThan6Months, R.Payts(X).EtStrSecondedInOutUK) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "An invalid combination of seconded options has been selected.") : Validate2013 = False
                 ' ORS controls the three rules that follow. EEA citizen and EPM6 may be yes only
                 ' when a secondment option is set, and a secondment option rules out a starting
                 ' declaration.
                 Dim ORS As Boolean = IsSeconded(R.Payts(X).EtStrSecondedStayOver6Months, R.Payts(X).EtStrSecondedStayLessThan6Months, R.Payts(X).EtStrSecondedInOutUK)
-                If Not ORS And SToB(R.Payts(X).EtStrSecondedEEACommCit) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [EEA Citizen] field can only be set if one of the seconded fields has been entered.")
+                If Not ORS And SToB(R.Payts(X).EtStrSecondedEEACommCit) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [EEA Citizen] field can only be set if one of the seconded fields has been entered.") : Validate2013 = False
                 If Not ORS And SToB(R.Payts(X).EtStrSecondedEPM6) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [EPM6] field can only be set if one of the seconded fields has been entered.") : Validate2013 = False
                 If ORS And R.Payts(X).EtStrStartDec <> "" Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Start Dec] field must be blank if one of the seconded fields has been entered.") : Validate2013 = False
                 If Not validYesNo(R.Payts(X).EtStrOccPensionBereaved) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Occ Pen Bereaved] field must be yes, no, or blank.") : Validate2013 = False
@@ -171,7 +171,7 @@ Partial Public Class cEYUImport
                 If Not validYesNo(R.Payts(X).EtPaymentToANonIndividual) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "The [Payment to a Non Individual] field must be yes, no, or blank.") : Validate2013 = False
 
                 If Not ValidateDateString(R.Payts(X).EtLeavingDate, False) Then
-                    Call AddExc(E, EC, GetID(SF, R, Ri), "[Leaving Date] is not in correct date format")
+                    Call AddExc(E, EC, GetID(SF, R, Ri, X), "[Leaving Date] is not in correct date format")
                     Validate2013 = False
                 Else
                     If Not ValidateDate(R.Payts(X).EtLeavingDate, False) Then Call AddExc(E, EC, GetID(SF, R, Ri, X), "Invalid [Leaving Date] value.") : Validate2013 = False
