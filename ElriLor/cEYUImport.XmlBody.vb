@@ -619,6 +619,7 @@ Partial Public Class cEYUImport
         Else
             Res = False
         End If
+        f.Dispose()
         Return Res
     End Function
 
@@ -663,7 +664,7 @@ Partial Public Class cEYUImport
         Dim xmls As New VELROLIXSubmitter.cSubmit
 
         Dim MsgBody As String = "Report Type: Earlier Year Update" & vbCrLf &
-                                "No Records: " & RC
+                                "No Records: " & fRC
         Dim ErrList() As String = Nothing
         xmls.ComsFldr = Properties.XMLComsFldr("EYU")
         xmls.AppPath = AppDataPath
