@@ -222,7 +222,7 @@ Partial Public Class cFPSImport
             ' Only the last file is opened with the last-file flag.
             Dim [CObj] As HmrcRtiXml.cFPS = OpenObj(PI, j = UBound(Files), Comp)
             Dim fileStats As New VELROLIXSubmitter.SubmitterStats([CObj].HMRCOfficeRef, [CObj].HMRCOfficeNo)
-            Dim CP As New TextFieldParser(Files(j))
+            Using CP As New TextFieldParser(Files(j))
             Dim X() As String
             ' Always True, so the first line of each file is read and discarded as a header.
             Dim CSVL = True
@@ -252,6 +252,7 @@ Partial Public Class cFPSImport
             Loop
 
             CloseFile([CObj], FN, AddPI, Ret, SubRC, rc2, False, "", 0, FPSFolder, fileStats)
+            End Using
 
             [CObj] = Nothing
         Next
