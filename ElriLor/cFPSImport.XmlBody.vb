@@ -240,11 +240,11 @@ Partial Public Class cFPSImport
             ' text.
             C = Val(lv.Items(L).Tag)
             A = -1
-            If lv.Items(L).SubItems.Count > 0 Then
+            If lv.Items(L).SubItems.Count > 1 Then
                 ' The source column stays -1 unless the mapped text is non-empty.
                 If lv.Items(L).SubItems(1).Text <> "" Then A = Val(lv.Items(L).SubItems(1).Tag)
             End If
-            DCols(C).SrcName = lv.Items(L).SubItems(1).Text
+            DCols(C).SrcName = If(lv.Items(L).SubItems.Count > 1, lv.Items(L).SubItems(1).Text, "")
             DCols(C).SrcCol = A
         Next
     End Sub
