@@ -497,6 +497,7 @@ Partial Public Class cFPSImport : Inherits VELROLIXBase._IImport
                     lvi.SubItems.Add(H(ex).Msg)
                 Next
                 ef.ShowDialog()
+                ef.Dispose()
                 Rtn = False
             End If
 
