@@ -69,7 +69,7 @@ Partial Public Class cFPSImport
                         If UsProgB Then Me.ProgBar.Value = RC
                         AddedRecs = True
                     Else
-                        RC = 0
+                        If Not AddedRecs Then RC = 0
                     End If
                 End If
             Next T
