@@ -548,8 +548,9 @@ L0:
         co.Stats = Stats
         Dim RecFiles() As Boolean = co.HMRCSubmitXMLString(Me.SubmitStatistics, Me.MoveReceipt, Properties.SubServer,
                                                                xml, FPSFolder, FN, RepDescrip, "FPS", OrigRec)
-        ' At least one file produced a receipt. The submission then counts as made, the importer's
-        ' input files are deleted and RecFile takes the receipt list.
+        ' At least one file produced a receipt. The submission then counts as made and RecFile
+        ' takes the receipt list. The importer's input files are deleted only when every file
+        ' produced one, so failed files can be sent again.
         If Array.Exists(RecFiles, AddressOf IsTrue) Then 'Keep a copy of submitted FPS file
             If SetSub Then
                 ' With SetSub on, the first receipt entry is replaced by a path in FPSFolder built
@@ -557,7 +558,7 @@ L0:
                 ' lacks one, so folder "FPS" and file "a.xml" give "FPS\Rec a.xml".
                 OrigRec(0) = FPSFolder & IIf(Strings.Right(FPSFolder, 1) <> "\", "\", "") & "Rec " & FN(0)
             End If
-            ExtImporter.DeleteImportFiles()
+            If Array.TrueForAll(RecFiles, AddressOf IsTrue) Then ExtImporter.DeleteImportFiles()
             Submitted = True
             RecFile = OrigRec
         End If

@@ -220,13 +220,13 @@ Partial Public Class cFPSImport
         Dim Success() As Boolean = S.HMRCSubmitXMLString(SubmitStatistics, MoveReceipt,
                                                              Properties.SubServer, xml, FPSFolder,
                                                              FN, StatsText, "FPS", RecFile, False)
-        ' In this overload a single successful file is enough to mark the run submitted and delete
-        ' the import files.
-        If Array.Exists(Success, AddressOf IsTrue) Then
+        ' Import files are deleted only when every file succeeded, but receipts are kept as soon
+        ' as any one file succeeds.
+        If IsAllTrue(Success) Then
             Submitted = True
             DeleteImportFiles()
-            Me.RecFile = RecFile
         End If
+        If Array.Exists(Success, AddressOf IsTrue) Then Me.RecFile = RecFile
 
     End Sub
 
