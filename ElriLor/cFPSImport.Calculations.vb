@@ -353,5 +353,6 @@ Partial Public Class cFPSImport : Inherits _IImport
                 MsgBox(Msg.ToString, vbExclamation + vbOKOnly, "   Exceptions Have Occurred")
             End If
         End If
+        ES1.Dispose()
     End Sub
 End Class
