@@ -36,7 +36,7 @@ Partial Public Class cFPSImport
 								Rows(PL).Payts(PT).EtPymtLateReason = LateReasonToUse
 							Else
 								'need to prompt user for Reason
-								Dim LRfrm As New frmLateReason()
+								Using LRfrm As New frmLateReason()
 								Dim Nm As String = "" : Dim Payid As String
 								With Rows(PL)
 									' PTNI rows show only the surname. Otherwise the forenames
@@ -62,6 +62,7 @@ Partial Public Class cFPSImport
 									' Reasons entered before the cancel stay on their payments.
 									Return False 'user cancelled
 								End If
+								End Using
 							End If
 						End If
 					Next
@@ -81,7 +82,7 @@ Partial Public Class cFPSImport
 			For K = 0 To UBound(FPS_Files)
 				If My.Computer.FileSystem.FileExists(FPS_Files(K)) Then TempFilePath = My.Computer.FileSystem.GetFileInfo(FPS_Files(K)).DirectoryName : Exit For
 			Next
-			My.Computer.FileSystem.DeleteDirectory(TempFilePath, FileIO.DeleteDirectoryOption.DeleteAllContents)
+			If TempFilePath <> "" Then My.Computer.FileSystem.DeleteDirectory(TempFilePath, FileIO.DeleteDirectoryOption.DeleteAllContents)
 		End If
 	End Sub
 
@@ -652,8 +653,8 @@ Partial Public Class cFPSImport
 			' year to 5 April of its own year, while 20 June gives 6 April of its own year to 5
 			' April of the next.
 			S = New Date(D.Year, 4, 6) : E = New Date(D.Year, 4, 5)
-			If D < S Then S = S.AddYears(-1)
-			If D > E Then E = E.AddYears(1)
+			If D.Date < S Then S = S.AddYears(-1)
+			If D.Date > E Then E = E.AddYears(1)
 		End Sub
 		Private Sub SetPRDets(PR As PRecs, R As NIRec)
 			Dim I As Int32 = m_NILnVC
