@@ -173,7 +173,7 @@ Partial Public Class cFPSImport
             AddCFrmt(DCols, DC, Keys, "Employment.Payment.SPBPYTD", "SPBPYTD")
         End If
         If UseTaxYearEnd >= 2026 Then
-            AddFrmt(DCols, DC, Keys, "Employment.Payment.SNCPYTD", "SNCPYTD") ' SNCPYTD new 2026/27
+            AddCFrmt(DCols, DC, Keys, "Employment.Payment.SNCPYTD", "SNCPYTD") ' SNCPYTD new 2026/27
         End If
         AddCFrmt(DCols, DC, Keys, "Employment.Payment.TrivialCommutationPayment1", "Trivial Commutation Payment") 'New FPS - using Cash for this field not Amount
         AddFrmt(DCols, DC, Keys, "Employment.Payment.TrivialCommutationPayment.Type1", "Trivial Commutation Payment Type") 'New FPS
@@ -200,7 +200,7 @@ Partial Public Class cFPSImport
         If DoCalcs Then
             AddCFrmt(DCols, DC, Keys, "PrevPayInEmp", "Previous Pay In This Employment")
             AddCFrmt(DCols, DC, Keys, "PrevTaxInEmp", "Previous Tax In This Employment")
-            AddCFrmt(DCols, DC, Keys, "PrevPaymentDate", "Previous Payment Date")
+            AddDFrmt(DCols, DC, Keys, "PrevPaymentDate", "Previous Payment Date")
             AddCFrmt(DCols, DC, Keys, "PrevPayInPrevEmp", "Pay In Prev Employment")
             AddCFrmt(DCols, DC, Keys, "PrevTaxInPrevEmp", "Tax In Prev Employment")
             AddCFrmt(DCols, DC, Keys, "PrevStudLoanRec", "Prev Student Loan Recovered")
