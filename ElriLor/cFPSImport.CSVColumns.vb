@@ -17,7 +17,7 @@ Partial Public Class cFPSImport
         Try
             ' A missing or unreadable file fails here, and the outer Catch rethrows it, so nothing
             ' below runs and HSCol and BHCol keep their earlier values.
-            Dim myTFPReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
+            Using myTFPReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
             Dim curLine As String() 'Current String() being read
             Dim ind As Integer
             Dim Val As String
@@ -104,6 +104,7 @@ Partial Public Class cFPSImport
             ' For 500 rows that adds 999, and a file with no data rows passes -1.
             If FPS_SplitFile = False Then MyBase.IncPBMax(NR * 2 - 1)
             Exit Sub
+            End Using
         Catch ex As Exception
             ' The rethrow keeps the message and carries the original as InnerException. Callers
             ' therefore always see a plain Exception, never the specific type such as a
