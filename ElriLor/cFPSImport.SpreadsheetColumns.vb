@@ -6,10 +6,11 @@ Partial Public Class cFPSImport
 
 
     Private Sub LoadCSVExcColsHdr(ByRef F As String, ByRef CF As String, ByRef NR As Long, Del As String, DE As Boolean)
+        Dim TFP As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Try
 
             Dim X As Integer
-            Dim TFP As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
+            TFP = New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
 
             SC = 0
             HSCol = -1
@@ -76,6 +77,7 @@ Partial Public Class cFPSImport
             ' exception.
             Throw New Exception(ex.Message, ex)
         Finally
+            If TFP IsNot Nothing Then : TFP.Close() : TFP = Nothing : End If
         End Try
     End Sub
 
@@ -164,6 +166,7 @@ Partial Public Class cFPSImport
         Dim ExcApp As Microsoft.Office.Interop.Excel.Application = Nothing
 
         If R Is Nothing Then : Exit Sub : End If
+        Try
 
         ' With no open workbook, a separate Excel instance opens the file and is closed after
         ' saving. Otherwise the caller's workbook is written and left open.
@@ -226,12 +229,20 @@ Partial Public Class cFPSImport
             ' Events are off during the save so the workbook's own handlers do not run. Saved is
             ' forced False so Save always writes, then set True afterwards.
             WkBook.Application.EnableEvents = False
-            WkBook.Saved = False
-            WkBook.Save()
-            WkBook.Saved = True
-            WkBook.Application.EnableEvents = True
+            Try
+                WkBook.Saved = False
+                WkBook.Save()
+                WkBook.Saved = True
+            Finally
+                WkBook.Application.EnableEvents = True
+            End Try
 
         End If
+        Catch ex As Exception
+            If WB IsNot Nothing Then : WB.Close(False) : WB = Nothing : End If
+            If ExcApp IsNot Nothing Then : ExcApp.Quit() : ExcApp = Nothing : End If
+            Throw
+        End Try
 
     End Sub
 
@@ -243,6 +254,7 @@ Partial Public Class cFPSImport
 
         ' Output goes to a side file because the source is still being read line by line.
         Dim CSVFileName As String = F & "_VELROLIX"
+        Try
         dstr = New System.IO.StreamWriter(CSVFileName, False)
 
         TFP = New Microsoft.VisualBasic.FileIO.TextFieldParser(F)
@@ -294,6 +306,12 @@ Partial Public Class cFPSImport
             NR += 1
             dstr.WriteLine(GenerateSting(ss))
         Loop
+        Catch ex As Exception
+            If dstr IsNot Nothing Then : dstr.Close() : dstr = Nothing : End If
+            If TFP IsNot Nothing Then : TFP.Close() : TFP = Nothing : End If
+            If My.Computer.FileSystem.FileExists(CSVFileName) Then : My.Computer.FileSystem.DeleteFile(CSVFileName) : End If
+            Throw
+        End Try
         dstr.Close()
         dstr.Dispose()
         dstr = Nothing
