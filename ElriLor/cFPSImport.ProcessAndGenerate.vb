@@ -59,6 +59,7 @@ Partial Public Class cFPSImport
             End If
 
             If Not AddToExist Then RC = Emps.Count
+            If AddToExist Then FR = Rows
 
             If Emps.Count Then
                 PB.Minimum = 0
@@ -560,7 +561,7 @@ Partial Public Class cFPSImport
                 End If
                 Call IncPB()
                 If SF_L Then
-                    GetData2013(.FileName, R, RC, E, NoEx, NR, ",", True, False, 0, 0)
+                    GetData2013(Rtn, R, RC, E, NoEx, NR, ",", True, False, 0, 0)
                     Call IncPB()
                     If NoEx > 0 Then
                         EF.Text = "   Full Payment Submission Exceptions"
@@ -802,7 +803,7 @@ Partial Public Class cFPSImport
             Catch ex As MaxExcMessage
                 Throw ex
             Catch ex As Exception
-                Call AddExc(E, EC, I + IIf(IsXML, 1, 2), "ERROR: " & ex.Message)
+                Call AddExc(E, EC, I + IIf(IsXML OrElse Not IncHdr, 1, 2) + Offset, "ERROR: " & ex.Message)
             End Try
         Next
 
