@@ -228,7 +228,7 @@ Partial Public Class cFPSImport
                             DoNI = False
                         End If
                         If DoNI Then
-                            NICalc(Rv, 1)
+                            NICalc(Rv, p)
                         End If
                     End If
                 Next
