@@ -73,7 +73,7 @@ Partial Public Class cFPSImport
         If Not ValidNINO(R.EDPtnrNINO) Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner NI Number] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrFore1, 0, 35, "D", "^[A-Za-z].*$") Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Forename 1] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrFore2, 0, 35, "D", "^[A-Za-z].*$") Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Forename 2] field.") : Validate2013 = False
-        If Not ValidString(R.EDPtnrInitials, 0, 5, "", "^[A-Za-z][A-Za-z ]*") Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Initials] field.") : Validate2013 = False
+        If Not ValidString(R.EDPtnrInitials, 0, 5, "", "^[A-Za-z][A-Za-z ]*$") Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Initials] field.") : Validate2013 = False
         If Not ValidString(R.EDPtnrSur, 0, 35, "D", "^[A-Za-z].*$") Then AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partner Surname] field.") : Validate2013 = False
         ' The partner name rule runs both ways. A surname needs a forename or initials (this
         ' line), and a forename or initials need a surname (next line). All four blank passes
@@ -84,11 +84,11 @@ Partial Public Class cFPSImport
 
         'EmployeePayrollDetails 
         If R.Payts Is Nothing OrElse R.Payts.Length = 0 Then
-            AddExc(E, EC, GetID(SF, R, Ri), "There are no employment details on the file.")
+            AddExc(E, EC, GetID(SF, R, Ri), "There are no employment details on the file.") : Validate2013 = False
         ElseIf R.Payts.Length > 15 Then
             ' Above 15 employments, none of them is checked, because the loop runs only in the
             ' Else branch.
-            AddExc(E, EC, GetID(SF, R, Ri), "The maximum number of employment details has been exceeded.")
+            AddExc(E, EC, GetID(SF, R, Ri), "The maximum number of employment details has been exceeded.") : Validate2013 = False
         Else
             ' From here on GetID receives j, so each exception points at the individual
             ' employment.
@@ -119,10 +119,10 @@ Partial Public Class cFPSImport
                 If Not validYesNo(R.Payts(j).EtStrSecondedEEACommCit, False) Then AddExc(E, EC, GetID(SF, R, Ri, j), "The [EEA Citizen] field must be yes, no, or blank.") : Validate2013 = False
                 If Not validYesNo(R.Payts(j).EtStrSecondedEPM6, False) Then AddExc(E, EC, GetID(SF, R, Ri, j), "Invalid [EPM6] field.") : Validate2013 = False
 
-                If Not ValidSecOpt(R.Payts(j).EtStrSecondedStayOver6Months, R.Payts(j).EtStrSecondedStayLessThan6Months, R.Payts(j).EtStrSecondedInOutUK) Then AddExc(E, EC, GetID(SF, R, Ri, j), "An invalid combination of seconded options has been selected.")
+                If Not ValidSecOpt(R.Payts(j).EtStrSecondedStayOver6Months, R.Payts(j).EtStrSecondedStayLessThan6Months, R.Payts(j).EtStrSecondedInOutUK) Then AddExc(E, EC, GetID(SF, R, Ri, j), "An invalid combination of seconded options has been selected.") : Validate2013 = False
                 ' Computed once and reused by the EEA, EPM6 and starting declaration rules below.
                 Dim IS_S = IsSeconded(R.Payts(j).EtStrSecondedStayOver6Months, R.Payts(j).EtStrSecondedStayLessThan6Months, R.Payts(j).EtStrSecondedInOutUK)
-                If IS_S = False And SToB(R.Payts(j).EtStrSecondedEEACommCit) = True Then AddExc(E, EC, GetID(SF, R, Ri, j), "The [EEA Citizen] field can only be set if one of the seconded fields has been entered.")
+                If IS_S = False And SToB(R.Payts(j).EtStrSecondedEEACommCit) = True Then AddExc(E, EC, GetID(SF, R, Ri, j), "The [EEA Citizen] field can only be set if one of the seconded fields has been entered.") : Validate2013 = False
                 If IS_S = False And SToB(R.Payts(j).EtStrSecondedEPM6) = True Then AddExc(E, EC, GetID(SF, R, Ri, j), "The [EPM6] field can only be set if one of the seconded fields has been entered.") : Validate2013 = False
 
                 ' Seconded options and a starting declaration cannot both be given.
@@ -306,7 +306,7 @@ Partial Public Class cFPSImport
                     If SToB(R.Payts(j).SerIllHlthLS) Then Cnt += 1
                     If SToB(R.Payts(j).PCELS) Then Cnt += 1
                     If SToB(R.Payts(j).SALS) Then Cnt += 1
-                    If Cnt > 1 Then AddExc(E, EC, GetID(SF, R, Ri, j), "Only 1 of [Flexibly accessing pension rights], [Pension Death Benefit], [Serious ill health lump sum], [PCELS] or [SALS] can be yes.")
+                    If Cnt > 1 Then AddExc(E, EC, GetID(SF, R, Ri, j), "Only 1 of [Flexibly accessing pension rights], [Pension Death Benefit], [Serious ill health lump sum], [PCELS] or [SALS] can be yes.") : Validate2013 = False
                     If Not ValidAmtPenceN(R.Payts(j).FlexibleDrawDownTaxablePayment, 9) Then AddExc(E, EC, GetID(SF, R, Ri, j), "Invalid [Flexible drawdown taxable payment] value.") : Validate2013 = False
                     If Not ValidAmtPenceN(R.Payts(j).FlexibleDrawDownNonTaxablePayment, 9) Then AddExc(E, EC, GetID(SF, R, Ri, j), "Invalid [Flexible drawdown non-taxable payment] value.") : Validate2013 = False
                     If (SToB(R.Payts(j).FlexiblyAccessingPensionRights) = True Or SToB(R.Payts(j).PensionDeathBenefit) = True Or SToB(R.Payts(j).SerIllHlthLS) = True Or SToB(R.Payts(j).PCELS) = True Or SToB(R.Payts(j).SALS) = True) AndAlso R.Payts(j).FlexibleDrawDownTaxablePayment = "" And R.Payts(j).FlexibleDrawDownNonTaxablePayment = "" Then AddExc(E, EC, GetID(SF, R, Ri, j), "[Flexible drawdown taxable payment] or [Flexible drawdown non-taxable payment] must be supplied if either [Flexibly accessing pension rights], [Pension Death Benefit], [Serious ill health lump sum], [PCELS] or [SALS] is yes.") : Validate2013 = False
@@ -429,7 +429,7 @@ Partial Public Class cFPSImport
 
                 ' Only AL, AN or blank pass this check.
                 If R.Payts(j).EtNIliabDirectorsNIC <> "" And R.Payts(j).EtNIliabDirectorsNIC <> "AL" And R.Payts(j).EtNIliabDirectorsNIC <> "AN" Then
-                    AddExc(E, EC, GetID(SF, R, Ri, j), "The [Director's NIC] field must be 'AN', 'AL', or blank.")
+                    AddExc(E, EC, GetID(SF, R, Ri, j), "The [Director's NIC] field must be 'AN', 'AL', or blank.") : Validate2013 = False
                 End If
                 If Not ValidString(R.Payts(j).EtNIliabTaxWkOfApptOfDirector, 0, 2, RE_WeekNo) Then AddExc(E, EC, GetID(SF, R, Ri, j), "Invalid [Tax Week of Appt of Director] value.") : Validate2013 = False
                 If Not ValidDirFlds(R.Payts(j)) Then AddExc(E, EC, GetID(SF, R, Ri, j), "The [Director’s NIC] field is required if the [Tax Week Of Appt Of Director] field is present.") : Validate2013 = False
