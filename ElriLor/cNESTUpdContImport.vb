@@ -196,7 +196,7 @@ Public Class cNESTUpdContImport
             AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Member Contributions] field.")
             retval = False
         End If
-        If Not ValidString(R.PartialorNonPaymentReason, 0, 2, "^[1-9]|1[0-2]$") Then
+        If Not ValidString(R.PartialorNonPaymentReason, 0, 2, "^([1-9]|1[0-2])$") Then
             AddExc(E, EC, GetID(SF, R, Ri), "Invalid [Partial or Non Payment Reason] field.")
             retval = False
         End If
