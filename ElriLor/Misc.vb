@@ -535,6 +535,18 @@ Module Misc
     Public Function IsTrue(ByVal V As Boolean) As Boolean
         Return V
     End Function
+    ''' <summary>
+    ''' The entries of A whose flag in RI is True, in order, so that a file's IR mark, class,
+    ''' dates, office and statistics stay with the file when only flagged files are submitted.
+    ''' </summary>
+    Public Function PickFlagged(Of T)(ByVal A() As T, ByVal RI() As Boolean) As T()
+        If A Is Nothing Then Return Nothing
+        Dim L As New List(Of T)
+        For I As Integer = 0 To UBound(RI)
+            If RI(I) Then L.Add(A(I))
+        Next I
+        Return L.ToArray
+    End Function
     Public Function IsFileToLarge(ByVal Path As String, ByVal F() As String) As Boolean
         Dim RV As Boolean = False
         Try

@@ -1536,6 +1536,13 @@ ErrHandler:
                     End If
                 Next i
                 If Nos > 0 Then
+                    GenClass = PickFlagged(GenClass, Valid)
+                    GenIRMark = PickFlagged(GenIRMark, Valid)
+                    GenMinDt = PickFlagged(GenMinDt, Valid)
+                    GenMaxDt = PickFlagged(GenMaxDt, Valid)
+                    GenOffNo = PickFlagged(GenOffNo, Valid)
+                    GenOffRef = PickFlagged(GenOffRef, Valid)
+                    Stats = PickFlagged(Stats, Valid)
                     SubmitXML(NVC, NVF, Snd, NRC, AutoClose)
                 End If
             End If

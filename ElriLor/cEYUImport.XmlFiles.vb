@@ -95,6 +95,8 @@ Partial Public Class cEYUImport
             ' AddPI is true from 2014 onwards, so 2013 files are saved without a stylesheet. Sgle
             ' is true only when exactly one employee was added, which picks the Single rather than
             ' the Multi stylesheet.
+            ReDim Preserve SubRC(P)
+            SubRC(P) = z
             CloseFile(xmlObj, FN, RV, (Me.UseTaxYearEnd >= 2014), z = 1, StatRec)
             UBound(RV)
             xmlObj = Nothing

@@ -141,6 +141,13 @@ Partial Public Class cFPSImport
                     End If
                 Next
                 If XCnt <= 0 Then Exit Sub
+                GenClass = PickFlagged(GenClass, InvSp)
+                GenIRMark = PickFlagged(GenIRMark, InvSp)
+                GenMinDt = PickFlagged(GenMinDt, InvSp)
+                GenMaxDt = PickFlagged(GenMaxDt, InvSp)
+                GenOffNo = PickFlagged(GenOffNo, InvSp)
+                GenOffRef = PickFlagged(GenOffRef, InvSp)
+                Stats = PickFlagged(Stats, InvSp)
                 ' The contents go first and the names second, matching SubmitXML's xml and FN
                 ' parameters.
                 SubmitXML(XF, X, XRC)
@@ -180,6 +187,13 @@ Partial Public Class cFPSImport
                 End If
             Next
             If XCnt > 0 Then
+                GenClass = PickFlagged(GenClass, InvSp)
+                GenIRMark = PickFlagged(GenIRMark, InvSp)
+                GenMinDt = PickFlagged(GenMinDt, InvSp)
+                GenMaxDt = PickFlagged(GenMaxDt, InvSp)
+                GenOffNo = PickFlagged(GenOffNo, InvSp)
+                GenOffRef = PickFlagged(GenOffRef, InvSp)
+                Stats = PickFlagged(Stats, InvSp)
                 SubmitXML(XF, X, XS, XRC, AutoClose)
             End If
         End If

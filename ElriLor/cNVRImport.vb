@@ -491,6 +491,7 @@ Public Class cNVRImport
 						IncPB()
 					End If
 				End If
+				Kill(CSVF)
 			End If
 		End With
 
@@ -909,6 +910,8 @@ L0:
 				End If
 			Next
 
+			ReDim Preserve SubRC(J)
+			SubRC(J) = K
 			Me.CloseFile(O, FN, Ret, True, pSStat)
 			I = UBound(Ret)
 			O = Nothing
@@ -1421,6 +1424,13 @@ L0:
 
 					' Ensure only those files which have not been submitted before are submitted...
 					If M > 0 Then
+						GenClass = PickFlagged(GenClass, RI)
+						GenIRMark = PickFlagged(GenIRMark, RI)
+						GenMinDt = PickFlagged(GenMinDt, RI)
+						GenMaxDt = PickFlagged(GenMaxDt, RI)
+						GenOffNo = PickFlagged(GenOffNo, RI)
+						GenOffRef = PickFlagged(GenOffRef, RI)
+						Stats = PickFlagged(Stats, RI)
 						SubmitXML(C, F, SR, SR1, AutoClose)
 					End If
 				End If
