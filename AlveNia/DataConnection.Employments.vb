@@ -107,7 +107,7 @@ Partial Public Class DataConnection
 
     ''' <summary>
     ''' With no As clause this returns Object, holding a P11Employment array or Nothing. The guard
-    ''' tests pID while the query uses eID and the SD to ED range.
+    ''' tests eID, which the query uses with the SD to ED range.
     ''' </summary>
     Public Function GetP11Employments(ByVal pID As Long, ByVal eID As Long, ByVal SD As Date, ByVal ED As Date)
         Dim LRet() As P11Employment = Nothing
@@ -116,7 +116,7 @@ Partial Public Class DataConnection
         Try
             LConnection = Connection
             If Not LConnection Is Nothing Then
-                If pID > 0 Then
+                If eID > 0 Then
                     lReader = P11EmploymentsRec(LConnection, eID, SD, ED)
                     ' Here i starts at 0 and is incremented at the end of the loop body, unlike
                     ' GetEmployments.
