@@ -25,6 +25,7 @@ Partial Public Class DataConnection
             End If
         Catch ex As Exception
             If Con IsNot Nothing Then Con.Close()
+            Throw
         End Try
     End Sub
 
@@ -70,6 +71,7 @@ Partial Public Class DataConnection
             End If
         Catch ex As Exception
             If Con IsNot Nothing Then Con.Close()
+            Throw
         End Try
 
     End Sub
