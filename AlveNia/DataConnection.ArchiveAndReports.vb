@@ -542,6 +542,7 @@ Partial Public Class DataConnection
             If Not Con Is Nothing Then
                 Con.Close()
             End If
+            MsgBox(ex.Message)
         End Try
     End Sub
 #End Region
