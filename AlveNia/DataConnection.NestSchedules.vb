@@ -9,7 +9,7 @@ Partial Public Class DataConnection
     ''' Saves a schedule for the employer with reference EmpRef, and creates that employer row if
     ''' none exists. Any schedule with the same employer and ContRef is deleted first, so saving one
     ''' reference twice leaves a single row with the latest values. NESTCon must already be open.
-    ''' Any exception is caught and dropped, so the caller gets no signal when nothing is written.
+    ''' Any exception is passed on to the caller.
     ''' </summary>
     Public Sub SaveNESTContSchedule(EmpRef As String, SchRef As String, AMOUNT As Decimal, Stat As String,
                                     EPED As String, EPSD As String, DueDate As String, PaymentSource As String,
@@ -57,7 +57,7 @@ Partial Public Class DataConnection
                 cmd.ExecuteNonQuery()
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -114,7 +114,7 @@ Partial Public Class DataConnection
     ''' Fills lv with the schedules that match the filters. An empty Status or empID, or a FromDate
     ''' or ToDate that IsDate rejects, drops that filter, so all-empty arguments list every
     ''' schedule. Both date bounds are inclusive on EPED. The list is cleared first and errors are
-    ''' swallowed, so a failed query leaves lv empty.
+    ''' shown in a message box, so a failed query leaves lv empty.
     ''' </summary>
     Public Sub ListContSchedules(lv As ListView, Status As String, empID As String, FromDate As String, ToDate As String)
         Dim rdr As OleDbDataReader = Nothing
@@ -176,6 +176,7 @@ Partial Public Class DataConnection
         Catch ex As Exception
             If rdr IsNot Nothing Then rdr.Close()
             If con IsNot Nothing Then con.Close()
+            MsgBox(ex.Message)
         End Try
     End Sub
 
