@@ -223,10 +223,10 @@ Partial Public Class DataConnection
         Get
             PrevPaymenttDate = ""
 
-            ' Grouping by paymentID makes each group a single payment, so Max(PmtDate) is just
-            ' that payment's date. The HAVING clause filters individual payments, not employee
-            ' totals.
-            Dim dbCmd As New OleDbCommand("SELECT Max(payments.PmtDate) AS PrevPmtDate FROM payments GROUP BY payments.employeeID, payments.PmtDate, payments.paymentID HAVING (((payments.employeeID)=?) AND ((Max(payments.PmtDate))>=?) AND ((payments.PmtDate)<=?) AND ((payments.paymentID)<>?)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);", DB)
+            ' Max(PmtDate) is taken over all of the employee's unrefunded payments in the range,
+            ' leaving out payment payt. The WHERE clause filters individual payments before the
+            ' maximum is found.
+            Dim dbCmd As New OleDbCommand("SELECT Max(payments.PmtDate) AS PrevPmtDate FROM payments WHERE (((payments.employeeID)=?) AND ((payments.PmtDate)>=?) AND ((payments.PmtDate)<=?) AND ((payments.paymentID)<>?)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);", DB)
 
             dbCmd.Parameters.AddWithValue("[empID]", empID)
             dbCmd.Parameters.AddWithValue("[SD]", SD)
