@@ -353,11 +353,13 @@ Partial Public Class DataConnection
                     sb.AddN("AmountDue", .AmountDue, .Touched_AmountDue Or .NewRec)
                 End With
                 Dim SaveCmd As New OleDbCommand(sb.BuildStatement, Connection)
-                sb.SetParameters(SaveCmd)
-                SaveCmd.ExecuteNonQuery()
-                If sb.IsInsert Then
-                    ' The new ID is read through the same connection, before it is closed.
-                    P32.P32ID = Me(Connection)
+                If Not (SaveCmd.CommandText = "") Then
+                    sb.SetParameters(SaveCmd)
+                    SaveCmd.ExecuteNonQuery()
+                    If sb.IsInsert Then
+                        ' The new ID is read through the same connection, before it is closed.
+                        P32.P32ID = Me(Connection)
+                    End If
                 End If
                 ' Cleared so that a second save of the same record updates it instead of inserting
                 ' again.
