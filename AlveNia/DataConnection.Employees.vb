@@ -133,13 +133,14 @@ Partial Public Class DataConnection
             Else
                 cnn.Close()
             End If
-            ' Errors are shown to the user and not rethrown. The caller sees the same kind of
-            ' result as for an empty run and cannot tell the two apart.
+            ' Errors are shown to the user and then rethrown, so the caller never takes a failed
+            ' read for an empty run.
             MsgBox(ex.Message)
+            Throw
         End Try
         ' Returns Nothing, not an empty array, when pID is not positive, no connection is
         ' available or the run has no rows. Callers must test for Nothing before using Length or
-        ' For Each. After an error it returns the rows already read, or Nothing if none were read.
+        ' For Each. After an error no rows are returned; the exception passes to the caller.
         Return Emps
 
     End Function
@@ -174,9 +175,9 @@ Partial Public Class DataConnection
             Else
                 cnn.Close()
             End If
-            ' After an error the message is shown and lngResult is still 0, so the run is reported
-            ' as not needing submission.
+            ' After an error the message is shown and the exception is passed to the caller.
             MsgBox(ex.Message)
+            Throw
         End Try
         ' A run needs submitting when at least one record is still to be submitted. For example, a
         ' count of 3 gives True and a count of 0 gives False.
@@ -341,9 +342,10 @@ Partial Public Class DataConnection
                 cnn.Close()
             End If
             MsgBox(ex.Message)
+            Throw
         End Try
         ' Returns Nothing when pID is not positive, there is no connection or no employee in the
-        ' run is waiting. The rows read before an error are returned as they stand.
+        ' run is waiting. After an error no rows are returned; the exception passes to the caller.
         Return Emps
 
     End Function
