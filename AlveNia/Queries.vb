@@ -570,13 +570,12 @@ Module Queries
 
 #Region "Prev Pmt Date for Emp"
     ''' <summary>
-    ''' Grouping by paymentID makes every payment its own group, so this returns one row per
-    ''' matching payment, in no set order. The parameters are employee, earliest date, latest date,
-    ''' and the payment to leave out.
+    ''' The latest PmtDate of the employee's unrefunded payments in the range, leaving out one
+    ''' payment. The parameters are employee, earliest date, latest date, and the payment to leave
+    ''' out.
     ''' </summary>
     Public Const PREVPAYTDATE As String = "SELECT Max(payments.PmtDate) AS PrevPmtDate " & _
-            "FROM payments GROUP BY payments.employeeID, payments.PmtDate, payments.paymentID " & _
-            "HAVING (((payments.employeeID)=?) AND ((Max(payments.PmtDate))>=?) AND " & _
+            "FROM payments WHERE (((payments.employeeID)=?) AND ((payments.PmtDate)>=?) AND " & _
             "((payments.PmtDate)<=?) AND ((payments.paymentID)<>?)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);"
 #End Region
 
