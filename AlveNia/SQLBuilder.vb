@@ -341,7 +341,7 @@ Class SQLBuilder
             For i As Integer = 0 To UBound(_Names)
                 ' "<NULL>" is the sentinel set by AddD, AddTS and AddN. A literal "<NULL>" passed
                 ' to Add is also sent as null.
-                If _Values(i) = "<NULL>" Then
+                If _Values(i) = "<NULL>" AndAlso _Names(i) <> "" Then
                     Cmd.Parameters.AddWithValue("[" & _Names(i) & "]", DBNull.Value)
                 Else
                     AddParam(Cmd, _Names(i), _Values(i))
@@ -460,7 +460,7 @@ Public Class FullDataItem
         ' Quotes are added only when a comma is present: Smith, Jr becomes "Smith, Jr", while
         ' Smith stays unquoted.
         If fg And InStr(s, ",") > 0 Then
-            Return ("""" & s & """")
+            Return ("""" & s.Replace("""", """""") & """")
         Else
             Return (s)
         End If
