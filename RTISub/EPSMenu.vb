@@ -83,6 +83,7 @@ Public Class EPSMenu
     Private Sub ValidEPS()
         If IsValidating Then Return
         IsValidating = True
+        Try
 
         Refs.UseTaxYearEnd = mainMenu.UseTaxYrEnd
 
@@ -106,7 +107,9 @@ Public Class EPSMenu
         Label1.Text = ""
         ProgressBar1.Value = ProgressBar1.Minimum
 
-        IsValidating = False
+        Finally
+            IsValidating = False
+        End Try
     End Sub
 
     Private Sub SubmitEPS()

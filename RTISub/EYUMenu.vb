@@ -157,12 +157,15 @@ Public Class EYUMenu
             ' Stops a second click from starting another validation while Refs.Validate is still
             ' running.
             IsValidating = True
+            Try
             Refs.UseTaxYearEnd = PTY
             Refs.Validate(Me.ProgressBar1, Me.Label1)
             ' Clears the status text and progress left behind by the run.
             Me.Label1.Text = ""
             Me.ProgressBar1.Value = ProgressBar1.Minimum
-            IsValidating = False
+            Finally
+                IsValidating = False
+            End Try
         End If
     End Sub
 

@@ -731,6 +731,7 @@ Friend Class mainMenu
         If IsValidating Then Exit Sub
 
         IsValidating = True
+        Try
 
         Refs.UseTaxYearEnd = UseTaxYrEnd
 
@@ -738,7 +739,9 @@ Friend Class mainMenu
         Label1.Text = ""
         ProgressBar1.Value = ProgressBar1.Minimum
 
-        IsValidating = False
+        Finally
+            IsValidating = False
+        End Try
     End Sub
 
     Private Sub SubmitFPS()
@@ -807,12 +810,15 @@ Friend Class mainMenu
     Private Sub ValidNVR()
         If IsValidating Then Exit Sub
         IsValidating = True
+        Try
 
         NVRRefs.Validate(ProgressBar1, Label1)
         Label1.Text = ""
         ProgressBar1.Value = ProgressBar1.Minimum
 
-        IsValidating = False
+        Finally
+            IsValidating = False
+        End Try
     End Sub
 
     Private Sub SubmitNVR()
