@@ -77,7 +77,7 @@ Partial Class EXBMenu
         'Label1
         '
         Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(28, 331)
+        Me.Label1.Location = New System.Drawing.Point(28, 235)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(0, 13)
         Me.Label1.TabIndex = 2
