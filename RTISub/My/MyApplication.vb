@@ -174,6 +174,7 @@ Namespace My
                     e.Cancel = True
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "   Error Occurred")
                 e.Cancel = True
             End Try
 
