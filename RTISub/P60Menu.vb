@@ -31,11 +31,11 @@ Public Class P60Menu
         'pre-select appropriate year normally current or next
         Dim dt As Date = Now.Date
         Dim dtTaxYearEnd As Date
-        ' The tax year ends on 5 April. From that date onward, the year ending next April is
+        ' The tax year ends on 5 April. After that date, the year ending next April is
         ' chosen, e.g. 10 May 2024 gives 2025 and 3 March 2024 gives 2024.
         dtTaxYearEnd = New Date(dt.Year, 4, 5)
 
-        If dtTaxYearEnd <= dt Then
+        If dtTaxYearEnd < dt Then
             dtTaxYearEnd = dtTaxYearEnd.AddYears(1)
         End If
 
