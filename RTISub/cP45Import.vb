@@ -214,7 +214,7 @@ Public Class cP45Import
             WSheet = WBk.Worksheets(Sheet)
             'Pick Up the Col Headers
             Dim TC As Integer
-            SC = 0
+            SC = 0 : HSCol = -1
             TC = WSheet.UsedRange.Columns.Count
             For I = 1 To TC
                 If WSheet.Cells(1, I).text <> "" Then
@@ -267,8 +267,8 @@ Public Class cP45Import
     End Function
 
     Private Sub LoadCSVColsHdr(ByRef F As String, ByRef CF As String, ByRef NR As Long, ByVal Del As String, ByVal Enc As Boolean)
+        Dim xP As FileIO.TextFieldParser = Nothing
         Try
-            Dim xP As FileIO.TextFieldParser
             Dim Flds() As String
             Dim I As Integer
             xP = New FileIO.TextFieldParser(F)
@@ -298,12 +298,14 @@ Public Class cP45Import
             Loop
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
+        Finally
+            If xP IsNot Nothing Then xP.Close()
         End Try
     End Sub
 
     Private Sub LoadCSVExcColsHdr(ByRef F As String, ByRef CF As String, ByRef NR As Long, ByVal Del As String, ByVal Enc As Boolean)
+        Dim xP As FileIO.TextFieldParser = Nothing
         Try
-            Dim xP As FileIO.TextFieldParser
             Dim Flds() As String
             Dim I As Integer
             xP = New FileIO.TextFieldParser(F)
@@ -325,6 +327,8 @@ Public Class cP45Import
             Loop
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
+        Finally
+            If xP IsNot Nothing Then xP.Close()
         End Try
     End Sub
 

@@ -66,7 +66,7 @@ Public Class cP60Import
             XL = New Excel.Application
             WBk = XL.Workbooks.Open(F, , True)
             Dim WSheet As Excel.Worksheet = WBk.Worksheets(Sheet)
-            SC = 0
+            SC = 0 : HSCol = -1
             For I As Integer = 1 To WSheet.UsedRange.Columns.Count
                 Dim cH As String = WSheet.Cells(1, I).text
                 If cH = "" Then Continue For
