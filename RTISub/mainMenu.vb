@@ -172,8 +172,8 @@ Friend Class mainMenu
                     .ShowDialog()
 
                 End With
-                Locking.UnlockPRFile("PAYROLL")
             End If
+            Locking.UnlockPRFile("PAYROLL")
         End If
     End Sub
 
@@ -1028,8 +1028,8 @@ Friend Class mainMenu
                 ' The dialog may replace the NEST refs, so the field takes them back for the next
                 ' opening.
                 NestRefs = NEmp.NestRefs
-                Locking.UnlockPRFile("NESTEMPLOYERS")
             End If
+            Locking.UnlockPRFile("NESTEMPLOYERS")
         End If
     End Sub
 
