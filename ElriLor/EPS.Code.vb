@@ -602,7 +602,7 @@ Partial Public Class EPS
     ''' </summary>
     Private Sub YearTB_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdYear.Validated, NPFPFDYear.Validated, NPFPTDYear.Validated, PIAFDYear.Validated, PIATDYear.Validated
         Dim TB As TextBox = CType(sender, TextBox)
-        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^2[0-9]|[0-9]{2}|[0-9]$") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^(2[0-9]{3}|[0-9]{2}|[0-9])$") Then
             If Len(TB.Text) = 1 Then
                 TB.Text = "200" & TB.Text
             End If

@@ -28,7 +28,7 @@ Public Class reportPOI
     End Sub
     Private Sub YearTB_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles endYear.Validated
         Dim TB = CType(sender, TextBox)
-        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^2[0-9]|[0-9]{2}|[0-9]$") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(TB.Text, "^(2[0-9]{3}|[0-9]{2}|[0-9])$") Then
             ' Short years are taken as 20xx, so "7" becomes "2007" and "24" becomes "2024".
             If Len(TB.Text) = 1 Then TB.Text = "200" & TB.Text
             If Len(TB.Text) = 2 Then TB.Text = "20" & TB.Text
