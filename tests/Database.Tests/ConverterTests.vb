@@ -10,6 +10,8 @@ Public Class ConverterTests
         Using C As New SqliteConnection("Data Source=" & IO.Path.Combine(D, "Settings", "Database", "Blank Payrolls.mdb"))
             C.Open()
             Scalar(C, "INSERT INTO payrolls(payrollName, TaxRef, empName) VALUES('Acme', '123PA00045678', 'Acme Ltd')")
+            ' A payment flexibly accessing pension rights, kept before version 5 named its payment type.
+            Scalar(C, "INSERT INTO payments(employeeID, FlexiblyAccPensRight) VALUES(1, 1)")
         End Using
         Dim Db As String = PayrollDb.Upgrade(D)
         Dim PR As VELROLIXDataClasses.Payroll = Nothing
@@ -21,6 +23,7 @@ Public Class ConverterTests
             Assert.Equal(16L, Scalar(C, "SELECT MAX(Number) FROM Version"))
             ' 14 to 15 moved the payroll details into Enc columns and dropped the plain ones.
             Assert.Equal("EncTaxRef", Scalar(C, "SELECT group_concat(name) FROM pragma_table_info('payrolls') WHERE name IN ('TaxRef', 'EncTaxRef')"))
+            Assert.Equal("FLEXIDD", Scalar(C, "SELECT PaytTyp FROM payments"))
             ' 10 to 11 made the NEST tables with autonumber keys.
             Scalar(C, "INSERT INTO NESTEmployers(OrganizationName) VALUES('x')")
             Assert.Equal(1L, Scalar(C, "SELECT NESTEmployerID FROM NESTEmployers"))

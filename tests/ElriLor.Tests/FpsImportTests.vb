@@ -11,9 +11,11 @@ Public Class FpsImportTests
     Implements IDisposable
 
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "ElriLorTests" & Guid.NewGuid().ToString("N"))
+    ''' <summary>The repository's data folder.</summary>
+    Private ReadOnly Data As String
     Private Const NS As String = "http://www.govtalk.gov.uk/taxation/PAYE/RTI/FullPaymentSubmission/25-26/1"
 
-    Private ReadOnly Hdrs As String() = {"NINO", "Title", "Forename 1", "Surname", "Address 1", "Address 2", "Postcode",
+    Private Hdrs As String() = {"NINO", "Title", "Forename 1", "Surname", "Address 1", "Address 2", "Postcode",
         "Birthdate", "Gender", "PayID", "Taxable Pay To Date", "Tax To Date", "Frequency", "Payment Date", "Month No",
         "Periods Covered", "Hours Worked", "Tax Code", "Taxable Pay", "Tax Ded/Ref", "NILetter 1",
         "Gross Earnings For NICs In Period 1", "Gross Earnings For NICs YTD 1", "LEL YTD 1", "LEL to PT YTD 1",
@@ -34,7 +36,8 @@ Public Class FpsImportTests
         Do Until File.Exists(Path.Combine(Root.FullName, "data", "RegExps.xml"))
             Root = Root.Parent
         Loop
-        File.Copy(Path.Combine(Root.FullName, "data", "RegExps.xml"), Xml & "RegExps.xml")
+        Data = Path.Combine(Root.FullName, "data")
+        File.Copy(Path.Combine(Data, "RegExps.xml"), Xml & "RegExps.xml")
         File.WriteAllText(Xml & "Settings.xml", "<HSDRTI><ForceSplit>5000</ForceSplit><NamesSpaces><FPS StartDate=""2025-04-06"">" & NS & "</FPS></NamesSpaces></HSDRTI>")
         File.WriteAllText(Xml & "UserSettings.xml", "<HSDRTI/>")
     End Sub
@@ -155,6 +158,46 @@ Public Class FpsImportTests
         Dim Excs As String() = Exceptions()
         Assert.Single(Excs, Function(L) L.Contains("Invalid [NI Number] field."))
         Assert.Null(Imp.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub ScottishCodeWithABadRemainderIsReported()
+        Dim Row As String() = Emp("AB123456C", "John", "Smith", "E001", "9000.00", "1200.00", "3000.00", "400.00")
+        Row(Array.IndexOf(Hdrs, "Tax Code")) = "S12X"
+        Assert.False(Importer().ProcessSheet2013(Nothing, Sheet(Row), False, False))
+        Assert.Single(Exceptions(), Function(L) L.Contains("Invalid [Tax Code] field."))
+    End Sub
+
+    <Fact>
+    Public Sub EachNILetterLineIsCalculated()
+        ' Letters A and M take the same employee rates, so the same pay on lines 1 and 2 gives the
+        ' same contributions; the sheet's own line 2 figure (0.00) is replaced.
+        Dim Extra As String() = {"NILetter 2", "Gross Earnings For NICs In Period 2", "Employee Conts 2",
+            "Prev Employee NIC To Date 1", "Prev Employee NIC To Date 2", "Prev Employee NIC To Date 3", "Prev Employee NIC To Date 4",
+            "Prev Employer NIC To Date 1", "Prev Employer NIC To Date 2", "Prev Employer NIC To Date 3", "Prev Employer NIC To Date 4"}
+        Dim Row As String() = Emp("AB123456C", "John", "Smith", "E001", "9000.00", "1200.00", "3000.00", "400.00").
+            Concat({"M", "3000.00", "0.00", "", "", "", "", "", "", "", ""}).ToArray()
+        Dim Imp As cFPSImport = Importer()
+        Imp.CalcNI = True
+        Imp.RatesFile = Path.Combine(Data, "TaxRates.xml")
+        Hdrs = Hdrs.Concat(Extra).ToArray()
+
+        Assert.True(Imp.ProcessSheet2013(Nothing, Sheet(Row), False, False), String.Join(vbLf, Exceptions()))
+        Dim P = Imp.Rows(0).Payts(0)
+        Assert.NotEqual("0.00", P.EtNILnVEmpeeContribns(2))
+        Assert.Equal(P.EtNILnVEmpeeContribns(1), P.EtNILnVEmpeeContribns(2))
+    End Sub
+
+    <Fact>
+    Public Sub MergingAnFpsWithNoEmployeesKeepsTheRowsBefore()
+        Dim Imp As cFPSImport = Importer()
+        Assert.True(Imp.ProcessSheet2013(Nothing, Sheet(Emp("AB123456C", "John", "Smith", "E001", "9000.00", "1200.00", "3000.00", "400.00"),
+                                                        Emp("CE654321A", "Amir", "Khan", "E002", "6000.00", "600.00", "2000.00", "200.00")), False, False))
+        Dim Empty As String = Path.Combine(Dir, "Empty.xml")
+        File.WriteAllText(Empty, "<FullPaymentSubmission><EmpRefs><OfficeNo>123</OfficeNo><PayeRef>AB45678</PayeRef></EmpRefs></FullPaymentSubmission>")
+        ' As the automatic folder import merges each further file into the rows it holds.
+        Assert.True(Imp.ProcessSheet2013(Nothing, Empty, True, False, True))
+        Assert.Equal(2, Imp.Rows.Length)
     End Sub
 
     ''' <summary>The exceptions file the import writes (FPS_ExceptionsToFile), without its heading line.</summary>

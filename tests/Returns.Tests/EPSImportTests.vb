@@ -26,6 +26,9 @@ Public Class EPSImportTests
     ''' <summary>The files generated.</summary>
     Private Sent() As String
 
+    ''' <summary>An EPS file taken in instead of the rows (RefsCol.OpenXMLDoc, as Import File does for a .xml).</summary>
+    Private Xml As String
+
     ''' <summary>Runs the EPS menu on the rows; Submit is pressed when the rows were validated. Returns the document.</summary>
     Private Function Run(ByVal ParamArray Rows() As String) As RTISub.RefsCol.Ref
         Dim F As String = W.Write("EPS import.csv", String.Join(vbCrLf, {"PayeRef,TaxYearEndDate,TaxMonth,SMPRecoveredYTD,NICCompensationOnSMPYTD,CISDeductionsSufferedYTD"}.Concat(Rows)))
@@ -37,7 +40,7 @@ Public Class EPSImportTests
                       Case "EPSMenu"
                           Dim Refs As RTISub.RefsCol = D.GetType().GetField("Refs").GetValue(D)
                           Refs.Typ = "EPS"
-                          R = Refs.OpenCSVDoc(F)
+                          R = If(Xml Is Nothing, Refs.OpenCSVDoc(F), Refs.OpenXMLDoc(W.Write("EPS import.xml", Xml)))
                           Returns.Press(D, "EPSValidateBtn")
                           If R.Status = RTISub.RefsCol.Ref.DocStatus.Validated Then Refs.SubmitData(New ProgressBar, Nothing, Nothing, True)
                           D.Close()
@@ -69,6 +72,18 @@ Public Class EPSImportTests
         ' Each receipt is an accepted response carrying the mark of one of the generated files.
         Dim Marks = R.RecFile.Select(Function(RF) Returns.Receipt(RF)).Select(Function(Rec) If(Rec.GetElementsByTagName("Qualifier")(0).InnerText = "response", Rec.GetElementsByTagName("IRmarkReceipt")(0).InnerText, "")).ToArray()
         Assert.All(R.EPSImporter.GenIRMark, Sub(G) Assert.Single(Marks.Where(Function(T) T.EndsWith(G))))
+    End Sub
+
+    <Fact>
+    Public Sub AnXmlFilesOneDigitPenceAreSentAsTens()
+        Dim YE As String = ""
+        Dim TM As String = ThisMonth(YE)
+        Dim EY As Integer = CInt(Right(YE, 4))
+        Xml = "<EmployerPaymentSummary><EmpRefs><OfficeNo>123</OfficeNo><PayeRef>AB45678</PayeRef></EmpRefs><RelatedTaxYear>" &
+              ((EY - 1) Mod 100).ToString("00") & "-" & (EY Mod 100).ToString("00") & "</RelatedTaxYear><RecoverableAmountsYTD><TaxMonth>" & TM &
+              "</TaxMonth><SMPRecovered>12.5</SMPRecovered></RecoverableAmountsYTD></EmployerPaymentSummary>"
+        Run()
+        Assert.Contains("<SMPRecovered>12.50</SMPRecovered>", Sent.Single())
     End Sub
 
     <Fact>

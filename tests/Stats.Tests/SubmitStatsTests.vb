@@ -72,4 +72,14 @@ Public Class SubmitStatsTests
         Assert.Equal("", File.ReadAllText(XmlPath & "submissions"))
     End Sub
 
+    ' A queue that another program keeps locked costs this record, not the caller's wait.
+    <Fact>
+    Public Sub ALockedQueueGivesUpInsteadOfWaiting()
+        Using Held As New FileStream(XmlPath & "submissions", FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
+            Dim Post = Threading.Tasks.Task.Run(Function() SubmitStats.SubmitXML(XmlPath, Record(Guid.NewGuid().ToString("N")), False, False, USF))
+            Assert.True(Post.Wait(TimeSpan.FromSeconds(30)))
+            Assert.False(Post.Result)
+        End Using
+    End Sub
+
 End Class
