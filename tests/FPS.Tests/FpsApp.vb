@@ -162,7 +162,7 @@ Public Class FpsApp
                                            Shown.Add(I.Text & ": " & I.SubItems(1).Text)
                                        Next
                                        O.Close()
-                                   ElseIf OnDialog IsNot Nothing AndAlso O.Modal AndAlso O.Visible AndAlso O.Tag Is Nothing Then
+                                   ElseIf OnDialog IsNot Nothing AndAlso O.Modal AndAlso O.Visible AndAlso O.Tag Is Nothing AndAlso Not Loading() Then
                                        O.Tag = "seen"
                                        Try
                                            OnDialog(O)
@@ -180,6 +180,15 @@ Public Class FpsApp
             T.Stop()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' True while this tick runs inside a dialog's Load (a Load that pumps messages, as MPFPS13's
+    ''' does through DoEvents): the dialog is visible but not yet filled, so it is handed over later.
+    ''' </summary>
+    Private Shared Function Loading() As Boolean
+        Dim Names = New StackTrace().GetFrames().Select(Function(F) F.GetMethod().Name)
+        Return Names.FirstOrDefault(Function(N) N = "OnLoad" OrElse N = "ShowDialog") = "OnLoad"
+    End Function
 
     ''' <summary>Clicks a dialog's buttons in turn once the dialog handler has returned, so their message boxes are answered too; then closes the dialog.</summary>
     Public Shared Sub Click(ByVal F As Form, ParamArray Names As String())
