@@ -387,11 +387,11 @@ Partial Public Class DataConnection
     End Function
     ''' <summary>
     ''' Returns the positive payroll IDs listed by FPSPayrollsList and passes back the NoFPSEmployee
-    ''' count through RC2.
+    ''' count through EmpCnt.
     ''' </summary>
-    Public Function GetPayrollsThatReqSubs(ByRef RC2 As Long) As Long()
+    Public Function GetPayrollsThatReqSubs(ByRef EmpCnt As Long) As Long()
 
-        RC2 = 0
+        EmpCnt = 0
         Dim RES() As Long = Nothing
         Dim i As Long = 0
         Dim Con As OleDbConnection = Nothing
@@ -400,9 +400,9 @@ Partial Public Class DataConnection
         Try
             Con = Connection
             If (Not (Con Is Nothing)) Then
-                ' RC2 is set before the list is read, so after a later failure the caller still
-                ' sees this count along with any IDs already collected.
-                RC2 = NoFPSEmployee(Con)
+                ' EmpCnt is set before the list is read, so after a later failure the caller
+                ' still sees this count along with any IDs already collected.
+                EmpCnt = NoFPSEmployee(Con)
                 DR = FPSPayrollsList(Con)
 
                 Do While DR.Read

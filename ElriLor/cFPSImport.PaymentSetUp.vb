@@ -15,8 +15,8 @@ Partial Public Class cFPSImport
     ''' </summary>
     Private Function LoadPayrollFile2013(DataCon As DataConnection) As Boolean
         Try
-            Dim PCnt As Long = 0
-            Dim PIDs() As Long = DataCon.GetPayrollsThatReqSubs(PCnt)
+            Dim EmpCnt As Long = 0
+            Dim PIDs() As Long = DataCon.GetPayrollsThatReqSubs(EmpCnt)
             If PIDs Is Nothing Then Return True
             RC = 0
 
@@ -52,12 +52,12 @@ Partial Public Class cFPSImport
                         RC = Rows.Length
 
                         Dim UsProgB As Boolean = False
-                        ' The progress bar is only used when more than 50 payrolls need
-                        ' submissions and a bar has been assigned.
-                        If PCnt > 50 And Not Me.ProgBar Is Nothing Then
+                        ' The progress bar is only used when more than 50 employees, across all
+                        ' the payrolls, need submitting and a bar has been assigned.
+                        If EmpCnt > 50 And Not Me.ProgBar Is Nothing Then
                             UsProgB = True
                             Me.ProgBar.Minimum = 0
-                            Me.ProgBar.Maximum = PCnt
+                            Me.ProgBar.Maximum = EmpCnt
                             Me.ProgBar.Value = 0
                             Me.ProgBar.Visible = True
                         End If
