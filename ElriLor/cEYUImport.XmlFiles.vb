@@ -92,13 +92,12 @@ Partial Public Class cEYUImport
             For j = 0 To RC - 1
                 If PI(P) = RS(j).PRID Then AddEmployee(xmlObj, RS(j), z, StatRec)
             Next
+            ReDim Preserve SubRC(P)
+            SubRC(P) = z
             ' AddPI is true from 2014 onwards, so 2013 files are saved without a stylesheet. Sgle
             ' is true only when exactly one employee was added, which picks the Single rather than
             ' the Multi stylesheet.
-            ReDim Preserve SubRC(P)
-            SubRC(P) = z
             CloseFile(xmlObj, FN, RV, (Me.UseTaxYearEnd >= 2014), z = 1, StatRec)
-            UBound(RV)
             xmlObj = Nothing
         Next
         Return RV

@@ -913,7 +913,6 @@ L0:
 			ReDim Preserve SubRC(J)
 			SubRC(J) = K
 			Me.CloseFile(O, FN, Ret, True, pSStat)
-			I = UBound(Ret)
 			O = Nothing
 		Next
 		Return Ret
