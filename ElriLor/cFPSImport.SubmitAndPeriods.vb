@@ -141,13 +141,7 @@ Partial Public Class cFPSImport
                     End If
                 Next
                 If XCnt <= 0 Then Exit Sub
-                GenClass = PickFlagged(GenClass, InvSp)
-                GenIRMark = PickFlagged(GenIRMark, InvSp)
-                GenMinDt = PickFlagged(GenMinDt, InvSp)
-                GenMaxDt = PickFlagged(GenMaxDt, InvSp)
-                GenOffNo = PickFlagged(GenOffNo, InvSp)
-                GenOffRef = PickFlagged(GenOffRef, InvSp)
-                Stats = PickFlagged(Stats, InvSp)
+                KeepFlaggedFiles(InvSp)
                 ' The contents go first and the names second, matching SubmitXML's xml and FN
                 ' parameters.
                 SubmitXML(XF, X, XRC)
@@ -187,16 +181,24 @@ Partial Public Class cFPSImport
                 End If
             Next
             If XCnt > 0 Then
-                GenClass = PickFlagged(GenClass, InvSp)
-                GenIRMark = PickFlagged(GenIRMark, InvSp)
-                GenMinDt = PickFlagged(GenMinDt, InvSp)
-                GenMaxDt = PickFlagged(GenMaxDt, InvSp)
-                GenOffNo = PickFlagged(GenOffNo, InvSp)
-                GenOffRef = PickFlagged(GenOffRef, InvSp)
-                Stats = PickFlagged(Stats, InvSp)
+                KeepFlaggedFiles(InvSp)
                 SubmitXML(XF, X, XS, XRC, AutoClose)
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the IR marks, classes, dates, offices and statistics of the flagged files only, so
+    ''' that they stay with those files when only they are handed to SubmitXML.
+    ''' </summary>
+    Private Sub KeepFlaggedFiles(ByVal Flags() As Boolean)
+        GenClass = PickFlagged(GenClass, Flags)
+        GenIRMark = PickFlagged(GenIRMark, Flags)
+        GenMinDt = PickFlagged(GenMinDt, Flags)
+        GenMaxDt = PickFlagged(GenMaxDt, Flags)
+        GenOffNo = PickFlagged(GenOffNo, Flags)
+        GenOffRef = PickFlagged(GenOffRef, Flags)
+        Stats = PickFlagged(Stats, Flags)
     End Sub
 
     Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer)
