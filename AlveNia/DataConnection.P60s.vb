@@ -125,7 +125,6 @@ Partial Public Class DataConnection
     Public Function CreateP60Recs(ByVal prID As Long, ByVal Dt As Date,
                                  ByVal R() As P60Rec) As Boolean
         CreateP60Recs = False
-        CreateP60Recs = True
         Dim PC As OleDbConnection = Nothing
         Try
             PC = Me.Connection
@@ -200,7 +199,6 @@ Partial Public Class DataConnection
     Public Function CreateP60Recs(ByVal prID As Long, ByVal Dt As Date,
                                 ByVal R() As P60Rec, ByRef IDV As String) As Boolean
         CreateP60Recs = False
-        CreateP60Recs = True
         Dim PC As OleDbConnection = Nothing
         Try
             PC = Me.Connection
@@ -364,6 +362,8 @@ Partial Public Class DataConnection
                     End If
                 End If
             End If
+            If Not DR Is Nothing AndAlso Not DR.IsClosed Then DR.Close()
+            If Not PC Is Nothing Then PC.Close()
 
         Catch ex As Exception
             If Not DR Is Nothing AndAlso Not DR.IsClosed Then DR.Close()
@@ -411,7 +411,6 @@ Partial Public Class DataConnection
     ''' </summary>
     Public Function SaveNewP60Rec(ByVal R As P60Rec, ByVal yeID As Long) As Boolean
         SaveNewP60Rec = False
-        SaveNewP60Rec = True
         Dim PC As OleDbConnection = Nothing
         Try
             PC = Me.Connection

@@ -146,6 +146,7 @@ Partial Public Class DataConnection
                     TYED = DBRead.GetDateTime(i)
                 End If
             End If
+            DBRead.Close()
 
             CurrTaxYearEndDate = TYED
 
@@ -226,10 +227,9 @@ Partial Public Class DataConnection
     Private ReadOnly Property NumberOfPayments(ByVal DB As OleDbConnection, ByVal prID As Long) As Long
         Get
             NumberOfPayments = 0
-            ' Rows are grouped by FPSSubmitted as well as payroll, and only the first group read
-            ' is returned.
+            ' Counts every payment in the payroll, submitted or not.
             Dim command As New OleDbCommand("SELECT Count(payments.paymentID) AS NoRec FROM employees INNER JOIN payments ON employees.employeeID = payments.employeeID " &
-                "GROUP BY employees.payrollID, payments.FPSSubmitted HAVING ((employees.payrollID)=?);", DB)
+                "GROUP BY employees.payrollID HAVING ((employees.payrollID)=?);", DB)
 
             command.Parameters.AddWithValue("[prID]", prID)
             Try
@@ -497,7 +497,7 @@ Partial Public Class DataConnection
     End Property
 
     ''' <summary>
-    ''' Returns one employee's payments, oldest first.
+    ''' Returns one employee's payments dated SD to ED, oldest first.
     ''' </summary>
     Private ReadOnly Property P11EmploymentsRec(ByVal DB As OleDbConnection, ByVal eID As Long, ByVal SD As Date, ByVal ED As Date) As OleDbDataReader
         Get
@@ -506,7 +506,7 @@ Partial Public Class DataConnection
             ' a null in either operand makes the result null.
             Dim command As New OleDbCommand("SELECT payments.PmtDate, payments.WeekNo, payments.MonthNo, payments.GrossPay - payments.NonTaxOrNICPmt AS Gross, [payments]![FTDTaxablePay]+[payments]![TaxablePay] AS PayTD, payments.TaxDeductedOrRefunded " &
                                     "FROM payments " &
-                                    "WHERE (((payments.employeeID)=?)) " &
+                                    "WHERE (((payments.employeeID)=?) AND ((payments.PmtDate)>=? And (payments.PmtDate)<=?)) " &
                                     "ORDER BY payments.PmtDate ASC, Payments.paymentID ASC;", DB)
             command.Parameters.AddWithValue("[employeeID]", eID)
             command.Parameters.AddWithValue("[StartDate]", SD)

@@ -199,7 +199,7 @@ Partial Public Class DataConnection
                     For I = 0 To lastcount
                         ' Latest payment date among payments already submitted and not refunded;
                         ' left unset when the employee has none.
-                        LastDateCmd = New OleDb.OleDbCommand("SELECT Max(payments.PmtDate) AS MaxOfPmtDate FROM payments GROUP BY payments.employeeID, payments.FPSSubmitted, Payments.Refunded HAVING (((payments.employeeID)=?) AND ((payments.FPSSubmitted)=True)) AND (Payments.Refunded IS NULL OR Payments.Refunded=0);", dbConnection)
+                        LastDateCmd = New OleDb.OleDbCommand("SELECT Max(payments.PmtDate) AS MaxOfPmtDate FROM payments WHERE (Payments.Refunded IS NULL OR Payments.Refunded=0) GROUP BY payments.employeeID, payments.FPSSubmitted HAVING (((payments.employeeID)=?) AND ((payments.FPSSubmitted)=True));", dbConnection)
                         LastDateCmd.Parameters.AddWithValue("[EmployeeID]", RPD(I).EmployeeID)
                         Rd = LastDateCmd.ExecuteReader()
                         If Rd.Read() Then

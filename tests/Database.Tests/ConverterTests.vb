@@ -30,6 +30,20 @@ Public Class ConverterTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FailedMoveOfThePayrollDetailsIsShownAndNotRecorded()
+        Dim D As String = PayrollDb.NewDataFiles()
+        ' A payroll table without one of the plain columns that 14 to 15 moves.
+        PayrollDb.Exec(IO.Path.Combine(D, "Settings", "Database", "Blank Payrolls.mdb"), "ALTER TABLE payrolls DROP COLUMN Postcode")
+        Dim OK As Boolean = True
+        Assert.Equal(1, PayrollDb.Messages(Sub() OK = New LantaLio.Converter(D, False, "secret").BeginDBOnly()))
+        Assert.False(OK)
+        Using C As New SqliteConnection("Data Source=" & IO.Path.Combine(D, "Settings", "Database", "Payrolls.mdb"))
+            C.Open()
+            Assert.True(CLng(Scalar(C, "SELECT MAX(Number) FROM Version")) < 15)
+        End Using
+    End Sub
+
     Private Function Scalar(ByVal C As SqliteConnection, ByVal Sql As String) As Object
         Using Cmd As New SqliteCommand(Sql, C)
             Return Cmd.ExecuteScalar()

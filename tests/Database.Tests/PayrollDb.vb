@@ -41,4 +41,31 @@ Friend Module PayrollDb
         Assert.True(Task.Run(Job).Wait(TimeSpan.FromMinutes(2)), "the job showed a message box")
     End Sub
 
+    ''' <summary>Runs a job of the program on this thread; the message boxes it shows are counted and closed.</summary>
+    Function Messages(ByVal Job As Action) As Integer
+        Dim Shown As Integer = 0
+        Dim T As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               For Each O As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToArray()
+                                   If O.GetType().Name = "MessageBoxForm" Then Shown += 1 : O.Close()
+                               Next
+                           End Sub
+        T.Start()
+        Try
+            Job()
+        Finally
+            T.Stop()
+        End Try
+        Return Shown
+    End Function
+
+    Sub Exec(ByVal Db As String, ByVal Sql As String)
+        Using C As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Db)
+            C.Open()
+            Using Cmd As New Mono.Data.Sqlite.SqliteCommand(Sql, C)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
 End Module
