@@ -758,8 +758,8 @@ Public Class Converter
 
             ' The plain columns are dropped only after every row has been copied. DeleteField
             ' uses Execute, so a missing column throws and the remaining drops are skipped.
-            ' Any failure in this block is shown to the user and not rethrown, so UpgradeDB
-            ' carries on and still records the new version.
+            ' Any failure in this block is rethrown, so UpgradeDB keeps the old version and the
+            ' step runs again on the next start.
             DeleteField(Con, "Payrolls", "TaxRef")
             DeleteField(Con, "Payrolls", "SelfAssUnTaxRef")
             DeleteField(Con, "Payrolls", "CorpTaxRef")
@@ -788,8 +788,7 @@ Public Class Converter
 
         Catch Ex As Exception
             If PDR IsNot Nothing Then PDR.Close()
-            MsgBox(Ex.Message)
-            MsgBox(Ex.StackTrace)
+            Throw
         End Try
 
     End Sub
