@@ -306,6 +306,7 @@ Public Class EmployerPaymentSummary
         m_TaxRef = ""
         m_FinalSubmission = False
         m_BecauseSchemeCeased = False
+        m_DateSchemeCeased = ""
         m_ForYear = False
         m_ECON = "" 'Employer Contractor Alternate Reference (eg paycodes data)
 
@@ -313,6 +314,9 @@ Public Class EmployerPaymentSummary
         m_NoPaymentForPeriod = "" 'yes
         m_NoPaymentDatesFrom = "" '18456:YYYY-MM-DD
         m_NoPaymentDatesTo = "" '18456:YYYY-MM-DD
+        m_TaxMonth = ""
+        m_RecAmntsYTDAdvance = ""
+        m_RecAmntsYTDNICsHoliday = ""
         m_PeriodOfInActivtyFrom = "" '2013-02-01
         m_PeriodOfInActivtyTo = "" '2013-02-01
         m_RecAmntsYTDSSPRecovered = "" 'pound
@@ -329,6 +333,14 @@ Public Class EmployerPaymentSummary
         RecAmntsYTDNICCompensationOnSPBP = ""
         RecAmntsYTDSNCPRecovered = ""
         RecAmntsYTDNICCompensationOnSNCP = ""
+        AccHolder = ""
+        AccNo = ""
+        SortCode = ""
+        BSocRef = ""
+        EmpAllInd = ""
+        ALLevyDueYTD = ""
+        ALAnnAllowance = ""
+        ALTaxMonth = ""
 
         'De Minimis State Aid Variables...
         DeMinimisStateAid_Agri = ""

@@ -23,6 +23,15 @@ Public Class EpsTests
         Assert.Equal("EmpRefs EmpAllceInd RecoverableAmountsYTD ApprenticeshipLevy RelatedTaxYear FinalSubmission", Names("//e:EmployerPaymentSummary"))
         Assert.Equal("TaxMonth SMPRecovered SNCPRecovered NICCompensationOnSNCP", Names("//e:RecoverableAmountsYTD"))
         Assert.Equal(28, E.GenIRMArk.Length)
+
+        ' The object used again: after Init nothing of the summary above goes into the next one.
+        E.Init()
+        E.SndrName = "ISV123" : E.SndrPassword = "testing1" : E.HMRCOfficeNo = "123" : E.HMRCOfficeRef = "AB45678"
+        E.TaxRef = "123PA00012345" : E.PeriodEnd = "2026-04-05" : E.RelatedTaxYear = "25-26" : E.TIMESTAMP = "2025-08-01T10:00:00"
+        E.DocumentNS = "http://www.govtalk.gov.uk/taxation/PAYE/RTI/EmployerPaymentSummary/25-26/1"
+        E.GenerateDoc2017(0)
+        Doc.LoadXml(E.XML)
+        Assert.Equal("EmpRefs RelatedTaxYear", Names("//e:EmployerPaymentSummary"))
     End Sub
 
 End Class
