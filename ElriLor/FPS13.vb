@@ -243,6 +243,10 @@ Inherits System.Windows.Forms.Form
                 Exit Sub
             End If
         End If
+        If Not ValidFinalSub Then
+            MsgBox("The Final Submission flag cannot be set if the submission is made after the 19th of April.", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "   Invalid Value")
+            Exit Sub
+        End If
         If Not ValidCeasedInTaxYear Then
             MsgBox("The [Date Scheme Ceased] must be within the selected tax year.", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "   Invalid Value")
             ceasedDate.Focus()
@@ -501,7 +505,7 @@ L0:
                                     End If
                                 Next
                                 If RedCount > 0 Then
-                                    SubmitXML(RedXML, RedFN, redSubRC, Converters.CDecL(SenderID))
+                                    SubmitXML(RedXML, RedFN, redSubRC, Converters.CDecL(SenderID), ValidArr)
                                     Exit Sub
                                 End If
                             End If
@@ -520,7 +524,11 @@ L0:
             End If
         End If
     End Sub
-    Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer, ByVal prID As Long)
+    ''' <summary>
+    ''' Sends the files FN. When only some of the generated files go (Keep flags them), each
+    ''' file's IR mark, class, dates, office and statistics are taken from the flagged entries.
+    ''' </summary>
+    Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer, ByVal prID As Long, Optional ByVal Keep() As Boolean = Nothing)
         Dim co As New VELROLIXSubmitter.cSubmit
         Dim RepDescrip As String
         Dim OrigRec() As String = Nothing
@@ -539,13 +547,13 @@ L0:
         ' One correlation slot is reserved per file name.
         ReDim co.CorrID(UBound(FN))
 
-        co.GenClass = GenClass
-        co.GenIRMark = GenIRMark
-        co.GenMaxDt = GenMaxDt
-        co.GenMinDt = GenMinDt
-        co.GenOffNo = GenOffNo
-        co.GenOffRef = GenOffRef
-        co.Stats = Stats
+        co.GenClass = PickFlagged(GenClass, Keep)
+        co.GenIRMark = PickFlagged(GenIRMark, Keep)
+        co.GenMaxDt = PickFlagged(GenMaxDt, Keep)
+        co.GenMinDt = PickFlagged(GenMinDt, Keep)
+        co.GenOffNo = PickFlagged(GenOffNo, Keep)
+        co.GenOffRef = PickFlagged(GenOffRef, Keep)
+        co.Stats = PickFlagged(Stats, Keep)
         Dim RecFiles() As Boolean = co.HMRCSubmitXMLString(Me.SubmitStatistics, Me.MoveReceipt, Properties.SubServer,
                                                                xml, FPSFolder, FN, RepDescrip, "FPS", OrigRec)
         ' At least one file produced a receipt. The submission then counts as made and RecFile

@@ -538,9 +538,10 @@ Module Misc
     ''' <summary>
     ''' The entries of A whose flag in RI is True, in order, so that a file's IR mark, class,
     ''' dates, office and statistics stay with the file when only flagged files are submitted.
+    ''' With no flags, A is returned whole.
     ''' </summary>
     Public Function PickFlagged(Of T)(ByVal A() As T, ByVal RI() As Boolean) As T()
-        If A Is Nothing Then Return Nothing
+        If A Is Nothing OrElse RI Is Nothing Then Return A
         Dim L As New List(Of T)
         For I As Integer = 0 To UBound(RI)
             If RI(I) Then L.Add(A(I))

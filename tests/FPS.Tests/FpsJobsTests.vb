@@ -1,4 +1,5 @@
 Imports System.IO
+Imports Mono.Data.Sqlite
 Imports Xunit
 
 ' The program keeps its settings in shared modules and message boxes are found among all open
@@ -132,6 +133,46 @@ Public Class FpsJobsTests
         Assert.True(Doc IsNot Nothing, String.Join("; ", A.Shown))
         Assert.True(Doc.Status = RTISub.RefsCol.Ref.DocStatus.Submitted, String.Join("; ", A.Shown) & vbLf & A.SubmitLog())
         Assert.Contains("<Qualifier>response</Qualifier>", File.ReadAllText(Doc.RecFile(0)))
+    End Sub
+
+    <Fact>
+    Public Sub SplitFilesSentBeforeAreLeftOutAndTheRestGoWithTheirOwnIRmarks()
+        ' The user's settings: one employee a file.
+        Dim Props As Type = GetType(RTISub.RefsCol).Assembly.GetType("RTISub.Properties")
+        Props.GetProperty("SplitFiles").SetValue(Nothing, True)
+        Props.GetProperty("RecordsPerFile").SetValue(Nothing, 1)
+        A.Refs.OpenDoc(A.Sheet("First two", FpsApp.Three.Take(2).ToArray()))
+        A.Run(Sub() A.Refs.Validate(A.PB, A.Lbl))
+        SubmitOnePayroll()
+        ' The first employee's file comes out as before and is listed as sent; No sends the other two.
+        A.Refs.OpenDoc(A.Sheet("All three", FpsApp.Three))
+        A.Run(Sub() A.Refs.Validate(A.PB, A.Lbl))
+        Dim Listed As Integer = 0
+        A.Run(Sub() A.Refs.SubmitData(A.PB, A.Lbl, Nothing, True),
+              Sub(F)
+                  If F.Name = "FPS13" Then
+                      CType(F.Controls.Find("lstPayroll", True)(0), ComboBox).SelectedIndex = 0
+                      FpsApp.Click(F, "GFileBtn", "SubFileBtn")
+                  ElseIf F.Name = "frmIRME" Then
+                      Listed = CType(F.Controls.Find("lvE", True)(0), ListView).Items.Count
+                      FpsApp.Click(F, "NoBtn")
+                  End If
+              End Sub)
+        Assert.Equal(1, Listed)
+        ' Each file sent is recorded with the IRmark it carries.
+        Using C As New SqliteConnection("Data Source=" & FpsApp.Data & "/Settings/Database/Payrolls.mdb")
+            C.Open()
+            Dim Sent As Integer = 0
+            Using R = New SqliteCommand("SELECT xmlFile, IRmark FROM submissions", C).ExecuteReader()
+                While R.Read()
+                    Dim X As New XmlDocument
+                    X.Load(R.GetString(0).Replace("\\", "/").Replace("\", "/"))
+                    Assert.Equal(X.GetElementsByTagName("IRmark")(0).InnerText, R.GetString(1))
+                    Sent += 1
+                End While
+            End Using
+            Assert.Equal(4, Sent)
+        End Using
     End Sub
 
     Private Shared Function Inside(C As Control) As IEnumerable(Of Control)
