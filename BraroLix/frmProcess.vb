@@ -196,9 +196,9 @@ Public Class frmProcess
     Private Sub frmProcess_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Running Then
             If Worker IsNot Nothing Then
-                ' The prompt and abort happen only when ThreadState is exactly Running. In any
-                ' other state, such as waiting inside Invoke, the form closes without them.
-                If Worker.ThreadState = System.Threading.ThreadState.Running Then
+                ' The prompt and abort happen while the worker is alive, whether it is running or
+                ' waiting (a sleep, network I/O or Invoke).
+                If Worker.IsAlive Then
                     ' DefaultButton2 makes No the default, so pressing Enter keeps the process
                     ' running.
                     If MsgBox("Are you sure that you want to abort the process?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Folder Auto Import") = vbNo Then

@@ -165,6 +165,34 @@ Public Class AutoFolderTests
     End Sub
 
     <Fact>
+    Public Sub ClosingTheRunWhileItWaitsAsksFirstAndNoLetsItFinish()
+        DropFPS("FPS-A.xml", "AB123456C", "E001")
+        Dim Asked As String = Nothing, Closed As Boolean = False
+        Dim T As New Timer With {.Interval = 50}
+        AddHandler T.Tick, Sub()
+                               For Each O As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                   If O.GetType().Name = "MessageBoxForm" Then
+                                       Asked = CStr(O.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(O))
+                                       O.Controls.OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "No").PerformClick()
+                                   ElseIf O.Name = "frmProcess" AndAlso Not Closed Then
+                                       ' The user closes the screen while the run waits (here for the gateway's answer).
+                                       Dim W = CType(O.GetType().GetField("Worker", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(O), Threading.Thread)
+                                       If W IsNot Nothing AndAlso (W.ThreadState And Threading.ThreadState.WaitSleepJoin) <> 0 Then
+                                           Closed = True
+                                           O.BeginInvoke(Sub() O.Close())
+                                       End If
+                                   End If
+                               Next
+                           End Sub
+        T.Start()
+        AF.PerformProcess()
+        T.Stop()
+        Assert.Equal("Are you sure that you want to abort the process?", Asked)
+        Assert.Equal({"FPS-A.xml"}, Moved("Processed"))
+        Assert.Contains(Log(), Function(S) S.EndsWith("Complete - No Errors"))
+    End Sub
+
+    <Fact>
     Public Sub BrokenFileGoesToFailed()
         File.WriteAllText(Dir & "\In\XML\Broken.xml", "<GovTalkMessage xmlns=""http://www.govtalk.gov.uk/CM/envelope""><Body><Nothing/></Body></GovTalkMessage>")
 
