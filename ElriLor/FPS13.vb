@@ -547,13 +547,14 @@ L0:
         ' One correlation slot is reserved per file name.
         ReDim co.CorrID(UBound(FN))
 
-        co.GenClass = PickFlagged(GenClass, Keep)
-        co.GenIRMark = PickFlagged(GenIRMark, Keep)
-        co.GenMaxDt = PickFlagged(GenMaxDt, Keep)
-        co.GenMinDt = PickFlagged(GenMinDt, Keep)
-        co.GenOffNo = PickFlagged(GenOffNo, Keep)
-        co.GenOffRef = PickFlagged(GenOffRef, Keep)
-        co.Stats = PickFlagged(Stats, Keep)
+        co.GenClass = GenClass
+        co.GenIRMark = GenIRMark
+        co.GenMaxDt = GenMaxDt
+        co.GenMinDt = GenMinDt
+        co.GenOffNo = GenOffNo
+        co.GenOffRef = GenOffRef
+        co.Stats = Stats
+        If Keep IsNot Nothing Then KeepFlagged(Keep, co.GenClass, co.GenIRMark, co.GenMinDt, co.GenMaxDt, co.GenOffNo, co.GenOffRef, co.Stats)
         Dim RecFiles() As Boolean = co.HMRCSubmitXMLString(Me.SubmitStatistics, Me.MoveReceipt, Properties.SubServer,
                                                                xml, FPSFolder, FN, RepDescrip, "FPS", OrigRec)
         ' At least one file produced a receipt. The submission then counts as made and RecFile

@@ -538,16 +538,29 @@ Module Misc
     ''' <summary>
     ''' The entries of A whose flag in RI is True, in order, so that a file's IR mark, class,
     ''' dates, office and statistics stay with the file when only flagged files are submitted.
-    ''' With no flags, A is returned whole.
     ''' </summary>
     Public Function PickFlagged(Of T)(ByVal A() As T, ByVal RI() As Boolean) As T()
-        If A Is Nothing OrElse RI Is Nothing Then Return A
+        If A Is Nothing Then Return Nothing
         Dim L As New List(Of T)
         For I As Integer = 0 To UBound(RI)
             If RI(I) Then L.Add(A(I))
         Next I
         Return L.ToArray
     End Function
+    ''' <summary>
+    ''' Keeps in each per-file array the entries of the files flagged in Flags only, so that the
+    ''' files submitted keep their own IR mark, class, dates, office and statistics.
+    ''' </summary>
+    Public Sub KeepFlagged(ByVal Flags() As Boolean, ByRef GenClass() As String, ByRef GenIRMark() As String, ByRef GenMinDt() As String, ByRef GenMaxDt() As String,
+                           ByRef GenOffNo() As String, ByRef GenOffRef() As String, ByRef Stats() As VELROLIXSubmitter.SubmitterStats)
+        GenClass = PickFlagged(GenClass, Flags)
+        GenIRMark = PickFlagged(GenIRMark, Flags)
+        GenMinDt = PickFlagged(GenMinDt, Flags)
+        GenMaxDt = PickFlagged(GenMaxDt, Flags)
+        GenOffNo = PickFlagged(GenOffNo, Flags)
+        GenOffRef = PickFlagged(GenOffRef, Flags)
+        Stats = PickFlagged(Stats, Flags)
+    End Sub
     Public Function IsFileToLarge(ByVal Path As String, ByVal F() As String) As Boolean
         Dim RV As Boolean = False
         Try

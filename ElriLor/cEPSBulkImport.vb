@@ -1536,13 +1536,7 @@ ErrHandler:
                     End If
                 Next i
                 If Nos > 0 Then
-                    GenClass = PickFlagged(GenClass, Valid)
-                    GenIRMark = PickFlagged(GenIRMark, Valid)
-                    GenMinDt = PickFlagged(GenMinDt, Valid)
-                    GenMaxDt = PickFlagged(GenMaxDt, Valid)
-                    GenOffNo = PickFlagged(GenOffNo, Valid)
-                    GenOffRef = PickFlagged(GenOffRef, Valid)
-                    Stats = PickFlagged(Stats, Valid)
+                    KeepFlagged(Valid, GenClass, GenIRMark, GenMinDt, GenMaxDt, GenOffNo, GenOffRef, Stats)
                     SubmitXML(NVC, NVF, Snd, NRC, AutoClose)
                 End If
             End If

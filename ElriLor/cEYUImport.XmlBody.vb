@@ -258,13 +258,7 @@ Partial Public Class cEYUImport
                     Next
                     ' Nothing is submitted when every file failed.
                     If RC > 0 Then
-                        GenClass = PickFlagged(GenClass, Val)
-                        GenIRMark = PickFlagged(GenIRMark, Val)
-                        GenMinDt = PickFlagged(GenMinDt, Val)
-                        GenMaxDt = PickFlagged(GenMaxDt, Val)
-                        GenOffNo = PickFlagged(GenOffNo, Val)
-                        GenOffRef = PickFlagged(GenOffRef, Val)
-                        Stats = PickFlagged(Stats, Val)
+                        KeepFlagged(Val, GenClass, GenIRMark, GenMinDt, GenMaxDt, GenOffNo, GenOffRef, Stats)
                         Call SubmitXML(XMLCo, XMLF, Senders, SubThisProc, AutoClose)
                     End If
                 End If

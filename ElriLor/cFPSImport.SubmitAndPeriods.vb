@@ -141,7 +141,7 @@ Partial Public Class cFPSImport
                     End If
                 Next
                 If XCnt <= 0 Then Exit Sub
-                KeepFlaggedFiles(InvSp)
+                KeepFlagged(InvSp, GenClass, GenIRMark, GenMinDt, GenMaxDt, GenOffNo, GenOffRef, Stats)
                 ' The contents go first and the names second, matching SubmitXML's xml and FN
                 ' parameters.
                 SubmitXML(XF, X, XRC)
@@ -181,24 +181,10 @@ Partial Public Class cFPSImport
                 End If
             Next
             If XCnt > 0 Then
-                KeepFlaggedFiles(InvSp)
+                KeepFlagged(InvSp, GenClass, GenIRMark, GenMinDt, GenMaxDt, GenOffNo, GenOffRef, Stats)
                 SubmitXML(XF, X, XS, XRC, AutoClose)
             End If
         End If
-    End Sub
-
-    ''' <summary>
-    ''' Keeps the IR marks, classes, dates, offices and statistics of the flagged files only, so
-    ''' that they stay with those files when only they are handed to SubmitXML.
-    ''' </summary>
-    Private Sub KeepFlaggedFiles(ByVal Flags() As Boolean)
-        GenClass = PickFlagged(GenClass, Flags)
-        GenIRMark = PickFlagged(GenIRMark, Flags)
-        GenMinDt = PickFlagged(GenMinDt, Flags)
-        GenMaxDt = PickFlagged(GenMaxDt, Flags)
-        GenOffNo = PickFlagged(GenOffNo, Flags)
-        GenOffRef = PickFlagged(GenOffRef, Flags)
-        Stats = PickFlagged(Stats, Flags)
     End Sub
 
     Private Sub SubmitXML(ByRef xml() As String, ByRef FN() As String, ByRef RC As Integer)

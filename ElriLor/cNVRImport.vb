@@ -1423,13 +1423,7 @@ L0:
 
 					' Ensure only those files which have not been submitted before are submitted...
 					If M > 0 Then
-						GenClass = PickFlagged(GenClass, RI)
-						GenIRMark = PickFlagged(GenIRMark, RI)
-						GenMinDt = PickFlagged(GenMinDt, RI)
-						GenMaxDt = PickFlagged(GenMaxDt, RI)
-						GenOffNo = PickFlagged(GenOffNo, RI)
-						GenOffRef = PickFlagged(GenOffRef, RI)
-						Stats = PickFlagged(Stats, RI)
+						KeepFlagged(RI, GenClass, GenIRMark, GenMinDt, GenMaxDt, GenOffNo, GenOffRef, Stats)
 						SubmitXML(C, F, SR, SR1, AutoClose)
 					End If
 				End If
