@@ -200,9 +200,10 @@ Public Class frmProcess
                 ' waiting (a sleep, network I/O or Invoke).
                 If Worker.IsAlive Then
                     ' DefaultButton2 makes No the default, so pressing Enter keeps the process
-                    ' running.
+                    ' running. A run that ended while the question was open has cleared Running,
+                    ' and its own close of the screen was lost in this one, so the screen closes.
                     If MsgBox("Are you sure that you want to abort the process?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Folder Auto Import") = vbNo Then
-                        e.Cancel = True
+                        e.Cancel = Running
                         Exit Sub
                     End If
                     If Worker IsNot Nothing Then Worker.Abort()
