@@ -129,8 +129,7 @@ Public Class cSubmit
             End If
         Next
         If DA IsNot Nothing Then DA.Close()
-        Scr.btnClose.Enabled = True
-        If CloseScreen Then Scr.Close()
+        Scr.Done(CloseScreen)
         Return Res
     End Function
 

@@ -14,7 +14,25 @@ Friend Class frmSubmit
         Controls.Add(btnClose)
     End Sub
 
+    ''' <summary>
+    ''' The auto import submits on its worker thread. The screen is then shown, written to and
+    ''' finished on the thread of the program's open window, which owns the display.
+    ''' </summary>
+    Private ReadOnly Owner As Form = If(Application.OpenForms.Count > 0, Application.OpenForms(0), Nothing)
+
+    Public Shadows Sub Show()
+        If Owner IsNot Nothing AndAlso Owner.InvokeRequired Then Owner.Invoke(New MethodInvoker(AddressOf MyBase.Show)) Else MyBase.Show()
+    End Sub
+
+    ''' <summary>The submission is over: the screen can be closed, and with CloseScreen it closes.</summary>
+    Public Sub Done(ByVal CloseScreen As Boolean)
+        If InvokeRequired Then Invoke(New Action(Of Boolean)(AddressOf Done), CloseScreen) : Exit Sub
+        btnClose.Enabled = True
+        If CloseScreen Then Close()
+    End Sub
+
     Public Sub Log(ByVal Msg As String)
+        If InvokeRequired Then Invoke(New Action(Of String)(AddressOf Log), Msg) : Exit Sub
         For Each L As String In Msg.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
             lstLog.Items.Add(L)
         Next

@@ -33,6 +33,10 @@ Public Class AutoFolderTests
     End Function
 
     Public Sub New()
+        ' The run's windows are the test thread's, which shows the screen: one the worker made and
+        ' the screen's thread then touches throws here, where it would use the display from two
+        ' threads and fail at random.
+        Control.CheckForIllegalCrossThreadCalls = True
         Directory.CreateDirectory(Xml)
         Directory.CreateDirectory(Dir & "\Settings\Database")
         Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
