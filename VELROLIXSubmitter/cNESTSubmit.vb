@@ -64,7 +64,7 @@ Public Class cNESTSubmit
             End Try
         Next
         If ProcExcs IsNot Nothing Then LstExceptions = ProcExcs(Typ, SubIDs, RecFiles, ErrFiles, OwnerIDs, EmpNames, EmpRefs, Typ)
-        Scr.btnClose.Enabled = True
+        Scr.Done(False)
         Return Answered
     End Function
 
